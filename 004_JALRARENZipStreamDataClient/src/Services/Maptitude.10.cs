@@ -1,0 +1,8 @@
+using System;
+
+namespace JALRAREN.ZipStream.DataClient.Services
+{
+    public partial class Maptitude : IDisposable
+    {
+    }
+}
