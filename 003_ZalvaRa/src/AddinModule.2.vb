@@ -223,9 +223,11 @@ Partial Public Class AddinModule
             SetMaptitudeFeatures(Licensing)
             SetMapPointFeatures()
             SetHereApiFeatures(Licensing)
+            SetHasAccessToHERE(Licensing.IsHereApiAvailable)
             ' The demo state is read only after SetHereApiFeatures has run.
             UserSession.IsHereInDemo = Licensing.IsHereInDemo()
             SetGoogleApiFeatures(Licensing)
+            SetHasAccessToGoogle(Licensing.IsGoogleApiAvailable)
             UserSession.IsGoogleInDemo = Licensing.IsGoogleInDemo()
             SetCensus2020Features()
         Catch ex As Exception

@@ -30,7 +30,7 @@ Partial Public Class AddinModule
         ' with all of them shown, and later rules may hide them again.
         If UDF.UserDataFeeds = "Basic ZipCode Data FindZip" Or UDF.UserDataFeeds = "Basic ZipCode Data Free" Or UDF.UserDataFeeds = "Premium Data Express" Or UDF.UserDataFeeds = "Premium Data Population" Then
 
-            Me.ADXRibbonGroup7.Visible = False
+            Me.AdxRibbonGroup1.Visible = False
             Me.cmbtnRouteMP.Visible = False
             Me.cmbtnLocateMP.Visible = False
             Me.cmbtnDistance2WP.Visible = False
@@ -39,7 +39,7 @@ Partial Public Class AddinModule
             Me.cmbtnClosestZip.Visible = False
         Else
 
-            Me.ADXRibbonGroup7.Visible = True
+            Me.AdxRibbonGroup1.Visible = True
             Me.cmbtnRouteMP.Visible = True
             Me.cmbtnLocateMP.Visible = True
             Me.cmbtnDistance2WP.Visible = True

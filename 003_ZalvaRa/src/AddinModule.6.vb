@@ -87,7 +87,7 @@ Partial Public Class AddinModule
 
 				SelectedFeedTable = UserSession.ActiveDataFeed.FeedName
 				'If the SelectedFeedTable = JALRARENZipCode we need to recheck this.
-				If Left(UCase(SelectedFeedTable), xlEdgeRight) = "CDXZIPCODE" Then
+				If Left(UCase(SelectedFeedTable), 15) = "JALRARENZIPCODE" Then
 					SelectedFeedTable = UserSession.FeedDataTableName
 				End If
 				sb = New StringBuilder("SELECT ")

@@ -257,6 +257,7 @@ Partial Public Class Common
             strTempPath = Path.GetTempPath()
             strTempFile = strTempPath & "ZalvaRaRoute.bmp"
             objBMP = Clipboard.GetData(DataFormats.Bitmap)
+            If objBMP Is Nothing Then objBMP = Clipboard.GetData(GetType(System.Drawing.Bitmap).FullName)
             objBMP.Save(strTempFile, System.Drawing.Imaging.ImageFormat.Bmp)
 
             ' The route is cleared after copying so the cached MapPoint instance starts empty next

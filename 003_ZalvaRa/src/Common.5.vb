@@ -119,6 +119,7 @@ Partial Public Class Common
 
 
             bitmap1 = Clipboard.GetData(DataFormats.Bitmap)
+            If bitmap1 Is Nothing Then bitmap1 = Clipboard.GetData(GetType(System.Drawing.Bitmap).FullName)
             bitmap1.Save(Pinnedit, System.Drawing.Imaging.ImageFormat.Bmp)
 
             ' The pushpin is removed only after the image has been captured, so the picture still

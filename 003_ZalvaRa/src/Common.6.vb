@@ -63,8 +63,8 @@ Partial Public Class Common
             'Changesthecolortored
             objmap.Shapes.Item(1).Fill.Visible = True
             objmap.Shapes.Item(1).ZOrder(5)
-            objmap.Shapes.Item(1).Fill.ForeColor = vbRed
-            objmap.Shapes.Item(1).Line.ForeColor = vbBlack
+            objmap.Shapes.Item(1).Fill.ForeColor = RGB(255, 0, 0)
+            objmap.Shapes.Item(1).Line.ForeColor = RGB(0, 0, 0)
             objmap.Shapes.Item(1).Line.Weight = 1
 
             ' The picture passes through the clipboard, replacing whatever the user had there; the

@@ -189,7 +189,7 @@ Partial Public Class Common
     ''' cells or plain strings.
     ''' </summary>
     Public Shared Function InsertPushPinMapBing(ByRef objExcel As Excel.Application,
-                                                ByVal WPoints)
+                                                ByVal WPoints As Object)
         Dim Cmap As String
         Dim sLocx As Object
         Dim sLocy As Object

@@ -228,7 +228,7 @@ Public Class InsertJALRARENLocateGoogle
                             Common.InsertLocateMapGoogle(_objApp, singleAddress, "", "", "", "")
                         End If
                     Else
-                        Common.InsertRoutingMapGoogle(_objApp, rng)
+                        Common.InsertRoutingMapGoogle(_objApp, (From cell As Excel.Range In rng Where CStr(cell.Text) <> "" Select CStr(cell.Text)).ToList())
                     End If
                 Else
                     If Option1.Checked Then

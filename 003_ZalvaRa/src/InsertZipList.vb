@@ -197,13 +197,13 @@ Public Class InsertZipList
                 ' The same WHERE clause is applied to both tables. UNION removes rows that occur
                 ' in both.
                 If UDF.Canada_flg Then
-                    If UCase(feednamesource) = "CDXZIPCODEPREMIUM" Then
+                    If UCase(feednamesource) = "JALRARENZIPCODEPREMIUM" Then
                         SQLString = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCodePremium " & sWhereClause.ToString() & " Union Select Distinct ZipCode, City, State, CountyName From JALRARENCanada " & sWhereClause.ToString() & " Order By ZipCode Asc"
                     Else
                         SQLString = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCode " & sWhereClause.ToString() & " Union Select Distinct ZipCode, City, State, CountyName From JALRARENCanada " & sWhereClause.ToString() & " Order By ZipCode Asc"
                     End If
                 Else
-                    If UCase(feednamesource) = "CDXZIPCODEPREMIUM" Then
+                    If UCase(feednamesource) = "JALRARENZIPCODEPREMIUM" Then
                         SQLString = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCodePremium " & sWhereClause.ToString() & " Order By ZipCode Asc"
                     Else
                         SQLString = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCode " & sWhereClause.ToString() & " Order By ZipCode Asc"
@@ -348,13 +348,13 @@ Public Class InsertZipList
             Dim Sql As StringBuilder = New StringBuilder()
 
             If UDF.Canada_flg Then
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append("SELECT Distinct StateFullName From JALRARENZipCodePremium Union Select Distinct StateFullName From JALRARENCanada Order By StateFullName Asc")
                 Else
                     Sql.Append("SELECT Distinct StateFullName From JALRARENZipCode Union Select Distinct StateFullName From JALRARENCanada Order By StateFullName Asc")
                 End If
             Else
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append("SELECT Distinct StateFullName From JALRARENZipCodePremium Order By StateFullName ASC")
                 Else
                     Sql.Append("SELECT Distinct StateFullName From JALRARENZipCode Order By StateFullName ASC")
@@ -416,13 +416,13 @@ Public Class InsertZipList
 
             'Cause display only counties that are available on the selected state. bug: 09/21/2010
             If UDF.Canada_flg Then
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append(String.Format("SELECT Distinct CountyName From JALRARENZipCodePremium WHERE StateFullName = '{0}' Union Select Distinct CountyName From JALRARENCanada WHERE StateFullName = '{0}' Order By CountyName ASC", stateText))
                 Else
                     Sql.Append(String.Format("SELECT Distinct CountyName From JALRARENZipCode WHERE StateFullName = '{0}' Union Select Distinct CountyName From JALRARENCanada WHERE StateFullName = '{0}' Order By CountyName ASC", stateText))
                 End If
             Else
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append(String.Format("SELECT Distinct CountyName From JALRARENZipCodePremium WHERE StateFullName = '{0}' Order By CountyName ASC", stateText))
                 Else
                     Sql.Append(String.Format("SELECT Distinct CountyName From JALRARENZipCode WHERE StateFullName = '{0}' Order By CountyName ASC", stateText))
@@ -544,7 +544,7 @@ Public Class InsertZipList
 
             'City (AliasCityName)
             If UDF.Canada_flg Then
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     ' Cities are filtered by both county and state, because the same county name
                     ' can occur in several states.
                     Sql.Append(String.Format("SELECT Distinct CityAliasName From JALRARENZipCodePremium WHERE CountyName = '" & countyText & "' And StateFullName = '" & stateText & "' Union Select Distinct CityAliasName From JALRARENCanada WHERE StateFullName = '" & stateText & "' And CountyName = '" & countyText & "' Order By CityAliasName ASC", cmbState.SelectedItem))
@@ -552,7 +552,7 @@ Public Class InsertZipList
                     Sql.Append(String.Format("SELECT Distinct CityAliasName From JALRARENZipCode WHERE CountyName = '" & countyText & "' And StateFullName = '" & stateText & "' Union Select Distinct CityAliasName From JALRARENCanada WHERE StateFullName = '" & stateText & "' And CountyName = '" & countyText & "' Order By CityAliasName ASC", cmbState.SelectedItem))
                 End If
             Else
-                If UCase(feedsource) = "CDXZIPCODEPREMIUM" Then
+                If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append(String.Format("SELECT Distinct CityAliasName From JALRARENZipCodePremium WHERE CountyName = '" & countyText & "' And StateFullName = '" & stateText & "' Order By CityAliasName ASC", cmbState.SelectedItem))
                 Else
                     Sql.Append(String.Format("SELECT Distinct CityAliasName From JALRARENZipCode WHERE CountyName = '" & countyText & "' And StateFullName = '" & stateText & "' Order By CityAliasName ASC", cmbState.SelectedItem))

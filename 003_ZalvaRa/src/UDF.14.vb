@@ -17,7 +17,7 @@ Partial Public Class UDF
     ''' WPoints is wrapped in a one-element array before conversion. Only InvalidCastException
     ''' becomes a message; other exceptions go to Excel.
     ''' </summary>
-    Public Function JALRARENRouteBingWrapper(oType As Int32, Output As Int32, tType As Int32, WPoints) As Object
+    Public Function JALRARENRouteBingWrapper(oType As Int32, Output As Int32, tType As Int32, WPoints As Object) As Object
         Try
             Dim ws() As Object = Common.ConvertStringArrayToObjectArray(New Object(0) {WPoints})
             Return JALRARENRouteBing(oType, Output, tType, ws)

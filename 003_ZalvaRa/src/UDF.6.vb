@@ -198,13 +198,13 @@ Partial Public Class UDF
             Dim strCandidate As String
 
             If Canada_flg = True Then
-                If UCase(DataTableName) = "CDXZIPCODEPREMIUM" Then
+                If UCase(DataTableName) = "JALRARENZIPCODEPREMIUM" Then
                     strCandidate = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCodePremium WHERE " & strSQL.ToString & " Union SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENCanada WHERE " & strSQL.ToString
                 Else
                     strCandidate = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCode WHERE " & strSQL.ToString & " Union SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENCanada WHERE " & strSQL.ToString
                 End If
             Else
-                If UCase(DataTableName) = "CDXZIPCODEPREMIUM" Then
+                If UCase(DataTableName) = "JALRARENZIPCODEPREMIUM" Then
                     strCandidate = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCodePremium WHERE " & strSQL.ToString
                 Else
                     strCandidate = "SELECT Distinct ZipCode, City, State, CountyName FROM JALRARENZipCode WHERE " & strSQL.ToString

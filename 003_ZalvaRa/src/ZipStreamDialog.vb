@@ -279,7 +279,7 @@ Public Class ZipStreamDialog
             ' Display names are mapped back to session feed names here, since the lookup below
             ' compares FeedName exactly.
             Dim DataFeed As String = ddlDataFeeds.SelectedItem
-            If Strings.Left(DataFeed, 10) = "JALRARENZipCode" And UDF.HasPremiumDataTables Then DataFeed = "JALRARENZipCodePremium"
+            If Strings.Left(DataFeed, 15) = "JALRARENZipCode" And UDF.HasPremiumDataTables Then DataFeed = "JALRARENZipCodePremium"
 
             If DataFeed = "JALRARENCensus (2000)" Then DataFeed = "JALRARENCensus"
             If DataFeed = "JALRARENCensus2 (2000)" Then DataFeed = "JALRARENCensus2"
@@ -292,7 +292,7 @@ Public Class ZipStreamDialog
             lstbAvailableFields.ValueMember = "FieldName"
             lstbAvailableFields.Items.Clear()
 
-            If Strings.Left(DataFeed, 10) = "JALRARENZipCode" Then
+            If Strings.Left(DataFeed, 15) = "JALRARENZipCode" Then
                 lstbAvailableFields.Items.Add(New DataField("Map - Google"))
                 lstbAvailableFields.Items.Add(New DataField("Map - MapQuest"))
             End If

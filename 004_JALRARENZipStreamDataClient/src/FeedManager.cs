@@ -542,7 +542,7 @@ namespace JALRAREN.ZipStream.DataClient
                         using (SQLiteCommand cmd = masterConn.CreateCommand())
                         {
                             cmd.CommandText = "ATTACH DATABASE @fileName as UPDATE1;";
-                            cmd.Parameters.AddWithValue("@fileName", DataFolder + databaseUpdate.FileName);
+                            cmd.Parameters.AddWithValue("@fileName", Path.GetFullPath(DataFolder + databaseUpdate.FileName));
                             cmd.ExecuteNonQuery();
                         }
                         using (SQLiteCommand cmd = masterConn.CreateCommand())

@@ -93,7 +93,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             try
             {
-                StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Locations");
+                StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Locations", "ZALVARA_BING_URL"));
                 url.Append("?query=").Append(Uri.EscapeDataString("1 sample street, anytown, st 00000"));
                 url.Append("&key=").Append(bingMapsKey);
 
@@ -140,7 +140,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             // Only addressLine is escaped. The other parts are appended exactly as given, and
             // empty parts still appear as empty parameters.
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Locations?");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Locations?", "ZALVARA_BING_URL"));
             url.Append("addressLine=").Append(Uri.EscapeDataString(addressLine));
             url.Append("&locality=").Append(locality);
             url.Append("&adminDistrict=").Append(adminDistrict);
@@ -204,7 +204,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = "";
             returnedFromCache = false;
 
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Locations/");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Locations/", "ZALVARA_BING_URL"));
             url.Append(latitude).Append(",").Append(longitude);
             // No userIp here, so this cache key depends only on the point and the key.
             url.Append("?key=").Append(_bingMapsKey);
@@ -256,7 +256,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = "";
             returnedFromCache = false;
 
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Locations");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Locations", "ZALVARA_BING_URL"));
             url.Append("?query=").Append(Uri.EscapeDataString(query));
             url.Append("&key=").Append(_bingMapsKey);
 
@@ -304,7 +304,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = "";
             returnedFromCache = false;
 
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/V1/Routes/");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/V1/Routes/", "ZALVARA_BING_URL"));
             // For any travel mode other than the three handled, no "?" is appended, so the query
             // string starts with no separator.
             switch (travelMode)
@@ -394,7 +394,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 };
             }
 
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/V1/Routes/");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/V1/Routes/", "ZALVARA_BING_URL"));
             switch (travelMode)
             {
                 case TravelModeType.Driving:
@@ -512,7 +512,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     optimize = "time";
             }
 
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Routes/Isochrones");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Routes/Isochrones", "ZALVARA_BING_URL"));
             // None of these values are escaped, and dateTime and optimize are sent even when
             // empty.
             url.Append("?waypoint=").Append(wayPoint);
@@ -569,7 +569,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             // Transit has no case here, so a transit call adds no travelMode parameter. The
             // 2-point transit limit above still applies.
-            StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/V1/Routes/SnapToRoad?");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/V1/Routes/SnapToRoad?", "ZALVARA_BING_URL"));
             switch (travelMode)
             {
                 case TravelModeType.Driving:
@@ -580,11 +580,9 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     break;
             }
             int loopCount = 0;
-            // Each point is appended as "points=value" with no separator between items. loopCount
-            // is counted but not used.
             wayPoints.ForEach(item =>
             {
-                url.Append(string.Format("points={0}", item.ToString()));
+                url.Append(string.Format(loopCount == 0 ? "points={0}" : ";{0}", item.ToString()));
                 loopCount += 1;
             });
             // bool values are appended with their .NET text form, "True" or "False".
@@ -705,7 +703,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     }
                 }
 
-                StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Imagery/Map/");
+                StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Imagery/Map/", "ZALVARA_BING_URL"));
                 url.Append(imagerySet.GetName()).Append("/");
                 url.Append("Routes/");
                 switch (travelMode)
@@ -824,7 +822,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 // on the same object that is returned.
                 Response response = new Response();
 
-                StringBuilder url = new StringBuilder("https://dev.virtualearth.net/REST/v1/Imagery/Map/");
+                StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://dev.virtualearth.net/REST/v1/Imagery/Map/", "ZALVARA_BING_URL"));
                 url.Append(imagerySet.GetName()).Append("/");
                 // Above 18 pins, the pins move into the request body. centerPoint and zoomLevel
                 // are not used in either branch.

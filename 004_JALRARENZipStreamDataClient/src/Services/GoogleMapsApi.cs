@@ -10,10 +10,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
     using System.Text;
     using System.Threading;
     using System.Web;
-    using Caching;
     using Data.Entities.ZipStream.GoogleMapsPlatform;
     using JALRAREN.Common.Extensions;
-    using Models;
     using Newtonsoft.Json;
     using Formatting = Newtonsoft.Json.Formatting;
     using Newtonsoft.Json.Linq;
@@ -67,7 +65,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = string.Empty;
             try
             {
-                StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/geocode/json");
+                StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/geocode/json", "ZALVARA_GOOGLE_URL"));
                 googlePath.Append("?address=").Append(Uri.EscapeDataString("100 example street, springfield, il 62701"));
                 googlePath.Append("&key=").Append(googleApiKey);
 
@@ -106,7 +104,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = string.Empty;
             try
             {
-                string url = "https://routes.googleapis.com/directions/v2:computeRoutes?key=" + googleApiKey;
+                string url = ServiceBase.ServiceUrl("https://routes.googleapis.com/directions/v2:computeRoutes?key=", "ZALVARA_GOOGLE_URL") + googleApiKey;
 
                 string fieldMask = "*";
 
@@ -175,7 +173,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = string.Empty;
             try
             {
-                StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/directions/json");
+                StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/directions/json", "ZALVARA_GOOGLE_URL"));
                 googlePath.Append("?origin=").Append("07869");
                 googlePath.Append("&destination=").Append("07801");
                 googlePath.Append("&key=").Append(googleApiKey);
@@ -229,7 +227,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             try
             {
                 error = string.Empty;
-                StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/staticmap");
+                StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap", "ZALVARA_GOOGLE_URL"));
                 googlePath.Append("?center=").Append("07869");
                 googlePath.Append("&size=").Append("400x400");
                 googlePath.Append("&key=").Append(googleApiKey);
@@ -316,7 +314,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             if (!country.IsNullOrEmpty())
                 query.Append(",").Append(country.Trim());
 
-            StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/geocode/json");
+            StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/geocode/json", "ZALVARA_GOOGLE_URL"));
             googlePath.Append("?address=").Append(Uri.EscapeDataString(query.ToString()));
             googlePath.Append("&key=").Append(_googleApiKey);
 
@@ -408,7 +406,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 geoAddress.Append(query.Trim());
             }
 
-            StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/geocode/json");
+            StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/geocode/json", "ZALVARA_GOOGLE_URL"));
             googlePath.Append("?address=").Append(Uri.EscapeDataString(query.ToString()));
             googlePath.Append("&key=").Append(_googleApiKey);
 
@@ -493,7 +491,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 return null;
             }
 
-            StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/geocode/json");
+            StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/geocode/json", "ZALVARA_GOOGLE_URL"));
             googlePath.Append("?latlng=").Append(string.Format("{0},{1}", Uri.EscapeDataString(latitude), Uri.EscapeDataString(longitude)));
             googlePath.Append("&key=").Append(_googleApiKey);
 
@@ -620,7 +618,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             }
 
 
-            StringBuilder url = new StringBuilder("https://routes.googleapis.com/directions/v2:computeRoutes");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://routes.googleapis.com/directions/v2:computeRoutes", "ZALVARA_GOOGLE_URL"));
             url.Append("?key=").Append(_googleApiKey);
             string fieldMask = "*";
 
@@ -819,7 +817,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             }
 
 
-            StringBuilder url = new StringBuilder("https://routes.googleapis.com/directions/v2:computeRoutes");
+            StringBuilder url = new StringBuilder(ServiceBase.ServiceUrl("https://routes.googleapis.com/directions/v2:computeRoutes", "ZALVARA_GOOGLE_URL"));
             url.Append("?key=").Append(_googleApiKey);
             string fieldMask = "*";
 
@@ -860,7 +858,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 }
 
                 routeResponse.RouteStart = string.Format("{0},{1}", requestResponse.routes[0].legs[0].startLocation.latLng.Latitude, requestResponse.routes[0].legs[0].startLocation.latLng.Longitude);
-                routeResponse.RouteEnd = string.Format("{0},{1}", requestResponse.routes[0].legs[0].endLocation.latLng.Latitude, requestResponse.routes[0].legs[0].endLocation.latLng.Longitude);
+                // Mended: the route ends where its last leg ends; legs[0] ends at the first intermediate waypoint.
+                routeResponse.RouteEnd = string.Format("{0},{1}", requestResponse.routes[0].legs.Last().endLocation.latLng.Latitude, requestResponse.routes[0].legs.Last().endLocation.latLng.Longitude);
                 routeResponse.TravelDistance = requestResponse.routes[0].distanceMeters * 0.000621371192;
                 routeResponse.TravelDuration = requestResponse.routes[0].duration.Contains('s') ? requestResponse.routes[0].duration.Substring(0, requestResponse.routes[0].duration.Length - 1) : requestResponse.routes[0].duration;
 
@@ -877,7 +876,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     }
                 }
 
-                routeResponse.Legs.Add(requestResponse.routes[0].legs[0]);
+                // Mended: the first leg was added here a second time, after the loop above had already added every leg.
 
                 _googleDataRequestCount++;
                 Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(googlePath.ToString(), routeResponse);
@@ -896,7 +895,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             error = "";
             returnedFromCache = false;
 
-            StringBuilder googlePath = new StringBuilder("https://maps.googleapis.com/maps/api/staticmap");
+            StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap", "ZALVARA_GOOGLE_URL"));
             googlePath.Append("?center=").Append(query);
             googlePath.Append("&size=").Append(mapSize);
             googlePath.Append("&maptype=").Append(mapType);
@@ -1297,7 +1296,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             string escaped1 = Uri.EscapeDataString(origin);
             string escaped2 = Uri.EscapeDataString(destination);
             string optimizeSetting = optimize ? "optimize:true|" : "";
-            string url = "https://maps.googleapis.com/maps/api/directions/json?origin=" + escaped1 +
+            string url = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/directions/json?origin=", "ZALVARA_GOOGLE_URL") + escaped1 +
                          "&destination=" + escaped2 +
                          "&waypoints=" + optimizeSetting + waypointsStr +
                          "&key=" + googleApiKey;
@@ -1313,7 +1312,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             string[] encodedWaypoints = Array.ConvertAll(waypoints, Uri.EscapeDataString);
 
             // Start building the URL with the map's markers for origin and destination
-            string mapUrl = "https://maps.googleapis.com/maps/api/staticmap?size=600x400&key=" + googleApiKey;
+            string mapUrl = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap?size=600x400&key=", "ZALVARA_GOOGLE_URL") + googleApiKey;
             mapUrl += "&markers=color:green|label:S|" + encodedOrigin;
 
             // Add waypoints as markers
@@ -1341,7 +1340,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             string[] encodedWaypoints = Array.ConvertAll(waypoints, Uri.EscapeDataString);
 
             // Start building the URL with the map's markers for origin and destination
-            string mapUrl = "https://maps.googleapis.com/maps/api/staticmap?size=600x400&key=" + googleApiKey;
+            string mapUrl = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap?size=600x400&key=", "ZALVARA_GOOGLE_URL") + googleApiKey;
             mapUrl += "&markers=color:green|label:S|" + encodedOrigin;
 
             // Add waypoints as markers

@@ -81,7 +81,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             try
             {
-                StringBuilder sb = new StringBuilder("https://geocode.search.hereapi.com/v1/geocode");
+                StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://geocode.search.hereapi.com/v1/geocode", "ZALVARA_HERE_URL"));
                 sb.Append("?q=").Append(Uri.EscapeDataString("100 sample street, exampleville, zz 00000"));
                 sb.Append("&apikey=").Append(hereApiKey);
 
@@ -154,7 +154,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 sb2.Append(",").Append(country.Trim());
 
             // Construct API query URL
-            StringBuilder sb3 = new StringBuilder("https://geocode.search.hereapi.com/v1/geocode");
+            StringBuilder sb3 = new StringBuilder(ServiceBase.ServiceUrl("https://geocode.search.hereapi.com/v1/geocode", "ZALVARA_HERE_URL"));
             sb3.Append("?q=").Append(Uri.EscapeDataString(sb2.ToString()));
             sb3.Append("&apikey=").Append(_hereApiKey);
 
@@ -236,7 +236,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             }
 
             // Construct API query URL
-            StringBuilder sb2 = new StringBuilder("https://geocode.search.hereapi.com/v1/geocode");
+            StringBuilder sb2 = new StringBuilder(ServiceBase.ServiceUrl("https://geocode.search.hereapi.com/v1/geocode", "ZALVARA_HERE_URL"));
             sb2.Append("?q=").Append(Uri.EscapeDataString(sb.ToString()));
             sb2.Append("&apikey=").Append(_hereApiKey);
 
@@ -309,7 +309,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             }
 
             // Construct API query URL
-            StringBuilder sb = new StringBuilder("https://geocode.search.hereapi.com/v1/revgeocode");
+            StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://geocode.search.hereapi.com/v1/revgeocode", "ZALVARA_HERE_URL"));
             sb.Append("?at=").Append(string.Format("{0},{1}", Uri.EscapeDataString(latitude), Uri.EscapeDataString(longitude)));
             sb.Append("&apikey=").Append(_hereApiKey);
 
@@ -396,6 +396,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 string regex = @"^\s*[-+]?([1-8]?\d(\.\d+)?|90(\.0+)?),\s*[-+]?((1[0-7]\d(\.\d+)?|180(\.0+)?)|\d{1,2}(\.\d+)?)\s*$";
                 Regex r = new Regex(regex);
 
+                // Mended: the destination was sent as typed; the loop resolves origin, then (after
+                // the swap) the destination, and the second swap puts both back in place.
+                for (int end = 0; end < 2; end++, (origin, destination) = (destination, origin))
+                {
                 // Get Origin
                 if (origin.IsInteger())
                 {
@@ -421,10 +425,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     var originQuery = GeoCodeHere(out geoCodeError, out returnedFromCache2, origin);
                     origin = string.Format("{0},{1}", originQuery.Latitude, originQuery.Longitude);
                 }
+                }
             }
 
             // Construct API query URL
-            StringBuilder sb = new StringBuilder("https://router.hereapi.com/v8/routes");
+            StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://router.hereapi.com/v8/routes", "ZALVARA_HERE_URL"));
             sb.Append("?transportMode=").Append(transportMode);
             sb.Append("&routingmode=").Append(routingMode);
             sb.Append("&origin=").Append(origin);
@@ -631,7 +636,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             }
 
             // Construct API query URL
-            StringBuilder sb = new StringBuilder("https://router.hereapi.com/v8/routes");
+            StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://router.hereapi.com/v8/routes", "ZALVARA_HERE_URL"));
             sb.Append("?transportMode=").Append(transportMode);
             sb.Append("&routingmode=").Append(routingMode);
             sb.Append("&origin=").Append(wayPoints.First().ToString());         // origin
@@ -816,7 +821,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             string mapHeight = mapSize.Split(',')[0].ToString();
             string mapStyle = "lite.day"; // max.day | max.night | mid.day | mid.night | mobile.day | lite.day | lite.night
 
-            StringBuilder sb = new StringBuilder("https://maps.hereapi.com/mia/v3/base/mc/center:");
+            StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://maps.hereapi.com/mia/v3/base/mc/center:", "ZALVARA_HERE_URL"));
             sb.Append(mapLocation);
             sb.Append(";zoom=").Append(mapZoomLvl);
             sb.Append("/").Append(mapWidth).Append("x").Append(mapHeight);
@@ -973,7 +978,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             // mapSize width,height
 
-            StringBuilder sb = new StringBuilder("https://maps.hereapi.com/mia/v3/base/mc/center:");
+            StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://maps.hereapi.com/mia/v3/base/mc/center:", "ZALVARA_HERE_URL"));
             sb.Append(center);
             sb.Append(";zoom=").Append(mapZoomLvl);
             sb.Append("/").Append(mapHeight).Append("x").Append(mapWidth).Append("/png8");

@@ -65,7 +65,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             try
             {
-                StringBuilder sUrl = new StringBuilder("https://geodata.example/api/utility/tokenusage?");
+                StringBuilder sUrl = new StringBuilder(ServiceBase.ServiceUrl("https://geodata.example/api/utility/tokenusage?", "ZALVARA_GEODATA_URL"));
                 sUrl.Append("key=").Append(key);
 
                 this.request = (HttpWebRequest) WebRequest.Create(sUrl.ToString());
@@ -107,7 +107,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         /// </summary>
         public Response ReadUsage(string key)
         {
-            StringBuilder sUrl = new StringBuilder("https://geodata.example/api/utility/tokenusage?");
+            StringBuilder sUrl = new StringBuilder(ServiceBase.ServiceUrl("https://geodata.example/api/utility/tokenusage?", "ZALVARA_GEODATA_URL"));
             sUrl.Append("key=").Append(key);
 
             this.request = (HttpWebRequest) WebRequest.Create(sUrl.ToString());
@@ -136,7 +136,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         /// <returns>a response</returns>
         public Response GeoVerify(string address = "", string cityStateZip = "", string delimiter = ",", bool overrideCache = false)
         {
-            StringBuilder sUrl = new StringBuilder("https://geodata.example/api/geoverify?");
+            StringBuilder sUrl = new StringBuilder(ServiceBase.ServiceUrl("https://geodata.example/api/geoverify?", "ZALVARA_GEODATA_URL"));
             sUrl.Append("address=").Append(Uri.EscapeDataString(address));
             sUrl.Append("&citystatezip=").Append(Uri.EscapeDataString(cityStateZip));
             // The delimiter is placed in the URL as given, without escaping. The address fields
@@ -198,7 +198,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             // Works like GeoVerify, but sends the whole address as one line. Its cache entries are
             // separate from GeoVerify's because the URL path differs.
-            StringBuilder sUrl = new StringBuilder("https://geodata.example/api/geoverifysingle?");
+            StringBuilder sUrl = new StringBuilder(ServiceBase.ServiceUrl("https://geodata.example/api/geoverifysingle?", "ZALVARA_GEODATA_URL"));
             sUrl.Append("address=").Append(Uri.EscapeDataString(address));
             sUrl.Append("&delimiter=").Append(delimiter);
             sUrl.Append("&key=").Append(_geoDataKey);

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System;
-using JALRAREN.Common;
 using JALRAREN.Common.Extensions;
 using JaldeLio;
 using JALRAREN.Data.Entities.ZipStream.Maptitude;

@@ -104,7 +104,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     Location loc = new Location();
                     loc.Latitude = (double)sID.Lat / 1000000;
                     loc.Longitude = (double)sID.Lon / 1000000;
-                    loc.Confidence = "Steet";
+                    loc.Confidence = "Street";
                     loc.StreetDetails = results;
                     return loc;
                 }

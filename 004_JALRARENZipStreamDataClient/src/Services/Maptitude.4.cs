@@ -1,10 +1,7 @@
 namespace JALRAREN.ZipStream.DataClient.Services
 {
     using JaldeLio;
-    using JALRAREN.Common;
     using JALRAREN.Common.Helpers;
-    using JALRAREN.Data.Contracts.Repositories;
-    using JALRAREN.Data.Entities.ZipStream.Lookup;
     using System;
     using System.Data;
 

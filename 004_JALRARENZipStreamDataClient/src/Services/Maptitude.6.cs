@@ -1,22 +1,11 @@
-using JALRAREN.Data.Entities.ZipStream.GeoData;
-using JALRAREN.Data.Entities.ZipStream.Maptitude;
-using JALRAREN.Data.Entities.ZipStream.Mediaflo;
 using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SQLite;
 using System.IO;
-using JALRAREN.Common.Serialization;
-using JALRAREN.Common.Serialization.Exceptions;
-using static JALRAREN.ZipStream.DataClient.Services.Mediaflo;
-using JALRAREN.Common.Extensions;
 using System.Linq;
 using JaldeLio;
 using System.Windows.Forms;
-using JALRAREN.Data.Entities.ZipStream.LinearAssetData;
-using JALRAREN.Data.Entities.ZipStream.GoogleRoads;
-using JALRAREN.Data.Entities;
-using JALRAREN.Data.Entities.ZipStream.TrafficSignAssetData;
 
 namespace JALRAREN.ZipStream.DataClient.Services
 {
@@ -76,7 +65,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         /// No options needed for the call.
                         object[] options = null;
                         /// Create datatable.
-                        var result = CreateDataTable(fields);
+                        var result = CreateDataTableOLD(fields);
                         string recordRecordCoord = dk.GetFirstRecord(selectionName, null);
                         // Dividing by 1,000,000 turns the stored integer units back into degrees,
                         // so 32500000 becomes 32.5.

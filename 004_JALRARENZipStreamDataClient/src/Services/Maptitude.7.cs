@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.Web;
 using JaldeLio;
 using JALRAREN.Common.Extensions;
-using JALRAREN.Data.Entities.Shared;
 using JALRAREN.Data.Entities.ZipStream.Maptitude;
-using JALRAREN.ZipStream.DataClient.Library;
 
 using Location = JALRAREN.Data.Entities.ZipStream.Maptitude.Location;
 
@@ -96,7 +94,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 if (path == null)
                     return new RoutePath
                     {
-                        ErrorMessage = "router.ErrorMessage"
+                        ErrorMessage = router.ErrorMessage
                     };
                 else
                 {

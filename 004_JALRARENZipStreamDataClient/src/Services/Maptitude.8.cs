@@ -184,7 +184,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 // so it only protects the steps that follow.
                 if (router0 == null)
                 {
-                    return new RoutePath { ErrorMessage = "router.ErrorMessage", Coords = null, Links = null, Stops = null, Time = null, Distance = 0d, Value = 0d, Cost = 0d };
+                    return new RoutePath { ErrorMessage = router.ErrorMessage, Coords = null, Links = null, Stops = null, Time = null, Distance = 0d, Value = 0d, Cost = 0d };
                 }
 
                 // Cost is read from the engine's BaseData at [2][1] and is filled only on this

@@ -1,7 +1,4 @@
 using JaldeLio;
-using JALRAREN.Data.Entities.Shared;
-using JALRAREN.Data.Entities.ZipStream;
-using JALRAREN.Data.Entities.ZipStream.Maptitude;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Generic;

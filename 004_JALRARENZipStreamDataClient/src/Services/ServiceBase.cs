@@ -87,6 +87,20 @@ namespace JALRAREN.ZipStream.DataClient.Services
         }
 
         /// <summary>
+        /// The service's public URL, or, when the environment variable names a base address (e.g.
+        /// ZALVARA_BING_URL=http://127.0.0.1:8787), that base followed by the public host and path:
+        /// "https://dev.virtualearth.net/REST/v1/Locations" becomes
+        /// "http://127.0.0.1:8787/dev.virtualearth.net/REST/v1/Locations".
+        /// </summary>
+        public static string ServiceUrl(string publicUrl, string variable)
+        {
+            string baseUrl = Environment.GetEnvironmentVariable(variable);
+            if (string.IsNullOrEmpty(baseUrl))
+                return publicUrl;
+            return baseUrl.TrimEnd('/') + "/" + publicUrl.Substring(publicUrl.IndexOf("://") + 3);
+        }
+
+        /// <summary>
         /// Given a user ID and password, this will generate a string suitable for being passed as a request header
         /// </summary>
         /// <param name="input">User ID and password concatenated with a colon in between. ex. "user:pass"</param>

@@ -1,0 +1,10 @@
+namespace JALRAREN.Common.Extensions
+{
+    public static class NumberExtensions
+    {
+        public static bool IsNegative(this int value)
+        {
+            return value < 0;
+        }
+    }
+}
