@@ -858,7 +858,6 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 }
 
                 routeResponse.RouteStart = string.Format("{0},{1}", requestResponse.routes[0].legs[0].startLocation.latLng.Latitude, requestResponse.routes[0].legs[0].startLocation.latLng.Longitude);
-                // Mended: the route ends where its last leg ends; legs[0] ends at the first intermediate waypoint.
                 routeResponse.RouteEnd = string.Format("{0},{1}", requestResponse.routes[0].legs.Last().endLocation.latLng.Latitude, requestResponse.routes[0].legs.Last().endLocation.latLng.Longitude);
                 routeResponse.TravelDistance = requestResponse.routes[0].distanceMeters * 0.000621371192;
                 routeResponse.TravelDuration = requestResponse.routes[0].duration.Contains('s') ? requestResponse.routes[0].duration.Substring(0, requestResponse.routes[0].duration.Length - 1) : requestResponse.routes[0].duration;
@@ -876,7 +875,6 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     }
                 }
 
-                // Mended: the first leg was added here a second time, after the loop above had already added every leg.
 
                 _googleDataRequestCount++;
                 Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(googlePath.ToString(), routeResponse);

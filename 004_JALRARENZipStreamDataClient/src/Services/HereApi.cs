@@ -396,7 +396,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 string regex = @"^\s*[-+]?([1-8]?\d(\.\d+)?|90(\.0+)?),\s*[-+]?((1[0-7]\d(\.\d+)?|180(\.0+)?)|\d{1,2}(\.\d+)?)\s*$";
                 Regex r = new Regex(regex);
 
-                // Mended: the destination was sent as typed; the loop resolves origin, then (after
+                // The loop resolves the origin, then (after
                 // the swap) the destination, and the second swap puts both back in place.
                 for (int end = 0; end < 2; end++, (origin, destination) = (destination, origin))
                 {
