@@ -11,10 +11,11 @@ Imports Excel = Microsoft.Office.Interop.Excel
 '''   set A1 TEXT             put a value, or a formula starting with =, in a cell
 '''   array A1:B3 =F(...)     enter an array formula
 '''   show A1:C5              print the cells of a range
-'''   form                    list the controls of the open dialog
+'''   form                    print the open dialog's title (and a message box's text) and controls
 '''   type NAME TEXT          set a control's text (check boxes and options: true/false)
 '''   pick NAME INDEX         select an item of a list or combo box
-'''   press NAME              click a button of the open dialog
+'''   press NAME              click a button of the open dialog (a message box's by its text, e.g. OK)
+'''   close                   close the open dialog, as its window's close box does
 '''   state                   print the ribbon and session state
 ''' Commands are read on their own thread and run on the window thread, so a dialog that a click
 ''' opened can be filled in and closed by the commands that follow.
@@ -69,6 +70,9 @@ Module Program
                 Case "show"
                     ShowRange(sheet.Range(parts(1)))
                 Case "form"
+                    ' Mono's message box draws its text itself and keeps it in this field.
+                    Dim message = OpenDialog().GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                    Console.WriteLine("  [{0}] {1}", OpenDialog().Text, If(message Is Nothing, "", message.GetValue(OpenDialog())))
                     For Each c As Control In AllControls(OpenDialog())
                         Console.WriteLine("  {0} ({1}): {2}", c.Name, c.GetType().Name, c.Text)
                     Next
@@ -86,6 +90,8 @@ Module Program
                     If TypeOf c Is ListBox Then CType(c, ListBox).SelectedIndex = CInt(parts(2)) Else CType(c, ComboBox).SelectedIndex = CInt(parts(2))
                 Case "press"
                     CType(FindControl(parts(1)), Button).PerformClick()
+                Case "close"
+                    OpenDialog().Close()
                 Case "state"
                     ShowState()
                 Case Else
@@ -129,7 +135,7 @@ Module Program
     End Function
 
     Private Function FindControl(name As String) As Control
-        Dim c = AllControls(OpenDialog()).FirstOrDefault(Function(x) String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase))
+        Dim c = AllControls(OpenDialog()).FirstOrDefault(Function(x) String.Equals(If(x.Name = "", x.Text, x.Name), name, StringComparison.OrdinalIgnoreCase))
         If c Is Nothing Then Throw New InvalidOperationException("The dialog has no control named " & name)
         Return c
     End Function
