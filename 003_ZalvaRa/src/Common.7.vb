@@ -125,10 +125,10 @@ Partial Public Class Common
                             End If
                             Cnt = Cnt + 1
                         End If
-                        ' NA stays True once a coordinate stop is followed by an address stop.
+                        ' NA stays True once any stop is an address, which must then be geocoded.
                         ' Blank cells skip the block that resets LatLon, so they carry the
-                        ' previous state through and never set NA.
-                        If LastcellLatLon = True And LatLon = False Then NA = True
+                        ' previous state through.
+                        If LatLon = False Then NA = True
                         LastcellLatLon = LatLon
                     Next
                 Else
@@ -178,7 +178,7 @@ Partial Public Class Common
                     Cnt = Cnt + 1
                 End If
 
-                If LastcellLatLon = True And LatLon = False Then NA = True
+                If LatLon = False Then NA = True
                 LastcellLatLon = LatLon
             Next
 
@@ -221,8 +221,8 @@ Partial Public Class Common
 
             Dim ActMapLoad As Boolean = False
             ' And binds tighter than Or, so this is (Not LatLon And Not NA) Or NA, which reduces
-            ' to Not LatLon Or NA. If every stop is a coordinate pair, ActMapLoad is False. If the
-            ' last stop is an address, or any coordinate is followed by an address, it is True.
+            ' to Not LatLon Or NA. If every stop is a coordinate pair, ActMapLoad is False; if any
+            ' stop is an address, it is True.
             If Not LatLon And Not NA Or NA Then ActMapLoad = True
 
             Dim noGeometry As Boolean = False

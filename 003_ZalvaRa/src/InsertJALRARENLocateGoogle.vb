@@ -228,7 +228,10 @@ Public Class InsertJALRARENLocateGoogle
                             Common.InsertLocateMapGoogle(_objApp, singleAddress, "", "", "", "")
                         End If
                     Else
-                        Common.InsertRoutingMapGoogle(_objApp, (From cell As Excel.Range In rng Where CStr(cell.Text) <> "" Select CStr(cell.Text)).ToList())
+                        ' The route map goes at InsertMapTop/InsertMapLeft; "lat|lon" cells go to Google as "lat,lon".
+                        Common.InsertMapTop = _objApp.ActiveCell.Top
+                        Common.InsertMapLeft = _objApp.ActiveCell.Left
+                        Common.InsertRoutingMapGoogle(_objApp, (From cell As Excel.Range In rng Where CStr(cell.Text) <> "" Select Replace(CStr(cell.Text), "|", ",")).ToList())
                     End If
                 Else
                     If Option1.Checked Then

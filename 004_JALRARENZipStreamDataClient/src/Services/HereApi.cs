@@ -665,8 +665,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
             sb.Append("&return=travelSummary,polyline,actions,instructions,passthrough");
             sb.Append("&apikey=").Append(_hereApiKey);  // API key to use, must be provided
 
-            // Add via WayPoints after
-            wayPoints.ForEach((item) =>
+            // Add the intermediate WayPoints as via; origin and destination are already set
+            wayPoints.Skip(1).Take(wayPoints.Count() - 2).ForEach((item) =>
             {
                 sb.Append(string.Format("&via={0}!passThrough=true", System.Web.HttpUtility.UrlEncode(item.ToString())));
             });
