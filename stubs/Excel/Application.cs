@@ -170,6 +170,9 @@ namespace Microsoft.Office.Interop.Excel
         public Range Cells => new XlRange(this, 1, 1, MaxRow, MaxCol);
         public Hyperlinks Hyperlinks { get; }
         public Shapes Shapes { get; }
+        /// <summary>Sheets here are never protected.</summary>
+        public bool ProtectContents => false;
+        public void Unprotect(object Password = null) { }
 
         /// <summary>A range from an A1 address ("B2", "$A$1:$C$3", "Sheet1!A1"), or spanning two
         /// ranges or addresses.</summary>
