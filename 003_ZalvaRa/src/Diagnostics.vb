@@ -29,7 +29,7 @@ Public Class Diagnostics
     ''' </summary>
     Private Sub LoadDataServiceLog()
         'get log file content
-        Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "TelvaDor\ZalvaRa" & "\\" & "ZalvaRaService.log"
+        Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
         Dim sLogData As String = String.Empty
         ' A missing log file is treated the same as an empty one, so opening the form never fails
         ' for lack of a log.
@@ -62,7 +62,7 @@ Public Class Diagnostics
             Try
                 ' This path must match the one LoadDataServiceLog reads, because each method
                 ' builds it separately.
-                Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "TelvaDor\ZalvaRa" & "\\" & "ZalvaRaService.log"
+                Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
                 ' Writing an empty string truncates the file instead of deleting it, so the log
                 ' file stays at the same path. If the file is missing, this creates it empty.
                 System.IO.File.WriteAllText(LogFileName, String.Empty)
@@ -90,7 +90,7 @@ Public Class Diagnostics
     ''' <param name="e">An <see cref="EventArgs">event </see> that contains no event data</param>
     Private Sub btnOpenDataFolder_Click(sender As Object, e As EventArgs) Handles btnOpenDataFolder.Click
         Try
-            Dim DataFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "TelvaDor\ZalvaRa" & "\\"
+            Dim DataFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\"
             ' Passing a folder path to Process.Start opens it in the Windows shell.
             Process.Start(DataFolderName)
 
