@@ -552,7 +552,8 @@ Merged_Cells_Cleared:
 
                 Temp = UserSession.FirstIndexLocation
                 Temp2 = UserSession.FieldIDs
-                Temp3 = UserSession.FieldList
+                ' LoadData takes the field names bracketed, as Master hands them on: "[A],[B]".
+                Temp3 = "[" & Replace(UserSession.FieldList, ",", "],[") & "]"
 
                 With ExcelApp.Workbooks(wbName).Worksheets(wsName)
                     .Cells(lFILRowStart, lFILColStart).Select
