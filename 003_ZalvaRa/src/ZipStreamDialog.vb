@@ -94,9 +94,11 @@ Public Class ZipStreamDialog
                 ActiveFeed = UserSession.ActiveDataFeed.FeedName
 
                 ' The session keeps the plain census feed names, while the dropdown shows them
-                ' with " (2000)" appended; SelectedIndexChanged maps them back the other way.
+                ' with " (2000)" appended, and the premium ZIP table as JALRARENZipCode;
+                ' SelectedIndexChanged maps them back the other way.
                 If ActiveFeed = "JALRARENCensus" Then ActiveFeed = "JALRARENCensus (2000)"
                 If ActiveFeed = "JALRARENCensus2" Then ActiveFeed = "JALRARENCensus2 (2000)"
+                If ActiveFeed = "JALRARENZipCodePremium" Then ActiveFeed = "JALRARENZipCode"
 
                 ' Setting SelectedItem raises SelectedIndexChanged only when the index actually
                 ' changes. That handler clears lstbSelectedFields and loads the feed defaults, so
