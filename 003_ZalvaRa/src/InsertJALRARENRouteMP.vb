@@ -306,6 +306,7 @@ Public Class InsertJALRARENRouteMP
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         _objApp = objApp
+        _addin = AddinModule.CurrentInstance
         Me.FeedName = JALRARENDataFeed
 
         Me.cmbRouteOption.Items.Clear()
