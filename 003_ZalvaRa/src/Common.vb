@@ -93,7 +93,7 @@ Partial Public Class Common
     Public Shared Function QuickSort(ByRef SortArray As Object, ByVal First As Long, ByVal Last As Long, ByVal PrimeSort As Integer, ByVal Ascending As Boolean) As Object
         ' Holds one column during a swap. Whole columns are exchanged so that every row stays
         ' aligned with the sort row PrimeSort.
-        Dim vcArryX(0 To UBound(SortArray)), i As Long, j As Long, x As Long
+        Dim vcArryX(0 To UBound(SortArray)) As Object, i As Long, j As Long, x As Long
         Dim varMidPt As Object
 
         i = First                           ' set up looping variables
