@@ -281,6 +281,7 @@ Partial Public Class Common
             Dim rowNum As Long = 0
             Dim i As Long = 0
 
+            If DB_Type <> UDF.DB_Last Then ZipcodeCoordinates = Nothing
             UDF.DB_Last = DB_Type
 
             If ZipcodeCoordinates Is Nothing Then
