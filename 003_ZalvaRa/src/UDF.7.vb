@@ -73,10 +73,10 @@ Partial Public Class UDF
 
             ' A "|" means the input is a latitude|longitude pair. For example, "40.7|-74.0" splits
             ' at the first "|" into 40.7 and -74.0.
-            Top = InStr(1, ZipCode1In, "|")
+            Top = InStr(1, ZipCode1, "|")
             If Top > 0 Then
-                lat1 = Trim(Left(ZipCode1In, Top - 1))
-                long1 = Trim(Right(ZipCode1In, Len(ZipCode1In) - Top))
+                lat1 = Trim(Left(ZipCode1, Top - 1))
+                long1 = Trim(Right(ZipCode1, Len(ZipCode1) - Top))
                 If IsNumeric(lat1) And IsNumeric(long1) Then
                     lat1 = CDbl(lat1)
                     long1 = CDbl(long1)
