@@ -33,7 +33,7 @@ Partial Public Class UDF
     ''' <param name="Zips">Worksheet range or array of multiple Zips to compare against Target.  If Zips contains Source, then Source duplicate will be ignored.
     ''' If Zips contains a column with Addresses, Cities, States, Countries, and Zips, then Output will be specified address, e.g. 0=FullAddress/City/State/Zip and 1 thru 11=FullAddress</param>
     ''' <returns>Several Options.  If Source=Zips, then zero distance and Source looping is ignored, i.e. first occurence is returned.</returns>
-    Public Function JALRARENClosestZipWrapper(TargetZipIn As Object, Output As Integer, Zips As Object) As Object
+    Public Function JALRARENClosestZipWrapper(TargetZipIn As Object, Output As Integer, ParamArray Zips() As Object) As Object
         Dim Unit As String
         Dim FirstFound As Object = Nothing, ClosestValue As Object = Nothing, CurrentValue As Object
         Dim ClosestAddress As Object = Nothing, CurrentAddress As Object = Nothing
