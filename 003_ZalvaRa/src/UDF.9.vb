@@ -59,19 +59,19 @@ Partial Public Class UDF
                 Lat2 = CDbl(Trim(Left(Point2, Pipe2 - 1)))
                 Lon2 = CDbl(Trim(Right(Point2, Len(Point2) - Pipe2)))
             End If
-            If Lat1 Is Nothing Then
+            If Lat1 = "" Then
                 JALRARENDistance2WP = "You must enter a latitude for WayPoint 1"
                 Return JALRARENDistance2WP
             End If
-            If Lon1 Is Nothing Then
+            If Lon1 = "" Then
                 JALRARENDistance2WP = "You must enter a longitude for WayPoint 1"
                 Return JALRARENDistance2WP
             End If
-            If Lat2 Is Nothing Then
+            If Lat2 = "" Then
                 JALRARENDistance2WP = "You must enter a latitude for WayPoint 2"
                 Return JALRARENDistance2WP
             End If
-            If Lon2 Is Nothing Then
+            If Lon2 = "" Then
                 JALRARENDistance2WP = "You must enter a longitude for WayPoint 2"
                 Return JALRARENDistance2WP
             End If
