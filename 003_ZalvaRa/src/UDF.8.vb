@@ -200,7 +200,8 @@ Partial Public Class UDF
 
     ''' <summary>
     ''' Variant of JALRARENDistance with no licence-tier or registration check. It caches
-    ''' coordinates in ZipCodeDataCache.
+    ''' coordinates in DistanceCache, beside JALRARENDistance's, and not in ZipCodeDataCache, whose
+    ''' entries JALRARENZipCode reads as whole records.
     ''' </summary>
     Public Function JALRARENDistance2(ByVal ZipCode1 As String, ByVal Zipcode2 As String, Optional ByVal DType As String = "") As Object
         If DataProvided = Nothing Then SetLicense()
@@ -218,8 +219,8 @@ Partial Public Class UDF
         Try
             ZipCode1 = Common.FormatZip(ZipCode1)
             Zipcode2 = Common.FormatZip(Zipcode2)
-            If ZipCodeDataCache.Contains(ZipCode1) Then
-                OValue1 = ZipCodeDataCache.Item(ZipCode1)
+            If DistanceCache.Contains(ZipCode1) Then
+                OValue1 = DistanceCache.Item(ZipCode1)
                 OKey1 = OValue1.UniqueZip
             End If
             Dim sb As New StringBuilder
@@ -244,7 +245,7 @@ Partial Public Class UDF
                         OZip.UniqueZip = ZipCode1
                         OZip.Latitude = Lat1
                         OZip.Longitude = Lon1
-                        ZipCodeDataCache.Add(OZip, ZipCode1)
+                        DistanceCache.Add(OZip, ZipCode1)
                         OZip = Nothing
                     End If
                 Else
@@ -257,8 +258,8 @@ Partial Public Class UDF
                 If Lat1 = "0" Or Lon1 = "0" Then Return "Location data not available for " & ZipCode1
             End If
             sb.Clear()
-            If ZipCodeDataCache.Contains(Zipcode2) Then
-                OValue2 = ZipCodeDataCache.Item(Zipcode2)
+            If DistanceCache.Contains(Zipcode2) Then
+                OValue2 = DistanceCache.Item(Zipcode2)
                 OKey2 = OValue2.UniqueZip
             End If
             If OKey2 = "" Then
@@ -278,11 +279,10 @@ Partial Public Class UDF
                         OZip.UniqueZip = Zipcode2
                         OZip.Latitude = Lat2
                         OZip.Longitude = Lon2
-                        ' Zip 2 is cached before its zero check, so a cached entry can hold zeros.
-                        ' The cached branch repeats that check.
-                        ZipCodeDataCache.Add(OZip, Zipcode2)
-                        OZip = Nothing
+                        ' Zero coordinates are not cached, as in GetDistanceData.
                         If Lat2 = "0" Or Lon2 = "0" Then Return "Location data not available for " & Zipcode2
+                        DistanceCache.Add(OZip, Zipcode2)
+                        OZip = Nothing
                         If Res = "ZipCode1 Not Found" Then Return "ZipCode1 Not Found"
                     End If
                 Else
