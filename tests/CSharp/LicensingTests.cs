@@ -54,6 +54,10 @@ namespace ZalvaRa.CSharp.Tests
         /// <summary>A machine that never ran the trial: no trial values and no install-date file.</summary>
         private static void ClearTrial()
         {
+            // Under Mono a key's values are saved seconds after a change, even once the key has been
+            // deleted and made again: save them first, so that they are not written back afterwards.
+            using (var key = Registry.CurrentUser.OpenSubKey(Key))
+                key?.Flush();
             Registry.CurrentUser.DeleteSubKeyTree(Key, false);
             File.Delete(Path("JALRAREN.ZipStream.dat"));
         }

@@ -11,7 +11,8 @@ namespace ZalvaRa.CSharp.Tests
 {
     /// <summary>
     /// Starts the web services stand-in (stubs/WebServices) on a free 127.0.0.1 port and points
-    /// every 004 web client at it through the ZALVARA_*_URL settings.
+    /// every 004 web client at it through the ZALVARA_*_URL settings. The clients keep their cache
+    /// in the sample database.
     /// </summary>
     public class WebServicesFixture : IDisposable
     {
@@ -21,6 +22,7 @@ namespace ZalvaRa.CSharp.Tests
 
         public WebServicesFixture()
         {
+            SampleDatabase.Make();
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
             int port = ((IPEndPoint)probe.LocalEndpoint).Port;

@@ -55,6 +55,14 @@ Public Class ExcelSession
 
     ''' <summary>A machine that never ran the trial: no trial values, licence or install date.</summary>
     Public Shared Sub ClearTrial()
+        ' Under Mono each spelling of the key (the add-in uses both, with and without the last
+        ' backslash) keeps its own copy of the values and saves it seconds after a change: save both
+        ' first, so that neither writes its values back after the key is deleted.
+        For Each spelling In {TrialKey, TrialKey.TrimEnd("\"c)}
+            Using key = Registry.CurrentUser.OpenSubKey(spelling)
+                If key IsNot Nothing Then key.Flush()
+            End Using
+        Next
         Registry.CurrentUser.DeleteSubKeyTree(TrialKey, False)
         For Each f In TrialFiles
             File.Delete(DataFolder & f)
