@@ -210,7 +210,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub cmbtnZip4_Click(ByVal sender As System.Object) Handles cmbtnZip4.Click
+    Private Sub cmbtnZip4_Click(ByVal sender As System.Object) Handles cmbtnZip4.Click, AdxCommandBarButton11.Click
         JALRARENZip4()
     End Sub
 

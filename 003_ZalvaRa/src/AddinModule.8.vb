@@ -66,7 +66,7 @@ Partial Public Class AddinModule
     Private Sub cmbtnSettings_Click(sender As Object) Handles cmbtnSettings.Click
         ShowSettings()
     End Sub
-    Private Sub cmbtnZipCode_Click(sender As Object) Handles cmbtnZipCode.Click
+    Private Sub cmbtnZipCode_Click(sender As Object) Handles cmbtnZipCode.Click, AdxCommandBarButton2.Click
         JALRARENZipCode()
     End Sub
     Private Sub cmbtnAreaCode_Click(sender As Object) Handles cmbtnAreaCode.Click
@@ -114,28 +114,28 @@ Partial Public Class AddinModule
     Private Sub cmbtnTract_Click(sender As Object) Handles cmbtnTract.Click
         JALRARENTract()
     End Sub
-    Private Sub cmbtnFindZip_Click(sender As Object) Handles cmbtnFindZip.Click
+    Private Sub cmbtnFindZip_Click(sender As Object) Handles cmbtnFindZip.Click, AdxCommandBarButton3.Click
         JALRARENFindzip()
     End Sub
-    Private Sub cmbtnZipList_Click(sender As Object) Handles cmbtnZipList.Click
+    Private Sub cmbtnZipList_Click(sender As Object) Handles cmbtnZipList.Click, AdxCommandBarButton10.Click
         JALRARENZipList()
     End Sub
-    Private Sub cmbtnDistance_Click(sender As Object) Handles cmbtnDistance.Click
+    Private Sub cmbtnDistance_Click(sender As Object) Handles cmbtnDistance.Click, AdxCommandBarButton4.Click
         JALRARENDistance()
     End Sub
-    Private Sub cmbtnRadius_Click(sender As Object) Handles cmbtnRadius.Click
+    Private Sub cmbtnRadius_Click(sender As Object) Handles cmbtnRadius.Click, AdxCommandBarButton5.Click
         JALRARENRadius()
     End Sub
-    Private Sub cmbtnClosestZip_Click(sender As Object) Handles cmbtnClosestZip.Click
+    Private Sub cmbtnClosestZip_Click(sender As Object) Handles cmbtnClosestZip.Click, AdxCommandBarButton9.Click
         JALRARENClosestZip()
     End Sub
-    Private Sub cmbtnDistance2WP_Click(sender As Object) Handles cmbtnDistance2WP.Click
+    Private Sub cmbtnDistance2WP_Click(sender As Object) Handles cmbtnDistance2WP.Click, AdxCommandBarButton8.Click
         JALRARENDistance2WP()
     End Sub
-    Private Sub cmbtnRouteMP_Click(sender As Object) Handles cmbtnRouteMP.Click
+    Private Sub cmbtnRouteMP_Click(sender As Object) Handles cmbtnRouteMP.Click, AdxCommandBarButton6.Click
         JALRARENRouteMP()
     End Sub
-    Private Sub cmbtnLocateMP_Click(sender As Object) Handles cmbtnLocateMP.Click
+    Private Sub cmbtnLocateMP_Click(sender As Object) Handles cmbtnLocateMP.Click, AdxCommandBarButton7.Click
         JALRARENLocateMP()
     End Sub
     Private Sub cmbtnLocateBing_Click(sender As Object) Handles cmbtnLocateBing.Click
@@ -157,7 +157,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' Same call as the menu and ribbon handlers above, so the three stay interchangeable.
     ''' </summary>
-    Private Sub cellRepeatLastQuery_Click(sender As Object) Handles cellRepeatLastQuery.Click
+    Private Sub cellRepeatLastQuery_Click(sender As Object) Handles cellRepeatLastQuery.Click, AdxCommandBarButton1.Click
         GetData(ExcelApp, True)
     End Sub
     Private Sub cmbtnJALRARENZip4_Click(sender As Object) Handles cmbtnJALRARENZip4.Click

@@ -490,7 +490,6 @@ Partial Class RouteSettings
         'cmbFuel
         '
         Me.cmbFuel.FormattingEnabled = True
-        Me.cmbFuel.Items.AddRange(New Object() {"distance in miles", "distance in kilometers", "distance in nautical miles"})
         Me.cmbFuel.Location = New System.Drawing.Point(231, 23)
         Me.cmbFuel.Name = "cmbFuel"
         Me.cmbFuel.Size = New System.Drawing.Size(201, 21)

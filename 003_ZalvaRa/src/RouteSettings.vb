@@ -142,8 +142,7 @@ Public Class RouteSettings
             End If
 
             ' Unit choices are stored 1-based: the first item is stored as 1, and no selection
-            ' (-1) as 0. cmbFuel holds the three designer items first, then the four added in the
-            ' constructor, so stored values run 1 to 7.
+            ' (-1) as 0.
             UDF.CityUnits = cmbFuel.SelectedIndex + 1
             UDF.CostUnits = cmbCost.SelectedIndex + 1
             UDF.CityMPG = txtCity.Text

@@ -90,7 +90,8 @@ Public Class TrialWarning
         'Get Stored License Bools from Registry
         Dim license As New Licensing
 
-        UserSession.HasMaptitude = license.HasMaptitude
+        ' In the trial, Maptitude stays as Startup made it available (off once the trial has ended).
+        UserSession.HasMaptitude = license.HasMaptitude Or (Not license.IsRegistered And license.IsMaptitudeAvailable)
         UserSession.MaptitudeDemoExpired = license.MaptitudeDemoExpired
         UserSession.IsMaptitudeDemo = license.IsMaptitudeDemo
 

@@ -200,4 +200,12 @@ Public Class MapTests
             UDF.MaptitudeChecked = False
         End Try
     End Sub
+
+    <Fact>
+    Public Sub MaptitudeStaysAvailableInTheTrialAfterACommandsTrialWarning()
+        Assert.Equal("90210", Session.Enter("D236", "=JALRARENLocateMaptitude(7,""90210"")"))
+        Using warning As New TrialWarning(Session.Addin, Session.App)
+        End Using
+        Assert.Equal("90210", Session.Enter("D237", "=JALRARENLocateMaptitude(7,""90210"")"))
+    End Sub
 End Class
