@@ -369,7 +369,7 @@ End Class
 ''' </summary>
 Public Class RegistryHelper
 
-    Private Const JALRARENStreamerKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa"
+    Private Const JALRARENStreamerKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa\"
 
     Public Shared Sub SetInstructions()
 

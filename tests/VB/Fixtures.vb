@@ -55,9 +55,9 @@ Public Class ExcelSession
 
     ''' <summary>A machine that never ran the trial: no trial values, licence or install date.</summary>
     Public Shared Sub ClearTrial()
-        ' Under Mono each spelling of the key (the add-in uses both, with and without the last
-        ' backslash) keeps its own copy of the values and saves it seconds after a change: save both
-        ' first, so that neither writes its values back after the key is deleted.
+        ' Under Mono each spelling of the key (with and without the last backslash; the add-in and
+        ' Licensing use the one with it) keeps its own copy of the values and saves it seconds after
+        ' a change: save both first, so that neither writes its values back after the key is deleted.
         For Each spelling In {TrialKey, TrialKey.TrimEnd("\"c)}
             Using key = Registry.CurrentUser.OpenSubKey(spelling)
                 If key IsNot Nothing Then key.Flush()

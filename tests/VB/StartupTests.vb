@@ -35,6 +35,17 @@ Public Class StartupTests
     End Sub
 
     <Fact>
+    Public Sub ASettingSavedByTheAddinIsReadAtOnceUnderLicensingsKey()
+        Dim saved = RegistryHelper.GetValue("InsertType")
+        Try
+            RegistryHelper.SetValue("InsertType", "1")
+            Assert.Equal("1", Helpers.RegistryHelper.GetValue("SOFTWARE\JALRARENTechnologies\ZalvaRa\", "InsertType"))
+        Finally
+            RegistryHelper.SetValue("InsertType", saved)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheTrialWarningLetsTheUserEvaluateUntilTheTrialEnds()
         Using warning As New TrialWarning(Session.Addin, Session.App)
             Assert.Equal("Premium ZipCode Demo", warning.DataProvided)

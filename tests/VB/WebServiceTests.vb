@@ -9,7 +9,7 @@ Imports ZalvaRa
 Public Class WebServiceTests
     Implements IDisposable
 
-    Private Const AddinKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa"
+    Private Const AddinKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa\"
     Private Const NotFound As String = "Not Found - Address is ambiguous or invalid."
     Private ReadOnly Session As ExcelSession
     Private ReadOnly SavedValues As Dictionary(Of String, Object)
