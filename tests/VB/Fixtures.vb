@@ -16,7 +16,8 @@ Public Class ExcelSession
     Implements IDisposable
 
     Public Const ServiceKey As String = "test-key"
-    Private Const TrialKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa\"
+    ''' <summary>The registry key of the add-in's settings and of Licensing's trial values.</summary>
+    Public Const TrialKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa\"
     Private Shared ReadOnly TrialFiles As String() = {"JALRAREN.ZipStream.dat", "JALRAREN.ZipStream.lic", "JALRAREN.ZipStream.map"}
     Public Shared ReadOnly DataFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/JALRARENTechnologies/ZalvaRa/"
 

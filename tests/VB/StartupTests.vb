@@ -39,7 +39,7 @@ Public Class StartupTests
         Dim saved = RegistryHelper.GetValue("InsertType")
         Try
             RegistryHelper.SetValue("InsertType", "1")
-            Assert.Equal("1", Helpers.RegistryHelper.GetValue("SOFTWARE\JALRARENTechnologies\ZalvaRa\", "InsertType"))
+            Assert.Equal("1", Helpers.RegistryHelper.GetValue(ExcelSession.TrialKey, "InsertType"))
         Finally
             RegistryHelper.SetValue("InsertType", saved)
         End Try
@@ -55,7 +55,7 @@ Public Class StartupTests
 
         ' A last use after today means the clock was put back: the trial ends.
         Dim salt = CStr(GetType(Licensing).GetField("_salt", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetRawConstantValue())
-        Using key = Registry.CurrentUser.CreateSubKey("SOFTWARE\JALRARENTechnologies\ZalvaRa\")
+        Using key = Registry.CurrentUser.CreateSubKey(ExcelSession.TrialKey)
             key.SetValue("7DCC5E537560C40552A7548BEC1D86E8", AES2.Encrypt(Date.Now.AddDays(3).ToShortDateString(), salt))
         End Using
         Try
@@ -65,7 +65,7 @@ Public Class StartupTests
                 Assert.Contains("expired", warning.Label1.Text)
             End Using
         Finally
-            Registry.CurrentUser.CreateSubKey("SOFTWARE\JALRARENTechnologies\ZalvaRa\").DeleteValue("7DCC5E537560C40552A7548BEC1D86E8")
+            Registry.CurrentUser.CreateSubKey(ExcelSession.TrialKey).DeleteValue("7DCC5E537560C40552A7548BEC1D86E8")
         End Try
     End Sub
 End Class

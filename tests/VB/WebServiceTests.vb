@@ -9,7 +9,6 @@ Imports ZalvaRa
 Public Class WebServiceTests
     Implements IDisposable
 
-    Private Const AddinKey As String = "SOFTWARE\JALRARENTechnologies\ZalvaRa\"
     Private Const NotFound As String = "Not Found - Address is ambiguous or invalid."
     Private ReadOnly Session As ExcelSession
     Private ReadOnly SavedValues As Dictionary(Of String, Object)
@@ -17,7 +16,7 @@ Public Class WebServiceTests
 
     Public Sub New(session As ExcelSession)
         Me.Session = session
-        Using key = Registry.CurrentUser.CreateSubKey(AddinKey)
+        Using key = Registry.CurrentUser.CreateSubKey(ExcelSession.TrialKey)
             SavedValues = key.GetValueNames().ToDictionary(Function(n) n, Function(n) key.GetValue(n))
         End Using
         SavedKeys = {UDF.BingMapsKey, UDF.HereApiKey, UDF.GoogleApiKey, UDF.JALRARENGeoDataKey}
@@ -43,7 +42,7 @@ Public Class WebServiceTests
     ''' <summary>Puts back the keys and every registry value of the add-in the test changed.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         SetKeys(SavedKeys(0), SavedKeys(1), SavedKeys(2), SavedKeys(3))
-        Using key = Registry.CurrentUser.CreateSubKey(AddinKey)
+        Using key = Registry.CurrentUser.CreateSubKey(ExcelSession.TrialKey)
             For Each name In key.GetValueNames().Where(Function(n) Not SavedValues.ContainsKey(n))
                 key.DeleteValue(name)
             Next
