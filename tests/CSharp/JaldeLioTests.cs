@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.IO;
 using System.Linq;
+using System.Xml.Linq;
 using JaldeLio;
 using Xunit;
 
@@ -45,7 +46,7 @@ namespace ZalvaRa.CSharp.Tests
         }
 
         [Fact]
-        public void ConnectionStatusListsEveryValueOnItsOwnLine()
+        public void ConnectionStatusListsEveryValueAsTextAndAsXml()
         {
             var status = new ConnectionStatus
             {
@@ -54,6 +55,7 @@ namespace ZalvaRa.CSharp.Tests
             };
             Assert.Equal("LastConnection : True\nLastConnectionID : 7\nLastQueueSize : 1\nLastWaitSeconds : 2\nMaxConnections : 8\n" +
                 "MaxQueueSize : 16\nMaxWaitSeconds : 30\nNumConnections : 3\nStartTime : 5", status.ToString());
+            Assert.Equal("30", XElement.Parse(status.ToXML()).Element("MaxWaitSeconds").Value);
         }
     }
 }

@@ -76,7 +76,7 @@ namespace JaldeLio
 			strBuilder.Append("<NumConnections>" + Convert.ToString(NumConnections) + "</NumConnections>");
 			strBuilder.Append("\nStartTime : ");
 			strBuilder.Append("<StartTime>" + Convert.ToString(StartTime) + "</StartTime>");
-			strBuilder.Append("<MaxQueueSize>");
+			strBuilder.Append("</MaxQueueSize>");
 			return strBuilder.ToString();
 		}
 	}
