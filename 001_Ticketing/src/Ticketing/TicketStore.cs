@@ -76,7 +76,10 @@ namespace Ticketing { internal sealed class TicketStore
 				// Seconds since midnight, so stamps restart at 0 each day and elapsed times must
 				// allow for the wrap.
 				ticket . TimeStamp = DateTime.Now.TimeOfDay.TotalSeconds;
-				im  = tickets . Add(ticket);
+				lock ( tickets . SyncRoot)
+				{
+					im  = tickets . Add(ticket);
+				}
 			}			
 		
 			return ticket;
@@ -283,11 +286,13 @@ namespace Ticketing { internal sealed class TicketStore
 		public Array   ClearAll()
 		{
             Array snapshot = null;
-			snapshot  = ToArray ();
-
             lock (typeof(TicketStore))
 			{
-				tickets . Clear ();
+				lock ( tickets . SyncRoot)
+				{
+					snapshot  = ToArray ();
+					tickets . Clear ();
+				}
 				counters[storeName] =  0;
 			}
 			return snapshot;
