@@ -378,7 +378,8 @@ namespace JALRAREN.ZipStream.DataClient
             IList<DatabaseSetting> listDatabaseSettings = new List<DatabaseSetting>();
             try
             {
-                SQLiteConnection sqliteConn = new SQLiteConnection(String.Format(@"Data Source={0};Pooling=false;", filePath), true);
+                using (SQLiteConnection sqliteConn = new SQLiteConnection(String.Format(@"Data Source={0};Pooling=false;", filePath), true))
+                {
                 sqliteConn.SetPassword(Key);
                 sqliteConn.Open();
                 using (SQLiteCommand cmd = sqliteConn.CreateCommand())
@@ -397,6 +398,7 @@ namespace JALRAREN.ZipStream.DataClient
                             listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), ""));
                         else
                             listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), DtaR[4].ToString()));
+                }
                 }
             }
             catch (Exception) { }
@@ -562,7 +564,18 @@ namespace JALRAREN.ZipStream.DataClient
                         // On failure that table's progress stops at 75 without any report.
                         progress(100, String.Format("{0} database update complete.", tableName));
                     }
-                    catch (Exception) { }
+                    catch (Exception)
+                    {
+                        try
+                        {
+                            using (SQLiteCommand cmd = masterConn.CreateCommand())
+                            {
+                                cmd.CommandText = "DETACH DATABASE UPDATE1;";
+                                cmd.ExecuteNonQuery();
+                            }
+                        }
+                        catch { }
+                    }
                 }
             }
             //insert the database update settings...
