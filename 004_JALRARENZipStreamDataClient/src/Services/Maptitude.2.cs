@@ -135,9 +135,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             var loc = this.GetLocationByCoordinates((double)scopes[0].Center.Lat / 1000000D,
                                 (double)scopes[0].Center.Lon / 1000000D);
 
-                            // This reads the plain "State" field without the 2019 check the
-                            // address branch uses.
-                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", "State", "Zip" }, loc);
+                            // On a 2019 map the state abbreviation lives in the "State Abbrev" field,
+                            // as in the address branch.
+                            var sLayerData = this.Is2019 ? "State Abbrev" : "State";
+                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", sLayerData, "Zip" }, loc);
                             var county = GetLayerData("County", new[] { "Name" }, loc);
 
                             return new Location
@@ -148,7 +149,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                                 StreetDetails = loc.StreetDetails,
                                 Country = this.country,
                                 City = zipData.Rows[0]["Name"] as string,
-                                State = zipData.Rows[0]["State"] as string,
+                                State = zipData.Rows[0][sLayerData] as string,
                                 Zipcode = zipData.Rows[0]["Zip"] as string,
                                 County = county.Rows[0]["Name"] as string,
                                 Confidence = "Zip Code, Score:" + res["Score"].ToString()
@@ -195,7 +196,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             var loc = this.GetLocationByCoordinates((double)scopes[0].Center.Lat / 1000000D,
                                 (double)scopes[0].Center.Lon / 1000000D);
 
-                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", "State", "Zip" }, loc);
+                            var sLayerData = this.Is2019 ? "State Abbrev" : "State";
+                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", sLayerData, "Zip" }, loc);
                             var county = GetLayerData("County", new[] { "Name" }, loc);
 
                             return new Location
@@ -206,7 +208,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                                 StreetDetails = loc.StreetDetails,
                                 Country = "US",
                                 City = zipData.Rows[0]["Name"] as string,
-                                State = zipData.Rows[0]["State"] as string,
+                                State = zipData.Rows[0][sLayerData] as string,
                                 Zipcode = zipData.Rows[0]["Zip"] as string,
                                 County = county.Rows[0]["Name"] as string,
                                 Confidence = "City-State, Score:" + res["Score"].ToString()
