@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.IO;
 using JALRAREN.Common.Helpers;
 using JALRAREN.Data.Entities.ZipStream.Maptitude;
 using JaldeLio;
@@ -10,7 +11,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
     {
 		public void SaveMap (Location location)
 		{
-			// The generated name goes unused; the image always overwrites the fixed path.
+			// The generated name is used for the image file in the output folder.
 			String fileName = StringHelper.GenerateRandom (5, "qwertyuiopasdfghjklzxcvbnm");
 			try
 			{
@@ -36,7 +37,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
 				linecol.Height = linecol.Height * 1.05;
 				dk.SetMapScope (mapName, linecol);
 				dk.RedrawMap (mapName);
-				String outFilePath = "C:\\temp\\SampleTest1.png";
+				Directory.CreateDirectory ("C:\\temp");
+				String outFilePath = Path.Combine ("C:\\temp", fileName + ".png");
 				string outFileType = "PNG";
 				dk.SaveMapToImage (mapName, outFilePath, outFileType, null);
 			}
