@@ -104,7 +104,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     // the columns array.
                     foreach (object[] result in dk.GetRecordValues(layerName, id, columns))
                     {
-                        row[i] = result[1].ToString();
+                        row[i] = result[1] != null ? (object)result[1].ToString() : DBNull.Value;
                         i++;
                     }
 

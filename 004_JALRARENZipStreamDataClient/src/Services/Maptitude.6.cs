@@ -83,7 +83,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                                 {
                                     // Values are written by position, so each row must have
                                     // exactly as many values as the table has columns.
-                                    dataRow[count] = a.ToString();
+                                    dataRow[count] = a != null ? (object)a.ToString() : DBNull.Value;
                                     count++;
                                 }
                                 result.Rows.Add(dataRow);
