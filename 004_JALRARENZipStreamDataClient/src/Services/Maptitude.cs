@@ -55,7 +55,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
         /// <summary>
         /// Opens or starts the mapping application; on any exception, presses Enter in each running
         /// "Mapt" window and retries the same setup once without reopening the connection.
-        /// SuccessfullyLoaded is false only if that retry throws too.
+        /// SuccessfullyLoaded is false if that retry throws too, or if the preferences did not load.
         /// </summary>
         public Maptitude(string regionFile = "")
         {
@@ -79,7 +79,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     finder.SetRegion(regionFile);
                     router = dk.CreateObject("Routing.Router");
                     LoadMaptitudePreferences(true);
-                    SuccessfullyLoaded = true;
+                    SuccessfullyLoaded = PreferencesLoaded;
                 }
             }
             catch (System.Exception ex1)
@@ -108,7 +108,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     finder.SetRegion(regionFile);
                     router = dk.CreateObject("Routing.Router");
                     LoadMaptitudePreferences(true);
-                    SuccessfullyLoaded = true;
+                    SuccessfullyLoaded = PreferencesLoaded;
 
                 }
                 catch (System.Exception ex)
