@@ -60,6 +60,7 @@ namespace ZalvaRa.CSharp.Tests
             Assert.Equal("(512) 555-1234", CustomStringFormatter.Format("512.555.1234", "(###) ###-####", out string cleaned));
             Assert.Equal("5125551234", cleaned);
             Assert.Equal("555-1234", string.Format(new CustomStringFormatter(), "{0:###-####}", "5551234"));
+            Assert.Equal("5551234", string.Format(new CustomStringFormatter(), "{0}", "5551234"));
             Assert.Equal("", CustomStringFormatter.Format("51255", "(###) ###-####", out cleaned));
             Assert.Equal("", cleaned);
         }

@@ -18,6 +18,8 @@ namespace JALRAREN.ZipStream.Utilities.Helpers
         public string Format(string format, object arg, IFormatProvider formatProvider)
         {
             string cleanedOutput = null;
+            if (format == null)
+                return arg.ToString();
             return Format(arg.ToString(), format, out cleanedOutput);
         }
 
