@@ -103,6 +103,16 @@ namespace ZalvaRa.CSharp.Tests
         }
 
         [Fact]
+        public void AcoVisitsEveryCityOnceWhenTwoShareAPlace()
+        {
+            var cities = Enumerable.Range(0, 20).Select(i => new City("C" + i, 0, i, new Point2(Math.Max(i - 1, 0), 0))).ToList();
+            var aco = new ACO();
+            aco.SetCities(cities);
+            aco.Calculate();
+            Assert.Equal(cities.Select(c => c.GetKey()).OrderBy(k => k), aco.BestRoute().Select(c => c.GetKey()).OrderBy(k => k));
+        }
+
+        [Fact]
         public void BruteForceFindsTheShortestTourFromTheFirstCity()
         {
             var bruteForce = new BruteForce();

@@ -109,6 +109,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
             if (Cities.Count > 100)
                 throw new ArgumentNullException("You can only evaluate 100 cities");
 
+            SameFirstAndLastCity = false;
             if (Cities[0].GetKey() == Cities[Cities.Count - 1].GetKey())
             {
                 SameFirstAndLastCity = true;
@@ -241,6 +242,9 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
                 iter++;
             }
 
+            while (currentAnt.HaveBeenList[nextCity] != 0)
+                nextCity = (nextCity + 1) % NumberOfCities;
+
             currentAnt.SetNextLocation(nextCity);
             currentAnt.HaveBeenList[nextCity] = 1;
             currentAnt.TourList[currentAnt.TourNumber] = nextCity;
@@ -278,12 +282,12 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         }
         private void CalculateBestTour()
         {
-            double tmpBestTourLength = Ants[0].GetDistance();
+            double tmpBestTourLength = forceEndCity ? -1 : Ants[0].GetDistance();
             int location = 0;
 
-            for (int i = 1; i < Ants.Count; i++)
+            for (int i = forceEndCity ? 0 : 1; i < Ants.Count; i++)
             {
-                if (Ants[i].GetDistance() < tmpBestTourLength)
+                if (Ants[i].GetDistance() < tmpBestTourLength || tmpBestTourLength == -1)
                 {
                     if (forceEndCity)
                     {
