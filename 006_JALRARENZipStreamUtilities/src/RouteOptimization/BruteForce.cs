@@ -38,6 +38,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
             if (cities == null) return;
             Cities = null;
             Cities = cities.ToList();
+            BestTour.Clear();
             for (int i = 0; i < Cities.Count; i++)
                 BestTour.Add(i);
             BestTourTmpList = new List<int>();
