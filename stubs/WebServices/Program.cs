@@ -1,4 +1,4 @@
-// Stands in for the web map services the 004 clients call (Bing Maps REST, Google Geocoding,
+// Stands in for the web map services the DataClient's clients call (Bing Maps REST, Google Geocoding,
 // Directions, Routes and Static Maps, HERE Geocoding & Search, Routing and Map Image, and the
 // geodata service): starts the local server.
 // Usage: mono WebServices.exe [port] [accepted key ...]   (no keys: any non-empty key is accepted)

@@ -1,4 +1,4 @@
-// Stands in for the web map services the 004 clients call (Bing Maps, Google Maps Platform, HERE
+// Stands in for the web map services the DataClient's clients call (Bing Maps, Google Maps Platform, HERE
 // and the geodata service): one HTTP listener on 127.0.0.1. A request's first path segment is the
 // public host it was meant for (e.g. /dev.virtualearth.net/REST/v1/Locations?...), the rest is the
 // public path and query; answers are computed from the list of places.

@@ -8,7 +8,7 @@ using Xunit;
 
 namespace ZalvaRa.CSharp.Tests
 {
-    /// <summary>The 004 Maptitude client against the Maptitude stand-in (stubs/JaldeLio.Connection, stubs/places.csv).</summary>
+    /// <summary>The DataClient's Maptitude client against the Maptitude stand-in (stubs/JaldeLio.Connection, stubs/places.csv).</summary>
     public class MaptitudeTests
     {
         private static readonly List<Location> ThreeStops = new List<Location>

@@ -11,7 +11,7 @@ namespace ZalvaRa.CSharp.Tests
 {
     /// <summary>
     /// Starts the web services stand-in (stubs/WebServices) on a free 127.0.0.1 port and points
-    /// every 004 web client at it through the ZALVARA_*_URL settings. The clients keep their cache
+    /// every DataClient web client at it through the ZALVARA_*_URL settings. The clients keep their cache
     /// in the sample database.
     /// </summary>
     public class WebServicesFixture : IDisposable
@@ -39,7 +39,7 @@ namespace ZalvaRa.CSharp.Tests
         }
     }
 
-    /// <summary>The 004 Bing, Google, HERE and geodata clients against the web services stand-in (stubs/places.csv, 50 mph).</summary>
+    /// <summary>The DataClient's Bing, Google, HERE and geodata clients against the web services stand-in (stubs/places.csv, 50 mph).</summary>
     public class WebServiceTests : IClassFixture<WebServicesFixture>
     {
         private const string Key = WebServicesFixture.Key;
