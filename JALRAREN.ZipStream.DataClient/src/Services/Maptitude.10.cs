@@ -1,8 +1,0 @@
-using System;
-
-namespace JALRAREN.ZipStream.DataClient.Services
-{
-    public partial class Maptitude : IDisposable
-    {
-    }
-}
