@@ -137,13 +137,12 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     {
                         JaldeLio.OptionsArray o3 = new JaldeLio.OptionsArray();
                         // The lon field is read into the first Coord argument, matching the
-                        // longitude-first order used for the input stops above; the variable names
-                        // are swapped relative to their contents.
-                        int lat = (int)(s1[0][1].lon);
-                        int lon = (int)(s1[0][1].lat);
+                        // longitude-first order used for the input stops above.
+                        int lon = (int)(s1[0][1].lon);
+                        int lat = (int)(s1[0][1].lat);
                         Object[] loc = new Object[2];
 #pragma warning disable CS0618 // Type or member is obsolete
-                        loc[0] = dk.Coord(lat, lon);
+                        loc[0] = dk.Coord(lon, lat);
 #pragma warning restore CS0618 // Type or member is obsolete
                         // The label is anchored to the north-east of the stop so the number sits
                         // beside the marker rather than on it.
