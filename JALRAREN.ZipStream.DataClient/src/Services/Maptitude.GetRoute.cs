@@ -68,22 +68,22 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 // One options array per stop, in the same order as the input list, so stop
                 // numbering follows that order.
                 Object[] coords = new Object[stops.Count];
-                int i1 = 0;
-                foreach (Location l1 in stops)
+                int stopIndex = 0;
+                foreach (Location stop in stops)
                 {
-                    JaldeLio.OptionsArray o0 = new JaldeLio.OptionsArray();
+                    JaldeLio.OptionsArray stopOptions = new JaldeLio.OptionsArray();
                     // Coordinates go in as integer millionths of a degree with longitude first,
                     // e.g. longitude -87.6298 becomes -87629800. The cast truncates toward zero,
                     // not rounds.
-                    o0["Coordinate"] = dk.Coord((int)(l1.Longitude * 1000000), (int)(l1.Latitude * 1000000));
+                    stopOptions["Coordinate"] = dk.Coord((int)(stop.Longitude * 1000000), (int)(stop.Latitude * 1000000));
                     if (useStopTime)
                     {
                         // The same defaultStopTime is applied to every stop; per-stop durations
                         // are not read from Location.
-                        o0["StopDuration"] = defaultStopTime;
+                        stopOptions["StopDuration"] = defaultStopTime;
                     }
-                    coords[i1] = o0;
-                    i1++;
+                    coords[stopIndex] = stopOptions;
+                    stopIndex++;
                 }
                 System.Diagnostics.Stopwatch watch = new System.Diagnostics.Stopwatch();
                 // A plain two-stop route has nothing to reorder, so any Fix/Loop options are
@@ -94,52 +94,52 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 }
                 watch.Start();
 #pragma warning restore CS0618 // Type or member is obsolete
-                var router0 = router.Calculate(coords, fix);
+                var route = router.Calculate(coords, fix);
 
                 // Every call uses the same temp file name, so each saved map overwrites the last
                 // one. MapFilePath is returned even when no image was written.
-                var file0 = string.Format("{0}\\{1}", System.IO.Path.GetTempPath(), "ZalvaRaRoute.png");
+                var mapFilePath = string.Format("{0}\\{1}", System.IO.Path.GetTempPath(), "ZalvaRaRoute.png");
 				
                 if (saveMap)
                 {
                     // only save maps under 500 miles
-                    if (router0.Distance > 500)
+                    if (route.Distance > 500)
                         return new RoutePath { ErrorMessage = "Please map routes less than 500 miles.", Coords = null, Links = null, Stops = null, Time = null, Distance = 0d, Value = 0d, Cost = 0d };
 
 
 
                     // Add Route 
-                    JaldeLio.OptionsArray o1 = new JaldeLio.OptionsArray();
-                    o1["Points"] = router0.Coords;
-                    o1["Line Color"] = dk.ColorRGB(65535, 32768, 0);
+                    JaldeLio.OptionsArray lineOptions = new JaldeLio.OptionsArray();
+                    lineOptions["Points"] = route.Coords;
+                    lineOptions["Line Color"] = dk.ColorRGB(65535, 32768, 0);
                     Object[] style = dk.Macro("G30 setup line styles");
-                    o1["Line Style"] = style[1];
-                    o1["Line Width"] = 6;
+                    lineOptions["Line Style"] = style[1];
+                    lineOptions["Line Width"] = 6;
 
-                    dk.AddAnnotation("Map|" + mapName, "Polyline", o1);
+                    dk.AddAnnotation("Map|" + mapName, "Polyline", lineOptions);
 
                     //SetMap Bounds
-                    dynamic o2 = dk.GetArrayScope(router0.Coords);
+                    dynamic scope = dk.GetArrayScope(route.Coords);
                     // Widening the scope by 5% in each direction keeps the route line and end
                     // labels from touching the image border.
-                    o2.Width = o2.Width * 1.05;
-                    o2.Height = o2.Height * 1.05;
+                    scope.Width = scope.Width * 1.05;
+                    scope.Height = scope.Height * 1.05;
 
-                    dk.SetMapScope(mapName, o2);
+                    dk.SetMapScope(mapName, scope);
 
 
 
                     //Redraw the map
                     dk.RedrawMap(mapName);
                     // Stop Numbers
-                    int i5 = 1;
-                    foreach (dynamic s1 in router0.Stops)
+                    int stopNumber = 1;
+                    foreach (dynamic routeStop in route.Stops)
                     {
-                        JaldeLio.OptionsArray o3 = new JaldeLio.OptionsArray();
+                        JaldeLio.OptionsArray labelOptions = new JaldeLio.OptionsArray();
                         // The lon field is read into the first Coord argument, matching the
                         // longitude-first order used for the input stops above.
-                        int lon = (int)(s1[0][1].lon);
-                        int lat = (int)(s1[0][1].lat);
+                        int lon = (int)(routeStop[0][1].lon);
+                        int lat = (int)(routeStop[0][1].lat);
                         Object[] loc = new Object[2];
 #pragma warning disable CS0618 // Type or member is obsolete
                         loc[0] = dk.Coord(lon, lat);
@@ -147,14 +147,14 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         // The label is anchored to the north-east of the stop so the number sits
                         // beside the marker rather than on it.
                         loc[1] = "NE";
-                        o3["Location"] = loc;
-                        o3["Font"] = "Arial|Bold|11";
-                        o3["Text"] = Convert.ToString(i5);
-                        o3["Angle"] = 0;
-                        o3["Color"] = dk.ColorRGB(0, 0, 0);
+                        labelOptions["Location"] = loc;
+                        labelOptions["Font"] = "Arial|Bold|11";
+                        labelOptions["Text"] = Convert.ToString(stopNumber);
+                        labelOptions["Angle"] = 0;
+                        labelOptions["Color"] = dk.ColorRGB(0, 0, 0);
                         // Labels are numbered from 1 in the order the engine reports its stops.
-                        int k = dk.AddAnnotation("Map|" + mapName, "Text", o3);
-                        i5++;
+                        int k = dk.AddAnnotation("Map|" + mapName, "Text", labelOptions);
+                        stopNumber++;
                     }
 
 
@@ -170,18 +170,18 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
 
 #pragma warning disable CS0618 // Type or member is obsolete
-                    dk.SaveMapToImage(mapName, file0, suffix, null);
+                    dk.SaveMapToImage(mapName, mapFilePath, suffix, null);
 #pragma warning restore CS0618 // Type or member is obsolete
                 }
 
 
                 watch.Stop();
                 // Seconds is only the seconds component of the elapsed time, so it wraps at 60.
-                int X1 = watch.Elapsed.Seconds;
+                int elapsedSeconds = watch.Elapsed.Seconds;
 
-                // This null check comes after router0 has already been used in the saveMap branch,
+                // This null check comes after route has already been used in the saveMap branch,
                 // so it only protects the steps that follow.
-                if (router0 == null)
+                if (route == null)
                 {
                     return new RoutePath { ErrorMessage = router.ErrorMessage, Coords = null, Links = null, Stops = null, Time = null, Distance = 0d, Value = 0d, Cost = 0d };
                 }
@@ -193,24 +193,24 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     return new RoutePath
                     {
                         ErrorMessage = string.Empty,
-                        Stops = router0.Stops,
-                        Time = router0.Time,
-                        Distance = router0.Distance,
-                        Value = router0.Value,
-                        Cost = router0.BaseData[2][1],
-                        MapFilePath = file0
+                        Stops = route.Stops,
+                        Time = route.Time,
+                        Distance = route.Distance,
+                        Value = route.Value,
+                        Cost = route.BaseData[2][1],
+                        MapFilePath = mapFilePath
                     };
                 }
 
                 return new RoutePath
                 {
                     ErrorMessage = string.Empty,
-                    Stops = router0.Stops,
-                    Time = router0.Time
+                    Stops = route.Stops,
+                    Time = route.Time
                     ,
-                    Distance = router0.Distance,
-                    Value = router0.Value,
-                    MapFilePath = file0
+                    Distance = route.Distance,
+                    Value = route.Value,
+                    MapFilePath = mapFilePath
                 };
             }
             catch (Exception ex)
