@@ -16,44 +16,44 @@ namespace JALRAREN.ZipStream.DataClient.Services
             try
             {
                 OptionsArray start = new OptionsArray();
-                OptionsArray sop = new OptionsArray();
+                OptionsArray end = new OptionsArray();
                 // This one options array is reused for every Find call in this method, so keys set
                 // for one location stay set for later lookups.
-                OptionsArray g = new OptionsArray();
-                g["silent"] = true;
+                OptionsArray findOptions = new OptionsArray();
+                findOptions["silent"] = true;
                 // Geocode by postal code alone only when address, city and state are all empty and
                 // the zip passes IsValidZip; otherwise a full address search is made. A null field
                 // throws here and comes back as an ErrorMessage.
                 if (firstAddress.Address.Length == 0 && firstAddress.City.Length == 0 &&
                     firstAddress.State.Length == 0 && firstAddress.Zipcode.IsValidZip())
                 {
-                    start = new OptionsArray(finder.Find("POSTAL_CODE", firstAddress.Zipcode, g));
+                    start = new OptionsArray(finder.Find("POSTAL_CODE", firstAddress.Zipcode, findOptions));
                 }
                 else
                 {
-                    g["address"] = firstAddress.Address;
+                    findOptions["address"] = firstAddress.Address;
                     // City and state go into one "city" value, separated by a space.
-                    g["city"] = $"{firstAddress.City} {firstAddress.State}";
-                    g["postal_code"] = firstAddress.Zipcode;
-                    g["silent"] = true;
-                    start = new OptionsArray(finder.Find("ADDRESS", g));
+                    findOptions["city"] = $"{firstAddress.City} {firstAddress.State}";
+                    findOptions["postal_code"] = firstAddress.Zipcode;
+                    findOptions["silent"] = true;
+                    start = new OptionsArray(finder.Find("ADDRESS", findOptions));
                 }
 
                 if (lastAddress.Address.Length == 0 && lastAddress.City.Length == 0 &&
                     lastAddress.State.Length == 0 && lastAddress.Zipcode.IsValidZip())
                 {
-                    sop = new OptionsArray(finder.Find("POSTAL_CODE", lastAddress.Zipcode, g));
+                    end = new OptionsArray(finder.Find("POSTAL_CODE", lastAddress.Zipcode, findOptions));
                 }
                 else
                 {
-                    g["address"] = lastAddress.Address;
-                    g["city"] = $"{lastAddress.City} {lastAddress.State}";
-                    g["postal_code"] = lastAddress.Zipcode;
-                    g["silent"] = true;
-                    sop = new OptionsArray(finder.Find("ADDRESS", g));
+                    findOptions["address"] = lastAddress.Address;
+                    findOptions["city"] = $"{lastAddress.City} {lastAddress.State}";
+                    findOptions["postal_code"] = lastAddress.Zipcode;
+                    findOptions["silent"] = true;
+                    end = new OptionsArray(finder.Find("ADDRESS", findOptions));
                 }
 
-                if (start == null || sop == null)
+                if (start == null || end == null)
                 {
                     return new RoutePath {ErrorMessage = "Unable to locate start or last address"};
                 }
@@ -76,21 +76,21 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     if (stop.Address.Length == 0 && stop.City.Length == 0 &&
                         stop.State.Length == 0 && stop.Zipcode.IsValidZip())
                     {
-                        w = new OptionsArray(finder.Find("POSTAL_CODE", stop.Zipcode, g));
+                        w = new OptionsArray(finder.Find("POSTAL_CODE", stop.Zipcode, findOptions));
                     }
                     else
                     {
-                        g["address"] = stop.Address;
-                        g["city"] = $"{stop.City} {stop.State}";
-                        g["postal_code"] = stop.Zipcode;
-                        g["silent"] = true;
-                        w = new OptionsArray(finder.Find("ADDRESS", g));
+                        findOptions["address"] = stop.Address;
+                        findOptions["city"] = $"{stop.City} {stop.State}";
+                        findOptions["postal_code"] = stop.Zipcode;
+                        findOptions["silent"] = true;
+                        w = new OptionsArray(finder.Find("ADDRESS", findOptions));
                     }
                     waypoints[index] = w;
                     index++;
                 }
                 // The path runs from the start location's "Coord" to the end location's "Coord".
-                var path = router.CalculatePath(start["Coord"], sop["Coord"], options);
+                var path = router.CalculatePath(start["Coord"], end["Coord"], options);
                 if (path == null)
                     return new RoutePath
                     {
