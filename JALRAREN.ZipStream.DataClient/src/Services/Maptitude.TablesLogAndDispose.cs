@@ -11,30 +11,30 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
         DataTable CreateDataTable(object[] fields)
         {
-            DataTable da = new DataTable();
+            DataTable table = new DataTable();
 
             try
             {
                 // A non-string or duplicate name throws, and the catch below then returns the
                 // table with only the columns added before it.
-                foreach (string f in fields) { da.Columns.Add(f); }
+                foreach (string f in fields) { table.Columns.Add(f); }
 
             }
             catch (Exception ex) { }
-            return da;
+            return table;
         }
         DataTable CreateDataTableOLD(object[] fields)
         {
-            DataTable da = new DataTable();
+            DataTable table = new DataTable();
 
             try
             {
                 // Names come from the first element, which must itself be an object array.
-                foreach (string f in fields[0] as object[]) { da.Columns.Add(f); }
+                foreach (string f in fields[0] as object[]) { table.Columns.Add(f); }
 
             }
             catch (Exception ex) { }
-            return da;
+            return table;
         }
         private void LogEvent(string message)
         {
