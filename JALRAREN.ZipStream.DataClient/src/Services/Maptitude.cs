@@ -171,9 +171,9 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 }
                 // Runs even when regionFile is null; a null result from the ZIP layer lookup at
                 // this fixed coordinate is taken to mean the 2019 data layout.
-                var IsItMaptitude2019 = GetLocationByCoordinates(40.84, -74.56);
+                var sampleLocation = GetLocationByCoordinates(40.84, -74.56);
                 Is2019 = false;
-                var tableResult = GetLayerData("5-Digit ZIP Code", new string[] { "Name", "State", "Zip" }, IsItMaptitude2019);
+                var tableResult = GetLayerData("5-Digit ZIP Code", new string[] { "Name", "State", "Zip" }, sampleLocation);
                 if (tableResult == null)
                 {
                     Is2019 = true;
