@@ -73,12 +73,12 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         // On a 2019 map the state abbreviation lives in the "State Abbrev" field.
                         // The same name is used to read the row back below, so both must change
                         // together.
-                        var sLayerData = "State";
+                        var stateColumn = "State";
                         if (this.Is2019) {
-                            sLayerData += " Abbrev";
+                            stateColumn += " Abbrev";
                         }
 
-                        var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", sLayerData, "Zip" }, loc);
+                        var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", stateColumn, "Zip" }, loc);
                         var county = GetLayerData("County", new[] { "Name" }, loc);
 
                         return new Location
@@ -90,7 +90,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             Address = res["Address"] as string,
                             StreetDetails = loc.StreetDetails,
                             City = zipData.Rows[0]["Name"] as string,
-                            State = zipData.Rows[0][sLayerData] as string,
+                            State = zipData.Rows[0][stateColumn] as string,
                             Zipcode = zipData.Rows[0]["Zip"] as string,
                             County = county.Rows[0]["Name"] as string,
                             Confidence = "Street Address"
@@ -137,8 +137,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                             // On a 2019 map the state abbreviation lives in the "State Abbrev" field,
                             // as in the address branch.
-                            var sLayerData = this.Is2019 ? "State Abbrev" : "State";
-                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", sLayerData, "Zip" }, loc);
+                            var stateColumn = this.Is2019 ? "State Abbrev" : "State";
+                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", stateColumn, "Zip" }, loc);
                             var county = GetLayerData("County", new[] { "Name" }, loc);
 
                             return new Location
@@ -149,7 +149,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                                 StreetDetails = loc.StreetDetails,
                                 Country = this.country,
                                 City = zipData.Rows[0]["Name"] as string,
-                                State = zipData.Rows[0][sLayerData] as string,
+                                State = zipData.Rows[0][stateColumn] as string,
                                 Zipcode = zipData.Rows[0]["Zip"] as string,
                                 County = county.Rows[0]["Name"] as string,
                                 Confidence = "Zip Code, Score:" + res["Score"].ToString()
@@ -196,8 +196,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             var loc = this.GetLocationByCoordinates((double)scopes[0].Center.Lat / 1000000D,
                                 (double)scopes[0].Center.Lon / 1000000D);
 
-                            var sLayerData = this.Is2019 ? "State Abbrev" : "State";
-                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", sLayerData, "Zip" }, loc);
+                            var stateColumn = this.Is2019 ? "State Abbrev" : "State";
+                            var zipData = GetLayerData("5-Digit ZIP Code", new[] { "Name", stateColumn, "Zip" }, loc);
                             var county = GetLayerData("County", new[] { "Name" }, loc);
 
                             return new Location
@@ -208,7 +208,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                                 StreetDetails = loc.StreetDetails,
                                 Country = "US",
                                 City = zipData.Rows[0]["Name"] as string,
-                                State = zipData.Rows[0][sLayerData] as string,
+                                State = zipData.Rows[0][stateColumn] as string,
                                 Zipcode = zipData.Rows[0]["Zip"] as string,
                                 County = county.Rows[0]["Name"] as string,
                                 Confidence = "City-State, Score:" + res["Score"].ToString()

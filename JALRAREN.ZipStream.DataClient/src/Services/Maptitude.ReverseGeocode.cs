@@ -37,11 +37,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     }
                     /////// Now Get the General Location Info like ZIP,STATE,COUNTY,CITY /////
                     var MyLocation = GetLocationByCoordinates((double)dk.Lat(coord) / 1000000, (double)dk.Lon(coord) / 1000000);
-                    var ColumnNames = "State";
+                    var stateColumn = "State";
                     // The state column name depends on Is2019, and the same name is used later to
                     // read the row, so both uses must stay in step.
-                    if (Is2019) ColumnNames = "State Abbrev";
-                    var ZipInfo = GetLayerData("5-Digit ZIP Code", new[] { "Name", ColumnNames, "Zip" }, MyLocation);
+                    if (Is2019) stateColumn = "State Abbrev";
+                    var ZipInfo = GetLayerData("5-Digit ZIP Code", new[] { "Name", stateColumn, "Zip" }, MyLocation);
                     var CountyInfo = GetLayerData("County", new[] { "Name" }, MyLocation);
                     Data.Entities.ZipStream.Maptitude.Location loc2 = new Data.Entities.ZipStream.Maptitude.Location();
                     loc2.Latitude = (double)dk.Lat(coord) / 1000000;
@@ -53,7 +53,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     // GetLayerData returns null when nothing intersects the point, so this throws
                     // and the catch below turns it into a null result.
                     loc2.City = ZipInfo.Rows[0]["Name"] as string;
-                    loc2.State = ZipInfo.Rows[0][ColumnNames] as string;
+                    loc2.State = ZipInfo.Rows[0][stateColumn] as string;
                     loc2.Zipcode = ZipInfo.Rows[0]["Zip"] as string;
                     loc2.County = CountyInfo.Rows[0]["Name"] as string;
                     loc2.Confidence = "Street";
