@@ -96,14 +96,14 @@ namespace JALRAREN.ZipStream.DataClient.Services
             {
                 // Coord takes longitude first, in millionths of a degree. The cast truncates
                 // toward zero, so -73.9999999 becomes -73999999.
-                dynamic sID = dk.Coord((int)(longitude * 1000000), (int)(latitude * 1000000));
+                dynamic coord = dk.Coord((int)(longitude * 1000000), (int)(latitude * 1000000));
                 dk.SetLayer("Street");
-                string results = dk.GetStreetLocation("Street.NAME", sID, 0.002);
+                string results = dk.GetStreetLocation("Street.NAME", coord, 0.002);
                 if (results != null)
                 {
                     Location loc = new Location();
-                    loc.Latitude = (double)sID.Lat / 1000000;
-                    loc.Longitude = (double)sID.Lon / 1000000;
+                    loc.Latitude = (double)coord.Lat / 1000000;
+                    loc.Longitude = (double)coord.Lon / 1000000;
                     loc.Confidence = "Street";
                     loc.StreetDetails = results;
                     return loc;
