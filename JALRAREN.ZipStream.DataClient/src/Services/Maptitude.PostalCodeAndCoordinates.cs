@@ -19,10 +19,9 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             try
             {
-                Dictionary<string, object> results = null;
                 OptionsArray opts = new OptionsArray();
                 opts["silent"] = true;
-                results = Cast.ToDictionary(finder.Find("POSTAL_CODE", zipcode, opts));
+                Dictionary<string, object> results = Cast.ToDictionary(finder.Find("POSTAL_CODE", zipcode, opts));
                 if (results != null)
                 {
                     if (results.ContainsKey("Error") && results["Error"].ToString() != "")
