@@ -30,11 +30,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 dynamic coord = dk.Coord(longitudeCoord, latitudeCoord);
                 Dictionary<string, object> geocodingPrefs = Cast.ToDictionary(dk.Macro(@"Get Geocoding Preferences"));
                 if (geocodingPrefs == null) { return null; }
-                var dirPath = geocodingPrefs["region_file"] as string;
-                if (dirPath != null)
+                var regionFilePath = geocodingPrefs["region_file"] as string;
+                if (regionFilePath != null)
                 {
                     /// Get the directory path from the preferences.
-                    var directoryPath = Path.GetDirectoryName(dirPath);
+                    var directoryPath = Path.GetDirectoryName(regionFilePath);
                     /// This is the path to the map. Built specifically for our shape file. Your setup may differ. 
                     var mapPath = directoryPath + @"\Map Wizard Maps\MapWizardUSMap.map";
                     /// Force the directory to where your files are located.
@@ -66,12 +66,12 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         object[] options = null;
                         /// Create datatable.
                         var result = CreateDataTableOLD(fields);
-                        string recordRecordCoord = dk.GetFirstRecord(selectionName, null);
+                        string firstRecordId = dk.GetFirstRecord(selectionName, null);
                         // Dividing by 1,000,000 turns the stored integer units back into degrees,
                         // so 32500000 becomes 32.5.
                         string macroString = Convert.ToString(selectedRecords) + " " + layerName + " Features Near Coordinate: " + Convert.ToString((double)coord.Lat / 1000000) + "," + Convert.ToString((double)coord.Lon / 1000000);
                         /// Fill data table.
-                        foreach (object rec in (System.Collections.IEnumerable)dk.GetRecordsValues(selectionName, recordRecordCoord, fieldNames, options, selectedRecords, "Row", null))
+                        foreach (object rec in (System.Collections.IEnumerable)dk.GetRecordsValues(selectionName, firstRecordId, fieldNames, options, selectedRecords, "Row", null))
                         {
                             DataRow dataRow = result.NewRow();
                             // Only array rows are copied, and any other value is skipped without
