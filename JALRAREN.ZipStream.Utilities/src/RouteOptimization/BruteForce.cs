@@ -20,8 +20,8 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
 
         private List<City> Cities;
 
+        private List<int> Tour;
         private List<int> BestTour;
-        private List<int> BestTourTmpList;
         private bool forceEndCity = false;
 
         public Stopwatch Watch = new Stopwatch();
@@ -30,7 +30,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         public BruteForce()
         {
             Cities = new List<City>();
-            BestTour = new List<int>();
+            Tour = new List<int>();
         }
 
         public void SetCities(IList<City> cities)
@@ -38,10 +38,10 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
             if (cities == null) return;
             Cities = null;
             Cities = cities.ToList();
-            BestTour.Clear();
+            Tour.Clear();
             for (int i = 0; i < Cities.Count; i++)
-                BestTour.Add(i);
-            BestTourTmpList = new List<int>();
+                Tour.Add(i);
+            BestTour = new List<int>();
         }
 
         public double BestRouteDistance()
@@ -52,8 +52,8 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         public List<City> BestRoute()
         {
             List<City> list = new List<City>();
-            for (int i = 0; i < BestTourTmpList.Count; i++)
-                list.Add(Cities[BestTourTmpList[i]]);
+            for (int i = 0; i < BestTour.Count; i++)
+                list.Add(Cities[BestTour[i]]);
             return list;
         }
 
@@ -70,7 +70,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
 
             int total = Fact(NumberOfCities);
             Watch.Start();
-            Run(total, BestTour, 0, NumberOfCities);
+            Run(total, Tour, 0, NumberOfCities);
             Watch.Stop();
             TotalSeconds = (int)Watch.Elapsed.TotalSeconds;
         }
@@ -78,7 +78,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         {
             return ((N == 0) ? 1 : (N * Fact(N - 1)));
         }
-        private void Run(int total, List<int> bestTour, int start, int n)
+        private void Run(int total, List<int> tour, int start, int n)
         {
             if (start == n - 1)
             {
@@ -86,38 +86,38 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
                 PermuteCounter++;
                 if (forceEndCity)
                 {
-                    if (bestTour[0] == 0 && bestTour[n - 1] == Cities.Count - 1)
+                    if (tour[0] == 0 && tour[n - 1] == Cities.Count - 1)
                     {
-                        for (int i = 0; i < bestTour.Count; i++)
+                        for (int i = 0; i < tour.Count; i++)
                             currentLength +=
-                                Math.Sqrt(Math.Pow(Cities[bestTour[i]].GetLocation().X - Cities[bestTour[(i + 1) % NumberOfCities]].GetLocation().X, 2) +
-                                         Math.Pow(Cities[bestTour[i]].GetLocation().Y - Cities[bestTour[(i + 1) % NumberOfCities]].GetLocation().Y, 2));
+                                Math.Sqrt(Math.Pow(Cities[tour[i]].GetLocation().X - Cities[tour[(i + 1) % NumberOfCities]].GetLocation().X, 2) +
+                                         Math.Pow(Cities[tour[i]].GetLocation().Y - Cities[tour[(i + 1) % NumberOfCities]].GetLocation().Y, 2));
 
                         if (currentLength < BestTourLength || BestTourLength == -1)
                         {
                             BestTourLength = currentLength;
-                            BestTourTmpList.Clear();
-                            for (int i = 0; i < bestTour.Count; i++)
-                                BestTourTmpList.Add(bestTour[i]);
+                            BestTour.Clear();
+                            for (int i = 0; i < tour.Count; i++)
+                                BestTour.Add(tour[i]);
                         }
                     }
 
                 }
                 else
                 {
-                    if (bestTour[0] == 0)
+                    if (tour[0] == 0)
                     {
-                        for (int i = 0; i < bestTour.Count; i++)
+                        for (int i = 0; i < tour.Count; i++)
                             currentLength +=
-                                Math.Sqrt(Math.Pow(Cities[bestTour[i]].GetLocation().X - Cities[bestTour[(i + 1) % NumberOfCities]].GetLocation().X, 2) +
-                                         Math.Pow(Cities[bestTour[i]].GetLocation().Y - Cities[bestTour[(i + 1) % NumberOfCities]].GetLocation().Y, 2));
+                                Math.Sqrt(Math.Pow(Cities[tour[i]].GetLocation().X - Cities[tour[(i + 1) % NumberOfCities]].GetLocation().X, 2) +
+                                         Math.Pow(Cities[tour[i]].GetLocation().Y - Cities[tour[(i + 1) % NumberOfCities]].GetLocation().Y, 2));
 
                         if (currentLength < BestTourLength || BestTourLength == -1)
                         {
                             BestTourLength = currentLength;
-                            BestTourTmpList.Clear();
-                            for (int i = 0; i < bestTour.Count; i++)
-                                BestTourTmpList.Add(bestTour[i]);
+                            BestTour.Clear();
+                            for (int i = 0; i < tour.Count; i++)
+                                BestTour.Add(tour[i]);
                         }
                     }
                 }
@@ -126,12 +126,12 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
             {
                 for (int j = start; j < n; j++)
                 {
-                    int t = bestTour[j];
-                    bestTour[j] = bestTour[start];
-                    bestTour[start] = t;
-                    Run(total, bestTour, start + 1, n);
-                    bestTour[start] = bestTour[j];
-                    bestTour[j] = t;
+                    int t = tour[j];
+                    tour[j] = tour[start];
+                    tour[start] = t;
+                    Run(total, tour, start + 1, n);
+                    tour[start] = tour[j];
+                    tour[j] = t;
                 }
             }
         }
