@@ -320,12 +320,12 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         }
         private double Distance(double lat1, double lon1, double lat2, double lon2, char unit)
         {
-            double lot1 = (Math.PI * lat1) / 180.0;
-            double lot2 = (Math.PI * lat2) / 180.0;
+            double lat1Rad = (Math.PI * lat1) / 180.0;
+            double lat2Rad = (Math.PI * lat2) / 180.0;
 
             double theta = lon1 - lon2;
-            double th = (Math.PI * theta) / 180.0;
-            double dist = Math.Sin(lot1) * Math.Sin(lot2) + Math.Cos(lot1) * Math.Cos(lot2) * Math.Cos(th);
+            double thetaRad = (Math.PI * theta) / 180.0;
+            double dist = Math.Sin(lat1Rad) * Math.Sin(lat2Rad) + Math.Cos(lat1Rad) * Math.Cos(lat2Rad) * Math.Cos(thetaRad);
             dist = Math.Acos(dist);
             dist = (dist * 180.0) / Math.PI;
             dist = (dist * 60.0) * 1.1515;
