@@ -53,7 +53,7 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         public void SetCities(IList<City> cities)
         {
             if (cities == null) return;
-            Cities = null; Cities = cities.ToList();
+            Cities = cities.ToList();
         }
         public double BestRouteDistance()
         {

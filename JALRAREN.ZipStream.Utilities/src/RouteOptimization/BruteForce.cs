@@ -36,7 +36,6 @@ namespace JALRAREN.ZipStream.Utilities.RouteOptimization
         public void SetCities(IList<City> cities)
         {
             if (cities == null) return;
-            Cities = null;
             Cities = cities.ToList();
             Tour.Clear();
             for (int i = 0; i < Cities.Count; i++)
