@@ -287,8 +287,8 @@ namespace JALRAREN.ZipStream.DataClient
                                 dtFields.Load(reader);
                             }
                             // Fields follow the table's column order as reported by table_info.
-                            foreach (DataRow DtaR in dtFields.Rows)
-                                feedFields.Add(new DataField(DtaR["name"].ToString()));
+                            foreach (DataRow row in dtFields.Rows)
+                                feedFields.Add(new DataField(row["name"].ToString()));
                         }
                         listDataFeeds.Add(new DataFeed(tableName, feedFields));
                     }
@@ -338,13 +338,13 @@ namespace JALRAREN.ZipStream.DataClient
                     // IsInternational and PostalCodeFormat, four lack PostalCodeFormat, and
                     // missing values become false and "". Five or more are read by position, so
                     // the first five columns must stay in this order.
-                    foreach (DataRow DtaR in dtSettings.Rows)
+                    foreach (DataRow row in dtSettings.Rows)
                         if (dtSettings.Columns.Count == 3)
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), false, ""));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), false, ""));
                         else if (dtSettings.Columns.Count == 4)
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), ""));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), ""));
                         else
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), DtaR[4].ToString()));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), row[4].ToString()));
                 }
             }
             catch (Exception ex)
@@ -391,13 +391,13 @@ namespace JALRAREN.ZipStream.DataClient
                     {
                         dtSettings.Load(reader);
                     }
-                    foreach (DataRow DtaR in dtSettings.Rows)
+                    foreach (DataRow row in dtSettings.Rows)
                         if (dtSettings.Columns.Count == 3)
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), false, ""));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), false, ""));
                         else if (dtSettings.Columns.Count == 4)
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), ""));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), ""));
                         else
-                            listDatabaseSettings.Add(new DatabaseSetting(DtaR[0].ToString(), DtaR[1].ToString(), DtaR[2].ToString(), Convert.ToBoolean(DtaR[3]), DtaR[4].ToString()));
+                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), row[4].ToString()));
                 }
                 }
             }
