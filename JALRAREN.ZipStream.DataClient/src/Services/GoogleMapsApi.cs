@@ -568,7 +568,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             bool overrideCache = false,
             bool metric = false,
             bool avoidHighways = false,
-            bool avoidTools = false,
+            bool avoidTolls = false,
             string departureTime = "")
         {
             error = "";
@@ -593,7 +593,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             var modifiers = new RouteModifiers
             {
                 AvoidHighways = avoidHighways,
-                AvoidTolls = avoidTools
+                AvoidTolls = avoidTolls
 
             };
 
@@ -679,7 +679,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             bool overrideCache = false,
             bool metric = false,
             bool avoidHighways = false,
-            bool avoidTools = false,
+            bool avoidTolls = false,
             string departureTime = ""
             )
         {
@@ -794,7 +794,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             var modifiers = new RouteModifiers
             {
                 AvoidHighways = avoidHighways,
-                AvoidTolls = avoidTools
+                AvoidTolls = avoidTolls
 
             };
 
