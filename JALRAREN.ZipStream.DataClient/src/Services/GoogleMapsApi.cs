@@ -586,8 +586,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 return null;
             }
 
-            var origin2 = new RouteWayPoint { Address = origin };
-            var destination2 = new RouteWayPoint { Address = destination };
+            var originPoint = new RouteWayPoint { Address = origin };
+            var destinationPoint = new RouteWayPoint { Address = destination };
 
 
             var modifiers = new RouteModifiers
@@ -600,8 +600,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             var body = new GeoRouteRequestBody
             {
-                Origin = origin2,
-                Destination = destination2,
+                Origin = originPoint,
+                Destination = destinationPoint,
                 TravelMode = travelMode,
                 RouteModifiers = modifiers,
                 Units = metric ? "METRIC" : "IMPERIAL",
@@ -729,27 +729,27 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             // set destination
 
-            string wayPoint2 = splitList.Last();
-            var second = new RouteWayPoint();
-            if (wayPoint2.IsValidLatLng())
+            string lastWayPoint = splitList.Last();
+            var last = new RouteWayPoint();
+            if (lastWayPoint.IsValidLatLng())
             {
-                string[] parts = wayPoint2.Split(',');
+                string[] parts = lastWayPoint.Split(',');
 
-                second.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0]), Longitude = Convert.ToDouble(parts[1]) };
+                last.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0]), Longitude = Convert.ToDouble(parts[1]) };
             }
             else
             {
-                if (wayPoint2.IsInteger())
+                if (lastWayPoint.IsInteger())
                 {
-                    if (wayPoint2.Length == 4)
-                        wayPoint2 = wayPoint2.Prepend("0");
-                    DataTable dtResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, wayPoint2));
-                    second.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString()), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString()) };
+                    if (lastWayPoint.Length == 4)
+                        lastWayPoint = lastWayPoint.Prepend("0");
+                    DataTable dtResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, lastWayPoint));
+                    last.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString()), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString()) };
 
                 }
                 else
                 {
-                    second.Address = wayPoint2;
+                    last.Address = lastWayPoint;
                 }
 
             }
@@ -802,7 +802,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             var body = new GeoRouteRequestBody
             {
                 Origin = first,
-                Destination = second,
+                Destination = last,
                 Intermediates = intermediates,
                 TravelMode = travelMode,
                 RouteModifiers = modifiers,
@@ -1291,11 +1291,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
         {
             string waypointsStr = string.Join("|", Array.ConvertAll(waypoints, Uri.EscapeDataString));
 
-            string escaped1 = Uri.EscapeDataString(origin);
-            string escaped2 = Uri.EscapeDataString(destination);
+            string escapedOrigin = Uri.EscapeDataString(origin);
+            string escapedDestination = Uri.EscapeDataString(destination);
             string optimizeSetting = optimize ? "optimize:true|" : "";
-            string url = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/directions/json?origin=", "ZALVARA_GOOGLE_URL") + escaped1 +
-                         "&destination=" + escaped2 +
+            string url = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/directions/json?origin=", "ZALVARA_GOOGLE_URL") + escapedOrigin +
+                         "&destination=" + escapedDestination +
                          "&waypoints=" + optimizeSetting + waypointsStr +
                          "&key=" + googleApiKey;
 
