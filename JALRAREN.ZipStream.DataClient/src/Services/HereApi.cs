@@ -817,14 +817,14 @@ namespace JALRAREN.ZipStream.DataClient.Services
             // mapSize width,height
             string mapLocation = query;
             string mapZoomLvl = "15";
-            string mapWidth = mapSize.Split(',')[1].ToString();
-            string mapHeight = mapSize.Split(',')[0].ToString();
+            string mapHeight = mapSize.Split(',')[1].ToString();
+            string mapWidth = mapSize.Split(',')[0].ToString();
             string mapStyle = "lite.day"; // max.day | max.night | mid.day | mid.night | mobile.day | lite.day | lite.night
 
             StringBuilder sb = new StringBuilder(ServiceBase.ServiceUrl("https://maps.hereapi.com/mia/v3/base/mc/center:", "ZALVARA_HERE_URL"));
             sb.Append(mapLocation);
             sb.Append(";zoom=").Append(mapZoomLvl);
-            sb.Append("/").Append(mapWidth).Append("x").Append(mapHeight);
+            sb.Append("/").Append(mapHeight).Append("x").Append(mapWidth);
             sb.Append("/png8");
             sb.Append("?apikey=").Append(_hereApiKey);
             sb.Append("&style=").Append(mapStyle);
