@@ -844,9 +844,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             bool hereApiSuccess = false;
             string hereApiErrorMessage = String.Empty;
-            Bitmap response;
-
-            response = SendMapRequest(sb.ToString(), out hereApiSuccess, out hereApiErrorMessage);
+            Bitmap response = SendMapRequest(sb.ToString(), out hereApiSuccess, out hereApiErrorMessage);
             if (hereApiSuccess)
             {
                 _hereDataRequestCount++;
@@ -961,8 +959,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
             if (distLongitude == 0) distLongitude = 0.000010;
 
             // Magic
-            double zoomx = Math.Log((double)(mapHeightInt * 360) / (double)(distLongitude * 256), 2);
-            double zoomy = Math.Log((double)(mapWidthInt * 360) / (double)(distLatitude * 256), 2);
+            double zoomx = Math.Log((double)(mapHeightInt * 360) / (distLongitude * 256), 2);
+            double zoomy = Math.Log((double)(mapWidthInt * 360) / (distLatitude * 256), 2);
             double zoomLevel = Math.Min(zoomx, zoomy);
 
             int gmapZoom = (int)Math.Floor(zoomLevel);
@@ -1013,9 +1011,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
             bool hereApiSuccess = false;
             string hereApiErrorMessage = String.Empty;
-            Bitmap response;
-
-            response = SendMapRequest(sb.ToString(), out hereApiSuccess, out hereApiErrorMessage);
+            Bitmap response = SendMapRequest(sb.ToString(), out hereApiSuccess, out hereApiErrorMessage);
             if (hereApiSuccess)
             {
                 _hereDataRequestCount++;
