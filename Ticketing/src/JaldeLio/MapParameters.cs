@@ -112,9 +112,7 @@ namespace JaldeLio
 		{
 			// The instance cannot be filled by the serializer directly, so a temporary copy is
 			// read and its fields are copied over one by one.
-			MapParameters tempParams=null;
-
-			tempParams = Deserialize(XMLFileName);
+			MapParameters tempParams = Deserialize(XMLFileName);
 
 			// Every serialized field must be listed here; a field added to the class but not
 			// copied stays null after loading from a file.
@@ -131,8 +129,6 @@ namespace JaldeLio
 			layer = tempParams.layer;
 			field = tempParams.field;
 			value = tempParams.value;
-			
-			tempParams = null;
 		}
 		#endregion
 
@@ -148,16 +144,15 @@ namespace JaldeLio
 			// XmlSerializer needs the public parameterless constructor above to create the
 			// instance it fills.
 			XmlSerializer serializer = new XmlSerializer(typeof(MapParameters));
-			StreamReader reader = null;
 			MapParameters readParams;
 
 			// StreamReader throws if the file does not exist, so a missing file surfaces as an
 			// exception, not a null result.
-			reader = new StreamReader(XMLFileName);
+			StreamReader reader = new StreamReader(XMLFileName);
 			// The root element must be "map" in the declared namespace, or Deserialize throws an
 			// InvalidOperationException.
 			readParams = (MapParameters)serializer.Deserialize(reader);
-			reader.Close(); reader = null;
+			reader.Close();
 
 			return readParams;
 		}
@@ -171,12 +166,11 @@ namespace JaldeLio
 
 			// A new serializer is built on every call; no instance is cached between calls.
 			XmlSerializer serializer = new XmlSerializer(typeof(MapParameters));
-			StreamWriter writer = null;
 
 			// StreamWriter overwrites an existing file and writes UTF-8 text.
-			writer = new StreamWriter(XMLFileName);
+			StreamWriter writer = new StreamWriter(XMLFileName);
 			serializer.Serialize(writer, this);
-			writer.Close(); writer = null;
+			writer.Close();
 
 			// The method returns true whenever it returns at all; any failure comes back as an
 			// exception.
