@@ -24,8 +24,7 @@ namespace Remote
 		/// </summary>
 		public static double GetElapsedSeconds( Ticket start, Ticket end )
 		{
-			double elapsed = 0.0;
-			elapsed = end . TimeStamp  - start . TimeStamp;
+			double elapsed = end . TimeStamp  - start . TimeStamp;
 			if ( elapsed < 0.0 )
 			{
 				elapsed = end . TimeStamp + 86400.0 - start . TimeStamp;

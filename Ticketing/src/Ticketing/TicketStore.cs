@@ -66,7 +66,6 @@ namespace Ticketing { internal sealed class TicketStore
 		{
 			Ticket ticket  = new Ticket();
 			int   counter = 0;
-			int im = 0;
 			lock (typeof(TicketStore))
 			{
 				counter  = Convert.ToInt32(counters[storeName]);
@@ -78,7 +77,7 @@ namespace Ticketing { internal sealed class TicketStore
 				ticket . TimeStamp = DateTime.Now.TimeOfDay.TotalSeconds;
 				lock ( tickets . SyncRoot)
 				{
-					im  = tickets . Add(ticket);
+					tickets . Add(ticket);
 				}
 			}			
 		
@@ -87,12 +86,11 @@ namespace Ticketing { internal sealed class TicketStore
 		public int     AddTicket( Ticket item )
 		{
 			int index  = 0;
-			int im = 0;
 			// Duplicates are allowed. IndexOf returns the first match, which may be an earlier
 			// copy rather than the one just added.
 			lock ( tickets . SyncRoot)
 			{
-				im  = tickets . Add(item);
+				tickets . Add(item);
 				index  = tickets.IndexOf (item  );
 			}
 			return index ;
@@ -102,8 +100,7 @@ namespace Ticketing { internal sealed class TicketStore
 		/// </summary>
 		public int     RemoveTicket( Ticket item )
 		{
-			int index  = 0;
-			index = -1;
+			int index  = -1;
 			lock ( tickets.SyncRoot )
 			{
 				index = tickets.IndexOf (item  );
@@ -258,7 +255,6 @@ namespace Ticketing { internal sealed class TicketStore
 		{
 			int index  = 0;
 			Ticket ticket = null;
-			int im = 0;
 			lock ( tickets . SyncRoot)
 			{
 				index  = tickets.IndexOf (item  );
@@ -273,7 +269,7 @@ namespace Ticketing { internal sealed class TicketStore
 					ticket = new Ticket();
 					ticket.ID  = item . ID ;
 					ticket.TimeStamp  = DateTime.Now.TimeOfDay.TotalSeconds;
-                    im  = tickets . Add(ticket);
+                    tickets . Add(ticket);
 				}
 			}
 			return ticket  ;
@@ -311,7 +307,6 @@ namespace Ticketing { internal sealed class TicketStore
 			int   lo = 0; int lbnd = 0 ; int ubnd = 0;
 			int cnt = 0 ;
 			
-			cnt = 0;
 			empty . ID = 0;
 			empty . TimeStamp = 0.0;
 			if ( timeout   <= 0.0 )
