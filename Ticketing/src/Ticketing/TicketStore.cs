@@ -200,7 +200,7 @@ namespace Ticketing { internal sealed class TicketStore
 			System.Text.StringBuilder builder = new System.Text.StringBuilder(64);
 			Array items = ToArray ();
 
-			int lo = 0; int lbnd = 0 ; int ubnd = 0;
+			int i = 0; int lbnd = 0 ; int ubnd = 0;
 
 			if ( items == null )
 			{
@@ -211,9 +211,9 @@ namespace Ticketing { internal sealed class TicketStore
 			ubnd = items . GetUpperBound(0);
 			if ( ubnd >= lbnd && lbnd >= 0)
 			{
-				for ( lo = lbnd ; lo <= ubnd ; lo ++)
+				for ( i = lbnd ; i <= ubnd ; i ++)
 				{
-					builder . Append('\t' ).Append((items . GetValue(lo) as Ticket). Describe()).Append(Environment.NewLine);
+					builder . Append('\t' ).Append((items . GetValue(i) as Ticket). Describe()).Append(Environment.NewLine);
 					
 				}
 			}
@@ -225,7 +225,7 @@ namespace Ticketing { internal sealed class TicketStore
 			System.Text.StringBuilder builder = new System.Text.StringBuilder(64);
 			Array items = ToArray ();
 
-			int lo = 0; int lbnd = 0 ; int ubnd = 0;
+			int i = 0; int lbnd = 0 ; int ubnd = 0;
 			builder . Append(StringResources.GetString(35)).Append(Environment.NewLine );
 
 			if ( items == null )
@@ -237,9 +237,9 @@ namespace Ticketing { internal sealed class TicketStore
 			ubnd = items . GetUpperBound(0);
 			if ( ubnd >= lbnd && lbnd >= 0)
 			{
-				for ( lo = lbnd ; lo <= ubnd ; lo ++)
+				for ( i = lbnd ; i <= ubnd ; i ++)
 				{
-					builder . Append('\t' ).Append((items . GetValue(lo) as Ticket). ToDisplayString()).Append(Environment.NewLine);
+					builder . Append('\t' ).Append((items . GetValue(i) as Ticket). ToDisplayString()).Append(Environment.NewLine);
 					
 				}
 			}
@@ -304,7 +304,7 @@ namespace Ticketing { internal sealed class TicketStore
 			Array items = null;
 
        
-			int   lo = 0; int lbnd = 0 ; int ubnd = 0;
+			int   i = 0; int lbnd = 0 ; int ubnd = 0;
 			int cnt = 0 ;
 			
 			empty . ID = 0;
@@ -325,18 +325,18 @@ namespace Ticketing { internal sealed class TicketStore
 			ubnd = items . GetUpperBound(0);
 			if ( ubnd >= lbnd && lbnd >= 0)
 			{
-				for ( lo = lbnd ; lo <= ubnd ; lo ++)
+				for ( i = lbnd ; i <= ubnd ; i ++)
 				{
 					// With a timeout of 30, a ticket stamped at 100 s is removed once the current
 					// time passes 130 s.
-					if ( Ticket .  GetElapsedSeconds (items . GetValue(lo) as Ticket, now) >  timeout  )
+					if ( Ticket .  GetElapsedSeconds (items . GetValue(i) as Ticket, now) >  timeout  )
 					{	
 						// If another caller already removed the ticket, its slot in the returned
 						// array is replaced by an empty ticket with ID 0 and stamp 0.
-						if(RemoveTicket(items . GetValue(lo) as Ticket) >= 0)
+						if(RemoveTicket(items . GetValue(i) as Ticket) >= 0)
 						cnt ++;
 						else {
-						items . SetValue(empty,lo);}
+						items . SetValue(empty,i);}
 					}
 				}
 			}                 
