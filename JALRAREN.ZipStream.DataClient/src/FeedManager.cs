@@ -75,7 +75,7 @@ namespace JALRAREN.ZipStream.DataClient
         {
             // DataFolder always ends in a backslash, so file names are appended directly, for
             // example ...\JALRARENTechnologies\ZalvaRa\ZalvaRa.db.
-            DataFolder = String.Format(@"{0}\{1}\", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString(), @"JALRARENTechnologies\ZalvaRa");
+            DataFolder = String.Format(@"{0}\{1}\", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), @"JALRARENTechnologies\ZalvaRa");
             // Pooling is off, so closing a connection releases the file rather than returning it
             // to a pool.
             _sqliteConn = new SQLiteConnection(String.Format(@"Data Source={0}{1};Pooling=false;", DataFolder, _databaseName + _databaseExtension), true);

@@ -74,7 +74,7 @@ namespace JALRAREN.ZipStream.SetupManager
         {
             // The service executable lives under the machine-wide application data folder, while
             // the batch scripts below are taken from Program Files.
-            string exePath = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString()}\\{"JALRARENTechnologies\\ZalvaRa"}\\{_localDataServiceName}.exe";
+            string exePath = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)}\\{"JALRARENTechnologies\\ZalvaRa"}\\{_localDataServiceName}.exe";
             try
             {
                 ProcessStartInfo processStartInfo = new ProcessStartInfo(exePath)
@@ -111,7 +111,7 @@ namespace JALRAREN.ZipStream.SetupManager
 
         private static void OpenExampleFile()
         {
-            var path = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString()}\\{"JALRARENTechnologies\\ZalvaRa"}\\{"DataExamples"}.xlsx";
+            var path = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)}\\{"JALRARENTechnologies\\ZalvaRa"}\\{"DataExamples"}.xlsx";
             try
             {
                 // Starting a workbook path through the shell opens it with whatever program is
@@ -123,7 +123,7 @@ namespace JALRAREN.ZipStream.SetupManager
 
         private static void OpenWelcomeFile()
         {
-            var path = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString()}\\{"JALRARENTechnologies\\ZalvaRa"}\\{"Welcome"}.xlsx";
+            var path = $"{Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)}\\{"JALRARENTechnologies\\ZalvaRa"}\\{"Welcome"}.xlsx";
             try
             {
                 Process.Start(path);
@@ -154,7 +154,7 @@ namespace JALRAREN.ZipStream.SetupManager
         {
             try
             {
-                string path = $"{Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToString()}\\{"ZalvaRa"}\\{"RegisterUser_ZalvaRa"}.bat";
+                string path = $"{Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)}\\{"ZalvaRa"}\\{"RegisterUser_ZalvaRa"}.bat";
                 ProcessStartInfo processInfo = new ProcessStartInfo();
                 processInfo.WindowStyle = ProcessWindowStyle.Hidden;
                 processInfo.FileName = path;
@@ -169,7 +169,7 @@ namespace JALRAREN.ZipStream.SetupManager
         {
             try
             {
-                string path = $"{Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToString()}\\{"ZalvaRa"}\\{"UnregisterUser_ZalvaRa"}.bat";
+                string path = $"{Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)}\\{"ZalvaRa"}\\{"UnregisterUser_ZalvaRa"}.bat";
                 ProcessStartInfo processInfo = new ProcessStartInfo();
                 processInfo.WindowStyle = ProcessWindowStyle.Hidden;
                 processInfo.FileName = path;

@@ -62,7 +62,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             // Resolves to the common application data folder plus
             // "JALRARENTechnologies\ZalvaRa\" with a trailing backslash, so the log path
             // below gets a doubled separator.
-            this.JALRARENDataFolder = string.Format("{0}\\{1}\\", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString(), "JALRARENTechnologies\\ZalvaRa");
+            this.JALRARENDataFolder = string.Format("{0}\\{1}\\", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "JALRARENTechnologies\\ZalvaRa");
             ClearLog();
             try
             {
