@@ -380,25 +380,25 @@ namespace JALRAREN.ZipStream.DataClient
             {
                 using (SQLiteConnection sqliteConn = new SQLiteConnection(String.Format(@"Data Source={0};Pooling=false;", filePath), true))
                 {
-                sqliteConn.SetPassword(Key);
-                sqliteConn.Open();
-                using (SQLiteCommand cmd = sqliteConn.CreateCommand())
-                {
-                    cmd.CommandText = "SELECT * FROM Settings";
-                    cmd.CommandType = CommandType.Text;
-                    DataTable dtSettings = new DataTable();
-                    using (var reader = cmd.ExecuteReader())
+                    sqliteConn.SetPassword(Key);
+                    sqliteConn.Open();
+                    using (SQLiteCommand cmd = sqliteConn.CreateCommand())
                     {
-                        dtSettings.Load(reader);
+                        cmd.CommandText = "SELECT * FROM Settings";
+                        cmd.CommandType = CommandType.Text;
+                        DataTable dtSettings = new DataTable();
+                        using (var reader = cmd.ExecuteReader())
+                        {
+                            dtSettings.Load(reader);
+                        }
+                        foreach (DataRow row in dtSettings.Rows)
+                            if (dtSettings.Columns.Count == 3)
+                                listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), false, ""));
+                            else if (dtSettings.Columns.Count == 4)
+                                listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), ""));
+                            else
+                                listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), row[4].ToString()));
                     }
-                    foreach (DataRow row in dtSettings.Rows)
-                        if (dtSettings.Columns.Count == 3)
-                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), false, ""));
-                        else if (dtSettings.Columns.Count == 4)
-                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), ""));
-                        else
-                            listDatabaseSettings.Add(new DatabaseSetting(row[0].ToString(), row[1].ToString(), row[2].ToString(), Convert.ToBoolean(row[3]), row[4].ToString()));
-                }
                 }
             }
             catch (Exception) { }
