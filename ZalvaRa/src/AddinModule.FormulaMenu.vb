@@ -184,7 +184,6 @@ Partial Public Class AddinModule
             ' warning state is left alone.
             If Not UDF.DataWarnDate = UDF.DataLastUpdate Then
                 ' reset warning date if server date is different then current warning date
-                '     DATAUPDATECHECK STDLM1-11
                 UDF.DataWarnDate = UDF.DataLastUpdate
                 ' DataWarn = 1 means the reminder may show. Other values keep it from showing
                 ' until the update date changes.

@@ -414,7 +414,7 @@ Public Class InsertZipList
 
             'County
 
-            'Cause display only counties that are available on the selected state. bug: 09/21/2010
+            'Cause display only counties that are available on the selected state.
             If UDF.Canada_flg Then
                 If UCase(feedsource) = "JALRARENZIPCODEPREMIUM" Then
                     Sql.Append(String.Format("SELECT Distinct CountyName From JALRARENZipCodePremium WHERE StateFullName = '{0}' Union Select Distinct CountyName From JALRARENCanada WHERE StateFullName = '{0}' Order By CountyName ASC", stateText))
