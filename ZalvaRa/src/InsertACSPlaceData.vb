@@ -62,7 +62,7 @@ Public Class InsertACSPlaceData
     ''' <summary>
     ''' The OKButton clicked
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         GetData()
     End Sub
 
@@ -70,7 +70,7 @@ Public Class InsertACSPlaceData
     ''' <summary>
     ''' The CancelButton clicked
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 

@@ -33,15 +33,15 @@ Public Class InsertFindZip
             _FeedName = value
         End Set
     End Property
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs) Handles btnOK.Click
         GetData()
     End Sub
 
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
-    Private Sub InsertCountyData_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub InsertFindZip_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         BindDataFeeds()
 
     End Sub

@@ -44,13 +44,13 @@ Public Class InsertJALRARENDistance2WP
     ''' <summary>
     ''' Also runs when Enter is pressed, because btnOK is the form's AcceptButton.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         'Yes, what we want to do is open datafeed
         'and then paste in the returned data
         GetData()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -234,7 +234,7 @@ Public Class InsertJALRARENDistance2WP
     Private Sub cmbDistanceIn_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbDistanceIn.SelectedIndexChanged
     End Sub
 
-    Private Sub InsertJALRARENClosestZip_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub InsertJALRARENDistance2WP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 

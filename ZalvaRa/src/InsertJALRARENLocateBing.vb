@@ -38,11 +38,11 @@ Public Class InsertJALRARENLocateBing
         End Set
     End Property
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         GetData()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -260,7 +260,7 @@ Public Class InsertJALRARENLocateBing
         Label2.Enabled = Not Option2.Checked
     End Sub
 
-    Private Sub Button1_Click_2(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Using frm As New BingRouteSettings
                 frm.ShowDialog()

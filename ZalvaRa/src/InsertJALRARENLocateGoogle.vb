@@ -36,7 +36,7 @@ Public Class InsertJALRARENLocateGoogle
             _FeedName = value
         End Set
     End Property
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         ' The demo notice is only a warning, and the formula is built anyway.
         If UserSession.IsGoogleInDemo And UDF.IsRegistered Then
             MsgBox("Google functions are running in demo mode with a 500 request maximium per session.  " &
@@ -45,7 +45,7 @@ Public Class InsertJALRARENLocateGoogle
         End If
         GetData()
     End Sub
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
     Private Sub GetData()
@@ -536,7 +536,7 @@ Public Class InsertJALRARENLocateGoogle
         End If
     End Sub
 
-    Private Sub Button1_Click_2(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Dim gSettings As New GoogleRouteSettings()
             gSettings.ShowDialog()

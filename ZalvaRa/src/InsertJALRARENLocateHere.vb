@@ -33,7 +33,7 @@ Public Class InsertJALRARENLocateHere
         End Set
     End Property
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         If UserSession.IsHereInDemo = True And UDF.IsRegistered = True Then
             MsgBox("HERE functions are running in demo mode with a 500 request maximium per session.  " &
                     "You must register ZalvaRa with an account having an active data maintenance " &
@@ -42,7 +42,7 @@ Public Class InsertJALRARENLocateHere
         GetData()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -484,7 +484,7 @@ Public Class InsertJALRARENLocateHere
 
     End Sub
 
-    Private Sub Button1_Click_2(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Dim Route As New HereRouteSettings
             Route.ShowDialog()

@@ -40,11 +40,11 @@ Public Class InsertJALRARENRouteBing
         End Set
     End Property
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         GetData()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -286,7 +286,7 @@ ErrHnd:
         CheckBox2.Checked = RegistryHelper.GetValue("RouteTextBing") = "1"
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Using frm As New BingRouteSettings
                 frm.ShowDialog()

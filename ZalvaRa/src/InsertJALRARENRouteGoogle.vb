@@ -40,7 +40,7 @@ Public Class InsertJALRARENRouteGoogle
         End Set
     End Property
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         ' The demo notice is only a warning; the formula is built anyway.
         If UserSession.IsGoogleInDemo And UDF.IsRegistered Then
             MsgBox("Google functions are running in demo mode with a 500 request maximium per session.  " &
@@ -50,7 +50,7 @@ Public Class InsertJALRARENRouteGoogle
         GetData()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -263,7 +263,7 @@ ErrHnd:
         CheckBox2.Checked = RegistryHelper.GetValue("RouteTextGoogle") = "1"
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Using frm As New GoogleRouteSettings
                 frm.ShowDialog()

@@ -45,7 +45,7 @@ Public Class InsertJALRARENRouteHere
         End Set
     End Property
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
 
         ' Shown only when demo mode and registration are both set. The formula is still built
         ' afterwards.
@@ -57,7 +57,7 @@ Public Class InsertJALRARENRouteHere
 
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
 
         Me.Close()
 
@@ -565,7 +565,7 @@ ErrHnd:
 
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
         Try
 

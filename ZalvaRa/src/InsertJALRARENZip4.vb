@@ -46,14 +46,11 @@ Public Class InsertJALRARENZip4
 	Private _objApp As Excel._Application
 
 
-	''' <summary>
-	''' This handles btnOK. The settings button Button1 is handled by Button1_Click_2.
-	''' </summary>
-	Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+	Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
 		GetData()
 	End Sub
 
-	Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+	Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
 		Me.Close()
 	End Sub
 
@@ -455,7 +452,7 @@ Public Class InsertJALRARENZip4
 		End If
 	End Sub
 
-	Private Sub Button1_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 		Try
 			' Launch the datafeed settings form
 			Dim frm As New JALRARENGeoDataSettings

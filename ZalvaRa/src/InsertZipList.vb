@@ -39,7 +39,7 @@ Public Class InsertZipList
         End Set
     End Property
 
-	Private Sub Button1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnOK.Click
+	Private Sub btnOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnOK.Click
 		On Error Resume Next
 		' The choices are stored after GetData returns, whatever its outcome, and the next dialog
 		' starts from them.
@@ -54,11 +54,11 @@ Public Class InsertZipList
 
 	End Sub
 	
-	Private Sub Button2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
+	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
 	    Me.Close()
 	End Sub
 	
-	Private Sub InsertCountyData_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+	Private Sub InsertZipList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Call BindDataFeeds()
 	End Sub
 	
@@ -523,7 +523,7 @@ Public Class InsertZipList
 
 	End Sub
 	
-	Private Sub cmbCounty_SelectedIndexChanged1(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbCounty.SelectedIndexChanged
+	Private Sub cmbCounty_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbCounty.SelectedIndexChanged
 		Dim feedsource As String
         feedsource = UserSession.FeedDataTableName
 
