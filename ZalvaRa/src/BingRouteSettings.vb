@@ -19,9 +19,9 @@ Public Class BingRouteSettings
         End Set
     End Property
     ''' <summary>
-    ''' Wired to btnOK, despite its name. Every value is written to UDF before the form closes.
+    ''' Every value is written to UDF before the form closes.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         If CheckBox1.Checked = True Then
             UDF.BingAvoidHighways = 1
@@ -226,11 +226,11 @@ Public Class BingRouteSettings
         Me.Hide()
     End Sub
 
-    Private Sub BingKey_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub BingRouteSettings_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Dim frmBK As New BingKey
             frmBK.ShowDialog()
@@ -278,7 +278,7 @@ Public Class BingRouteSettings
 
     End Sub
 
-    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbMapStyle.SelectedIndexChanged
+    Private Sub cmbMapStyle_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbMapStyle.SelectedIndexChanged
 
     End Sub
 
@@ -286,7 +286,7 @@ Public Class BingRouteSettings
 
     End Sub
 
-    Private Sub CheckBox6_CheckedChanged(sender As Object, e As EventArgs) Handles chkFixedEnd.CheckedChanged
+    Private Sub chkFixedEnd_CheckedChanged(sender As Object, e As EventArgs) Handles chkFixedEnd.CheckedChanged
 
         If Me.chkFixedEnd.Checked = True Then
             chkRouteOptimize.Text = "Optimize Routes (4 or More Stops)"

@@ -32,7 +32,7 @@ Public Class DataWarn
     ''' <summary>
     ''' The setting is written on every OK, so clearing the box turns the notice back on.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         'Set registry value to disable data warning
         If Me.Check1.Checked = True Then

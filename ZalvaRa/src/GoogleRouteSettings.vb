@@ -10,7 +10,7 @@ Public Class GoogleRouteSettings
     ''' <summary>
     ''' Handles OK. Each option is saved to udf as 1 when checked and 0 otherwise.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         If chkRouteOptimize.Checked = True Then
             udf.RouteOptimizeGoogle = 1
         Else
@@ -190,7 +190,7 @@ Public Class GoogleRouteSettings
         Me.Hide()
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
             Dim myApiKey As New GoogleApiKey
             myApiKey.ShowDialog()

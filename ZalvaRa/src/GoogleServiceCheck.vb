@@ -51,7 +51,7 @@ Public Class GoogleServiceCheck
 
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs) Handles btnOK.Click
         ' Hide rather than Close keeps the form instance and its grid alive for the caller.
         Me.Hide()
     End Sub

@@ -25,7 +25,7 @@ Public Class HereRouteSettings
     ''' Copies each option into UDF as a 1/0 flag. Only OK writes UDF; Cancel leaves the stored
     ''' settings unchanged.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         If Me.chkRouteOptimize.Checked Then
             UDF.RouteOptimizeHere = 1
@@ -208,7 +208,7 @@ Public Class HereRouteSettings
     ''' <summary>
     ''' The key dialog is modal; any failure opening it is reported rather than thrown into Excel.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
             Dim _settingsForm As New HereApiKey
             _settingsForm.ShowDialog()
