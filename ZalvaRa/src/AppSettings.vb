@@ -47,7 +47,7 @@ Public Class AppSettings
 
     End Sub
 
-    Private Sub DataWarn_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub AppSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 
@@ -59,10 +59,10 @@ Public Class AppSettings
     End Sub
 
     ''' <summary>
-    ''' This handles cmdSettings (the MapPoint button), not Button3, and is the only handler that
-    ''' passes the add-in and Excel application on.
+    ''' cmdSettings is the MapPoint button. This is the only handler that passes the add-in and
+    ''' Excel application on.
     ''' </summary>
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSettings.Click
+    Private Sub cmdSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSettings.Click
         Dim frm As New RouteSettings(_addin, _objApp)
         frm.ShowDialog()
 
@@ -92,7 +92,7 @@ Public Class AppSettings
     ''' <summary>
     ''' Button3 is the Bing Maps button.
     ''' </summary>
-    Private Sub Button3_Click_1(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Try
             Dim frm As New BingRouteSettings()
             frm.ShowDialog()
@@ -117,10 +117,7 @@ Public Class AppSettings
         End Try
     End Sub
 
-    ''' <summary>
-    ''' This handles cmdMaptitude despite its name.
-    ''' </summary>
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles cmdMaptitude.Click
+    Private Sub cmdMaptitude_Click(sender As Object, e As EventArgs) Handles cmdMaptitude.Click
         Try
             Dim frm As New RouteSettingsMaptitude()
             frm.ShowDialog()
