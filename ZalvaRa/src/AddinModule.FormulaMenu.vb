@@ -280,7 +280,7 @@ Partial Public Class AddinModule
         JALRARENLocateHere()
     End Sub
 
-    Private Sub cmbtnLocateHere_Click_1(sender As Object) Handles cmbtnLocateHere.Click
+    Private Sub cmbtnLocateHere_Click(sender As Object) Handles cmbtnLocateHere.Click
         'Call the Locate a market function
         JALRARENLocateHere()
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class AddinModule
         JALRARENLocateGoogle()
     End Sub
 
-    Private Sub cmbtnLocateGoogle_Click_1(sender As Object) Handles cmbtnLocateGoogle.Click
+    Private Sub cmbtnLocateGoogle_Click(sender As Object) Handles cmbtnLocateGoogle.Click
         'Call the Locate a market function
         JALRARENLocateGoogle()
     End Sub
