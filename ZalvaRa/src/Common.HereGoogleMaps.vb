@@ -219,26 +219,26 @@ Partial Public Class Common
 
             End Select
 
-            Dim ActMapLoad As Boolean = False
+            Dim geocode As Boolean = False
             ' And binds tighter than Or, so this is (Not LatLon And Not NA) Or NA, which reduces
-            ' to Not LatLon Or NA. If every stop is a coordinate pair, ActMapLoad is False; if any
+            ' to Not LatLon Or NA. If every stop is a coordinate pair, geocode is False; if any
             ' stop is an address, it is True.
-            If Not LatLon And Not NA Or NA Then ActMapLoad = True
+            If Not LatLon And Not NA Or NA Then geocode = True
 
-            Dim noGeometry As Boolean = False
+            Dim fromCache As Boolean = False
 
             'Make a temp file name
             Dim sTempFolder As String = System.IO.Path.GetTempPath
             ' All three map functions write to this same temp file name, and each call overwrites
             ' the last one's file.
             fileMapPath = sTempFolder & "ZalvaRaRoute.bmp"
-            Dim strTruck As String = ""
+            Dim routingError As String = ""
 
-            mStaticDrivingMap = UserSession.HereApi.RoutingMap(strTruck, noGeometry, UrlParam, "", CStr(UDF.HereMapStyle), UriSize, "JALRARENZipCodePremium", "car", "fast", ActMapLoad, False, False)
-            ' A non-empty strTruck after the call counts as failure and is shown as the reason,
+            mStaticDrivingMap = UserSession.HereApi.RoutingMap(routingError, fromCache, UrlParam, "", CStr(UDF.HereMapStyle), UriSize, "JALRARENZipCodePremium", "car", "fast", geocode, False, False)
+            ' A non-empty routingError after the call counts as failure and is shown as the reason,
             ' even if an image came back.
-            If mStaticDrivingMap Is Nothing Or strTruck <> "" Then
-                MsgBox(String.Format("Could not create Routing Map: {0}", strTruck))
+            If mStaticDrivingMap Is Nothing Or routingError <> "" Then
+                MsgBox(String.Format("Could not create Routing Map: {0}", routingError))
             Else
                 'Save Bitmap for cross-check
                 mStaticDrivingMap.Save(fileMapPath, ImageFormat.Bmp)
@@ -278,7 +278,7 @@ Partial Public Class Common
         Dim FileName As String
         Dim UriSize As String
         Dim loc As Integer
-        Dim noGeometry As Boolean = True
+        Dim geocode As Boolean = True
         Dim ex As Exception
         Dim mStaticMap As Image
         Dim fileMapPath As String
@@ -322,8 +322,8 @@ Partial Public Class Common
                         a = CDbl(a)
                         b = CDbl(b)
                         location = a & "," & b
-                        ' Only coordinate input turns noGeometry off. Plain addresses keep True.
-                        noGeometry = False
+                        ' Only coordinate input turns geocode off. Plain addresses keep True.
+                        geocode = False
                     Else
                         ' If the halves are not both numeric, City is dropped and only WPoint is
                         ' used.
@@ -371,8 +371,8 @@ Partial Public Class Common
                     UriSize = "400,400"
             End Select
 
-            Dim avoidFreeways As Boolean = False
-            Dim mapTitle As String = ""
+            Dim fromCache As Boolean = False
+            Dim errorMessage As String = ""
 
             'Make a temp file name
             Dim sTempFolder As String = System.IO.Path.GetTempPath
@@ -381,7 +381,7 @@ Partial Public Class Common
 
             ' There is no check for Nothing here. A missing image makes the Save call throw, which
             ' ends in the catch-all message.
-            mStaticMap = UserSession.HereApi.LocationMap(mapTitle, avoidFreeways, location, CStr(UDF.HereMapStyle), UriSize, "JALRARENZipCodePremium", "car", "fast", noGeometry, False, False)
+            mStaticMap = UserSession.HereApi.LocationMap(errorMessage, fromCache, location, CStr(UDF.HereMapStyle), UriSize, "JALRARENZipCodePremium", "car", "fast", geocode, False, False)
 
             'Save Bitmap for cross-check
             mStaticMap.Save(fileMapPath, ImageFormat.Bmp)
@@ -514,8 +514,8 @@ Partial Public Class Common
                     strMapType = "roadmap"
             End Select
 
-            Dim avoidFreeways As Boolean = False
-            Dim mapTitle As String = ""
+            Dim fromCache As Boolean = False
+            Dim errorMessage As String = ""
 
             'Make a temp file name
             Dim sTempFolder As String = System.IO.Path.GetTempPath
@@ -524,7 +524,7 @@ Partial Public Class Common
             ' overwrites it.
             fileMapPath = sTempFolder & "ZalvaRaRoute.bmp"
 
-            mStaticMap = UserSession.GoogleMapsApi.LocationMap(mapTitle, avoidFreeways, location, strMapType, UriSize, False)
+            mStaticMap = UserSession.GoogleMapsApi.LocationMap(errorMessage, fromCache, location, strMapType, UriSize, False)
 
             'Save Bitmap for cross-check
             mStaticMap.Save(fileMapPath, ImageFormat.Bmp)

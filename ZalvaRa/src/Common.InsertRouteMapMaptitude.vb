@@ -295,13 +295,13 @@ Partial Public Class Common
 
             Dim fuelCostTall As Double = 0.0
             fuelCostTall = UDF.CostFuelMaptitude
-            Dim useExactSpeeds As Boolean = False
+            Dim includeStops As Boolean = False
 
-            If UDF.StopForMaptitude = 1 Then useExactSpeeds = True
+            If UDF.StopForMaptitude = 1 Then includeStops = True
 
             stopSeconds = UDF.StopTimeMaptitude
 
-            Dim StopAfterSeconds As Integer
+            Dim stopAfterMinutes As Integer
 
             Dim stopAfterStr As Double = UDF.CityMPGMaptitude
 
@@ -313,7 +313,7 @@ Partial Public Class Common
             ' example, "01:30" gives 90. Text that is not a valid time raises an error here,
             ' which the Catch reports.
             T2 = CDate(Date.Today & " " & UDF.StopAfterMaptitude)
-            StopAfterSeconds = DateDiff(DateInterval.Minute, T1, T2)
+            stopAfterMinutes = DateDiff(DateInterval.Minute, T1, T2)
 
             Dim checkAtTime As Boolean = False
 
@@ -326,16 +326,16 @@ Partial Public Class Common
             Dim costTP As Boolean = False
             If UDF.CostTypeMaptitude = 1 Then costTP = True
 
-            Dim includeSpeeds As Boolean = True
+            Dim saveMap As Boolean = True
             Dim showSummary As Boolean = False
 
             ' Output codes 6, 7 and 8 ask for a route summary.
             If Output = 6 Or Output = 7 Or Output = 8 Then showSummary = True
 
             Dim rtePath As RoutePath = UserSession.Maptitude.GetRoute(arC, init, rOptim, loopFlag, stW,
-                enW, flexibleWind, useExactSpeeds, stopSeconds, StopAfterSeconds,
+                enW, flexibleWind, includeStops, stopSeconds, stopAfterMinutes,
                 fuelCostTall, fuelEconomyUnitsTall, cityMPGMaptitude, highwayMPGMaptitude, checkAtTime,
-                at_time, costTP, fixedRateTall, includeSpeeds, showSummary)
+                at_time, costTP, fixedRateTall, saveMap, showSummary)
 
             sw.Stop()
 

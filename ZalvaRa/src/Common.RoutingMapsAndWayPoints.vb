@@ -33,10 +33,10 @@ Partial Public Class Common
                 MapSize = "400,400"
         End Select
 
-        Dim Metric As Boolean = True
+        Dim geocode As Boolean = True
         Dim Cache As Boolean = False
         Dim ErrMsg As String = ""
-        Dim MapImage = UserSession.HereApi.RoutingMap(ErrMsg, Cache, WPoints.ToArray(), polyline, CStr(UDF.HereMapStyle), MapSize, "JALRARENZipCodePremium", "car", "fast", Metric, False, False)
+        Dim MapImage = UserSession.HereApi.RoutingMap(ErrMsg, Cache, WPoints.ToArray(), polyline, CStr(UDF.HereMapStyle), MapSize, "JALRARENZipCodePremium", "car", "fast", geocode, False, False)
         ' Both map providers write the same temp file, and each insert overwrites it.
         ' LinkToFile:=False embeds a copy, so pictures already on the sheet are unaffected.
         Dim filepath As String = Path.GetTempPath() & "ZalvaRaRoute.bmp"
