@@ -171,9 +171,9 @@ Partial Public Class AddinModule
 
             ' FirstOrDefault gives Nothing when no setting is international. One international
             ' database anywhere in the session skips the whole data-age check.
-            Dim iso_db = (From m In dbs Where m.IsInternational).FirstOrDefault
+            Dim internationalDb = (From m In dbs Where m.IsInternational).FirstOrDefault
 
-            If iso_db IsNot Nothing Then
+            If internationalDb IsNot Nothing Then
                 Exit Sub
             End If
 

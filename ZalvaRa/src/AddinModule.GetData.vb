@@ -21,15 +21,15 @@ Partial Public Class AddinModule
     Public Function GetData(ByRef objExcel As Excel.Application,
                             Optional ByVal RunUpdate As Boolean = True) As Boolean
 
-        Dim bflag As Boolean
+        Dim firstColumnWarned As Boolean
         Dim lRowCount As Long
 
         Dim strRngFIL As String
         Dim objRngFIL As Excel.Range
         Dim lFILRowStart As Long
         Dim lFILColStart As Long
-        Dim lHRowIndex As Long
-        Dim lHColIndex As Long
+        Dim lHeadingCol As Long
+        Dim lHeadingRow As Long
         Dim lDFLRowStart As Long
         Dim lDFLRowEnd As Long
         Dim lDFLColStart As Long
@@ -53,8 +53,8 @@ Partial Public Class AddinModule
         Dim Temp As String
         Dim Temp2 As String
         Dim Temp3 As String
-        Dim Type3 As Boolean
-        Dim Type2 As Boolean
+        Dim applyFormatting As Boolean
+        Dim showHeadings As Boolean
 
         Dim v11Rows As Long = 1048576
         Dim v11Columns As Long = 16384
@@ -115,11 +115,10 @@ Partial Public Class AddinModule
             ' ***********************
             UserSession.FirstIndexLocation = objExcel.ActiveCell.Address
 
-            ' FieldCount sets the size of the data block. Type2 asks for headings and Type3 asks
-            ' for data formatting.
+            ' FieldCount sets the size of the data block.
             FieldCount = UserSession.NumberOfFields
-            Type2 = UserSession.Headings
-            Type3 = UserSession.Formatting
+            showHeadings = UserSession.Headings
+            applyFormatting = UserSession.Formatting
 
             ' FILRowStart
             ' FILColStart
@@ -187,7 +186,7 @@ Partial Public Class AddinModule
 
             If UserSession.IndexList = UserSession.IndexType.Columns Then
 
-                If Type2 Then
+                If showHeadings Then
                     ' With headings, the block starts one row above the first index so that this
                     ' row can hold the headings. The fields fill the FieldCount columns right of
                     ' the index. For example, an index at C5 with 3 fields and headings gives rows
@@ -227,7 +226,7 @@ Increase_Row_End_Value:
             End If
 
             If UserSession.IndexList = UserSession.IndexType.Rows Then
-                If Type2 Then
+                If showHeadings Then
                     ' Row lists mirror column lists. Headings go one column left of the first
                     ' index, and the fields fill the FieldCount rows below the index row.
                     lDFLColStart = lFILColStart - 1
@@ -270,17 +269,17 @@ Increase_Col_End_Value:
                     If lTmpHeadingRow = 0 Then
                         MsgBox("Headings will not be shown since you have a data reference in the first row of the spreadsheet!", MsgBoxStyle.Exclamation, "Headings Will Not Fit")
                         lTmpHeadingRow = 1
-                        Type2 = False
+                        showHeadings = False
                     End If
 
-                    ' The inner loop restarts at column 0 on every row, so bflag keeps the
-                    ' first-column warning to a single message.
-                    If bflag = False Then
+                    ' The inner loop restarts at column 0 on every row, so firstColumnWarned keeps
+                    ' the first-column warning to a single message.
+                    If firstColumnWarned = False Then
                         If lTmpHeadingCol = 0 Then
-                            bflag = True
+                            firstColumnWarned = True
                             MsgBox("Headings will not be shown since you have a data reference in the first column of the spreadsheet!", MsgBoxStyle.Exclamation, "Headings Will Not Fit")
                             lTmpHeadingCol = 1
-                            Type2 = False
+                            showHeadings = False
                         End If
                     End If
 
@@ -297,25 +296,23 @@ Increase_Col_End_Value:
 
 Merged_Cells_Cleared:
 
-            ' lHColIndex holds the heading row number, and the data block then starts on the row
-            ' below it.
-            If Type2 = True And UserSession.IndexList = UserSession.IndexType.Columns Then
-                lHColIndex = lDFLRowStart
+            ' The data block then starts on the row below the heading row.
+            If showHeadings = True And UserSession.IndexList = UserSession.IndexType.Columns Then
+                lHeadingRow = lDFLRowStart
                 lDFLRowStart = lDFLRowStart + 1
             End If
 
-            ' lHRowIndex holds the heading column number, and the data block then starts in the
-            ' column to its right.
-            If Type2 = True And UserSession.IndexList = UserSession.IndexType.Rows Then
-                lHRowIndex = lDFLColStart
+            ' The data block then starts in the column to the right of the heading column.
+            If showHeadings = True And UserSession.IndexList = UserSession.IndexType.Rows Then
+                lHeadingCol = lDFLColStart
                 lDFLColStart = lDFLColStart + 1
             End If
 
             strD = ColumnLetter(lDFLColStart)
             strD2 = ColumnLetter(lDFLColEnd)
 
-            If Type2 = True And UserSession.IndexList = UserSession.IndexType.Columns Then
-                objExcel.Workbooks(wbName).Worksheets(wsName).Rows(lHColIndex).RowHeight = 18
+            If showHeadings = True And UserSession.IndexList = UserSession.IndexType.Columns Then
+                objExcel.Workbooks(wbName).Worksheets(wsName).Rows(lHeadingRow).RowHeight = 18
 
                 ' Headings follow the entries in FieldList, while the block width came from
                 ' NumberOfFields. Entries of "- - -" get no text but still take a column slot and
@@ -323,7 +320,7 @@ Merged_Cells_Cleared:
                 For lD = 0 To UBound(FieldList)
                     lTmpHeadingRow = lDFLColStart + lD
                     If Not FieldList(lD) = "- - -" Then
-                        objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHColIndex, lTmpHeadingRow) = FieldList(lD)
+                        objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHeadingRow, lTmpHeadingRow) = FieldList(lD)
                         objExcel.Workbooks(wbName).Worksheets(wsName).Columns(lTmpHeadingRow).ColumnWidth = 15
                     Else
                         objExcel.Workbooks(wbName).Worksheets(wsName).Columns(lTmpHeadingRow).ColumnWidth = 15
@@ -331,15 +328,15 @@ Merged_Cells_Cleared:
                 Next lD
             End If
 
-            If Type2 = True And UserSession.IndexList = UserSession.IndexType.Rows Then
-                objExcel.Workbooks(wbName).Worksheets(wsName).Columns(lHRowIndex).ColumnWidth = 15
+            If showHeadings = True And UserSession.IndexList = UserSession.IndexType.Rows Then
+                objExcel.Workbooks(wbName).Worksheets(wsName).Columns(lHeadingCol).ColumnWidth = 15
 
                 ' lTmpHeadingCol holds a row number here. Placeholder entries still take a row
                 ' slot and its height.
                 For lD = 0 To UBound(FieldList)
                     lTmpHeadingCol = lDFLRowStart + lD
                     If Not FieldList(lD) = "- - -" Then
-                        objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingCol, lHRowIndex) = FieldList(lD)
+                        objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingCol, lHeadingCol) = FieldList(lD)
                         objExcel.Workbooks(wbName).Worksheets(wsName).Rows(lTmpHeadingCol).RowHeight = 18
                     Else
                         objExcel.Workbooks(wbName).Worksheets(wsName).Rows(lTmpHeadingCol).RowHeight = 18
@@ -349,7 +346,7 @@ Merged_Cells_Cleared:
 
 
             ' Only entries that are not placeholders get the bold 7-point centered heading format.
-            If Type2 Then
+            If showHeadings Then
                 lTmpHeadingRow = lDFLColStart
                 lTmpHeadingCol = lDFLRowStart
 
@@ -358,7 +355,7 @@ Merged_Cells_Cleared:
                         lTmpHeadingRow = lDFLColStart + lD
 
                         If Not FieldList(lD) = "- - -" Then
-                            With objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHColIndex, lTmpHeadingRow).Font
+                            With objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHeadingRow, lTmpHeadingRow).Font
                                 .FontStyle = "Bold"
                                 .size = 7
                                 .Strikethrough = False
@@ -370,7 +367,7 @@ Merged_Cells_Cleared:
                                 .ColorIndex = xlAutomatic
                             End With
 
-                            With objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHColIndex, lTmpHeadingRow)
+                            With objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lHeadingRow, lTmpHeadingRow)
                                 .HorizontalAlignment = xlCenter
                                 .VerticalAlignment = xlCenter
                                 .WrapText = True
@@ -383,7 +380,7 @@ Merged_Cells_Cleared:
                         End If
                     Next lD
                 Else
-                    strD = ColumnLetter(lHRowIndex)
+                    strD = ColumnLetter(lHeadingCol)
 
                     For lD = 0 To UBound(FieldList)
                         lTmpHeadingCol = lDFLRowStart + lD
@@ -419,7 +416,7 @@ Merged_Cells_Cleared:
             lTmpHeadingRow = lDFLColStart
             lTmpHeadingCol = lDFLRowStart
 
-            If Type3 Then
+            If applyFormatting Then
                 If UserSession.IndexList = UserSession.IndexType.Columns Then
                     For lD = 0 To UBound(FieldList)
                         lTmpHeadingRow = lDFLColStart + lD
@@ -463,7 +460,7 @@ Merged_Cells_Cleared:
                 End If
             End If
 
-            If Type3 Then
+            If applyFormatting Then
                 If UserSession.IndexList = UserSession.IndexType.Rows Then
                     For lD = 0 To UBound(FieldList)
                         lTmpHeadingCol = lDFLRowStart + lD
@@ -516,26 +513,26 @@ Merged_Cells_Cleared:
 
             strD = ColumnLetter(lDFLColStart)
             strD2 = ColumnLetter(lDFLColEnd)
-            ' lHRowIndex is only set for row lists with headings, and ColLetter is only used in
+            ' lHeadingCol is only set for row lists with headings, and ColLetter is only used in
             ' that branch.
-            ColLetter = ColumnLetter(lHRowIndex)
+            ColLetter = ColumnLetter(lHeadingCol)
 
             With objExcel.Workbooks(wbName).Worksheets(wsName)
 
                 ' This draws a medium outline around the heading row and the data block, and
                 ' removes the inside lines.
-                If (Type2 = True) And (UserSession.IndexList = UserSession.IndexType.Columns) Then
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = xlMedium
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = xlMedium
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = xlMedium
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlEdgeRight).Weight = xlMedium
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlInsideVertical).LineStyle = Excel.Constants.xlNone
-                    .Range(strD & lHColIndex & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlInsideHorizontal).LineStyle = Excel.Constants.xlNone
+                If (showHeadings = True) And (UserSession.IndexList = UserSession.IndexType.Columns) Then
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = xlMedium
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = xlMedium
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = xlMedium
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlEdgeRight).Weight = xlMedium
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlInsideVertical).LineStyle = Excel.Constants.xlNone
+                    .Range(strD & lHeadingRow & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(xlInsideHorizontal).LineStyle = Excel.Constants.xlNone
                 End If
 
                 ' For row lists, the outline starts at the heading column rather than at the first
                 ' data column.
-                If (Type2 = True) And (UserSession.IndexList = UserSession.IndexType.Rows) Then
+                If (showHeadings = True) And (UserSession.IndexList = UserSession.IndexType.Rows) Then
                     .Range(ColLetter & lDFLRowStart & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = xlMedium
                     .Range(ColLetter & lDFLRowStart & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = xlMedium
                     .Range(ColLetter & lDFLRowStart & ":" & strD2 & lDFLRowEnd & vbNullString).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = xlMedium

@@ -25,7 +25,7 @@ Partial Public Class AddinModule
 
 		Dim ActiveWorkbookName As String = ExcelApp.ActiveWorkbook.Name.ToString()
 		Dim ActiveSheetName As String = ExcelApp.ActiveSheet.Name.ToString()
-		Dim ActiveSheetLine As String = ""
+		Dim selectColumns As String = ""
 
 		Try
 
@@ -75,15 +75,15 @@ Partial Public Class AddinModule
 
 				attribarray = Split(SelectedFieldNames, ",")
 
-				ActiveSheetLine = ""
+				selectColumns = ""
 				For i = 0 To attribarray.Length - 1
 
 
 					If attribarray(i) <> "[- - -]" And InStr(1, attribarray(i), "Map -") = 0 Then
-						ActiveSheetLine = ActiveSheetLine & attribarray(i) & ","
+						selectColumns = selectColumns & attribarray(i) & ","
 					End If
 				Next
-				ActiveSheetLine = Left(ActiveSheetLine, Len(ActiveSheetLine) - 1)
+				selectColumns = Left(selectColumns, Len(selectColumns) - 1)
 
 				SelectedFeedTable = UserSession.ActiveDataFeed.FeedName
 				'If the SelectedFeedTable = JALRARENZipCode we need to recheck this.
@@ -91,7 +91,7 @@ Partial Public Class AddinModule
 					SelectedFeedTable = UserSession.FeedDataTableName
 				End If
 				sb = New StringBuilder("SELECT ")
-				sb.Append(ActiveSheetLine).Append(" FROM ").Append(SelectedFeedTable)
+				sb.Append(selectColumns).Append(" FROM ").Append(SelectedFeedTable)
 				sb.Append(" WHERE ").Append(UserSession.ActiveDataFeed.AvailableDataFields.FirstOrNew().FieldName)
 				' Quotes are doubled so that a ZIP containing an apostrophe stays inside the SQL
 				' literal. LIMIT 1 means only the first matching row is read.

@@ -29,7 +29,7 @@ Partial Public Class AddinModule
     Private Sub Master()
         LoadFeeds(False) 'macro gets the source feeds
 
-        Dim fieldCount As Integer
+        Dim indexCount As Integer
         Dim w As Integer
         Dim leftInsertCol As String
         Dim rightInsertCol As String
@@ -42,11 +42,11 @@ Partial Public Class AddinModule
         Dim startCol As Integer
         Dim MaxCols As Integer
         Dim MaxRows As Integer
-        Dim MaxValue As String
-        Dim leftIndexCol As Integer
-        Dim rightIndexCol As Integer
-        Dim topIndexRow As Integer
-        Dim bottomIndexRow As Integer
+        Dim cellValue As String
+        Dim blockFirstRow As Integer
+        Dim blockLastRow As Integer
+        Dim blockLastCol As Integer
+        Dim blockFirstCol As Integer
         Dim startFieldRow As Integer
         Dim startFieldCol As Integer
         Dim indexStartRow As Integer  'row index
@@ -68,7 +68,7 @@ Partial Public Class AddinModule
         Dim firstFieldStartRow As Integer
         Dim firstFieldStartCol As Integer
         Dim gstrFirstField As String
-        Dim rangeConst As Integer
+        Dim lastIndexPos As Integer
         Dim Excel_Version As String
 
         If ExcelApp.Workbooks.Count < 1 Then
@@ -174,19 +174,19 @@ Partial Public Class AddinModule
                     ' Reaching past the last sheet row means the index runs to the bottom of the
                     ' sheet, so the scan stops instead of reading beyond the grid.
                     If indexStartRow + i = (MaxRows + 1) Then
-                        rangeConst = MaxRows
+                        lastIndexPos = MaxRows
                         Exit For
 
 
                     Else
                         ' The scan starts one row below the first index cell, and the first empty
-                        ' cell ends the index, so rangeConst is the last filled row. Example:
-                        ' values in rows 5 to 9 with row 10 empty give rangeConst 9 and fieldCount
+                        ' cell ends the index, so lastIndexPos is the last filled row. Example:
+                        ' values in rows 5 to 9 with row 10 empty give lastIndexPos 9 and indexCount
                         ' 5.
-                        MaxValue = CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(indexStartRow + i, firstFieldStartCol).Value
+                        cellValue = CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(indexStartRow + i, firstFieldStartCol).Value
 
-                        If Trim(MaxValue) = "" Then
-                            rangeConst = indexStartRow + i - 1
+                        If Trim(cellValue) = "" Then
+                            lastIndexPos = indexStartRow + i - 1
                             Exit For
                         End If
 
@@ -198,13 +198,13 @@ Partial Public Class AddinModule
 
                 For j = 1 To MaxCols
                     If indexStartCol + j = (MaxCols + 1) Then
-                        rangeConst = MaxCols
+                        lastIndexPos = MaxCols
                         Exit For
 
                     Else
-                        MaxValue = CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(firstFieldStartRow, indexStartCol + j).Value
-                        If Trim(MaxValue) = "" Then
-                            rangeConst = indexStartCol + j - 1
+                        cellValue = CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(firstFieldStartRow, indexStartCol + j).Value
+                        If Trim(cellValue) = "" Then
+                            lastIndexPos = indexStartCol + j - 1
                             Exit For
                         End If
 
@@ -214,28 +214,27 @@ Partial Public Class AddinModule
 
             If UserSession.IndexList = UserSession.IndexType.Columns Then
                 ' Number of index entries, counting the first index cell itself.
-                fieldCount = rangeConst - indexStartRow + 1
+                indexCount = lastIndexPos - indexStartRow + 1
             Else
-                fieldCount = rangeConst - indexStartCol + 1
+                indexCount = lastIndexPos - indexStartCol + 1
             End If
 
             ExcelApp.ScreenUpdating = False
 
             ' MaxCols is reused from here on as the number of selected fields, not the sheet's
-            ' column limit. In both modes leftIndexCol and rightIndexCol hold row numbers and
-            ' bottomIndexRow and topIndexRow hold column numbers.
+            ' column limit.
             MaxCols = fieldSplit.Length 'number of cols
             If UserSession.IndexList = UserSession.IndexType.Columns Then
                 If UserSession.Headings Then
                     ' With headings the block starts one row above the first index value, so that
                     ' row can take the labels.
-                    leftIndexCol = indexStartRow - 1
+                    blockFirstRow = indexStartRow - 1
                 Else
-                    leftIndexCol = indexStartRow
+                    blockFirstRow = indexStartRow
                 End If
-                rightIndexCol = rangeConst
-                bottomIndexRow = firstFieldStartCol + 1
-                topIndexRow = firstFieldStartCol + MaxCols
+                blockLastRow = lastIndexPos
+                blockFirstCol = firstFieldStartCol + 1
+                blockLastCol = firstFieldStartCol + MaxCols
                 If UserSession.DataFieldLocation = UserSession.FieldsLocationType.Nearest Then
 
 
@@ -245,9 +244,9 @@ Partial Public Class AddinModule
                     ' checked again. The loop ends only when a full pass finds every cell empty.
                     ' Example: a block in columns 3 to 5 with a value in column 4 becomes columns
                     ' 5 to 7.
-                    Do While (bottomIndexRow <= topIndexRow)
-                        For startFieldCol = bottomIndexRow To topIndexRow
-                            For startFieldRow = leftIndexCol To rightIndexCol
+                    Do While (blockFirstCol <= blockLastCol)
+                        For startFieldCol = blockFirstCol To blockLastCol
+                            For startFieldRow = blockFirstRow To blockLastRow
                                 ' With headings and an index starting in row 1, the block starts
                                 ' at row 0, which does not exist. It is skipped here and handled
                                 ' by the heading check below.
@@ -257,8 +256,8 @@ Partial Public Class AddinModule
 
 
                                 If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value <> Nothing Then
-                                    topIndexRow = topIndexRow + (startFieldCol - bottomIndexRow) + 1
-                                    bottomIndexRow = startFieldCol + 1
+                                    blockLastCol = blockLastCol + (startFieldCol - blockFirstCol) + 1
+                                    blockFirstCol = startFieldCol + 1
 
                                     GoTo MyLoop1
 
@@ -275,28 +274,28 @@ MyLoop1:
             If UserSession.IndexList = UserSession.IndexType.Rows Then 'load values - indexType rows
                 If UserSession.Headings Then
 
-                    bottomIndexRow = indexStartCol - 1
+                    blockFirstCol = indexStartCol - 1
                 Else
-                    bottomIndexRow = indexStartCol
+                    blockFirstCol = indexStartCol
                 End If
 
-                topIndexRow = rangeConst
-                leftIndexCol = firstFieldStartRow + 1
-                rightIndexCol = firstFieldStartRow + MaxCols
+                blockLastCol = lastIndexPos
+                blockFirstRow = firstFieldStartRow + 1
+                blockLastRow = firstFieldStartRow + MaxCols
                 If UserSession.DataFieldLocation = UserSession.FieldsLocationType.Nearest Then
                     ' Same search as the Columns case, turned sideways. The block has one row per
                     ' field below the index row and moves down past any occupied row until every
                     ' cell in it is empty.
-                    Do While (leftIndexCol <= rightIndexCol)
-                        For startFieldRow = leftIndexCol To rightIndexCol
-                            For startFieldCol = bottomIndexRow To topIndexRow
+                    Do While (blockFirstRow <= blockLastRow)
+                        For startFieldRow = blockFirstRow To blockLastRow
+                            For startFieldCol = blockFirstCol To blockLastCol
                                 If startFieldCol = 0 Then
                                     Continue For
                                 End If
 
                                 If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value <> Nothing Then
-                                    rightIndexCol = rightIndexCol + (startFieldRow - leftIndexCol) + 1
-                                    leftIndexCol = startFieldRow + 1
+                                    blockLastRow = blockLastRow + (startFieldRow - blockFirstRow) + 1
+                                    blockFirstRow = startFieldRow + 1
 
                                     GoTo MyLoop2
 
@@ -311,8 +310,8 @@ MyLoop2:
 
             End If
             'check for heading does not overlap data return range
-            For i = leftIndexCol To rightIndexCol
-                For j = bottomIndexRow To topIndexRow
+            For i = blockFirstRow To blockLastRow
+                For j = blockFirstCol To blockLastCol
                     ' Row 0 means the headings would sit above row 1. They are dropped, and i
                     ' moves to 1 so the scan goes on over real rows. blnHeading keeps the
                     ' first-column warning from repeating for every row.
@@ -334,9 +333,9 @@ MyLoop2:
                         ' One merged cell anywhere in the block makes the whole block unmerged at
                         ' once, so the scan stops at the first one found.
                         If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(i, j).MergeCells = True Then
-                            leftInsertCol = Common.ColumnLetter(bottomIndexRow)
-                            rightInsertCol = Common.ColumnLetter(topIndexRow)
-                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(leftInsertCol & leftIndexCol & ":" & rightInsertCol & rightIndexCol).MergeCells = False
+                            leftInsertCol = Common.ColumnLetter(blockFirstCol)
+                            rightInsertCol = Common.ColumnLetter(blockLastCol)
+                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(leftInsertCol & blockFirstRow & ":" & rightInsertCol & blockLastRow).MergeCells = False
                             GoTo HeadingCheckDone
                         End If
                     End If
@@ -350,21 +349,21 @@ HeadingCheckDone:
                 If UserSession.IndexList = UserSession.IndexType.Columns Then
                     ' With headings the first row of the block holds the labels, so data starts
                     ' one row lower. In Rows mode the labels take the first column instead.
-                    cellRowIndex = leftIndexCol
-                    leftIndexCol = leftIndexCol + 1
+                    cellRowIndex = blockFirstRow
+                    blockFirstRow = blockFirstRow + 1
 
                 Else
-                    indexCol = bottomIndexRow
-                    bottomIndexRow = bottomIndexRow + 1
+                    indexCol = blockFirstCol
+                    blockFirstCol = blockFirstCol + 1
 
                 End If
 
-                leftInsertCol = Common.ColumnLetter(bottomIndexRow)
-                rightInsertCol = Common.ColumnLetter(topIndexRow)
+                leftInsertCol = Common.ColumnLetter(blockFirstCol)
+                rightInsertCol = Common.ColumnLetter(blockLastCol)
                 If UserSession.IndexList = UserSession.IndexType.Columns Then
                     CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Rows(cellRowIndex).RowHeight = 18
                     For k = 0 To UBound(fieldSplit)
-                        headCol = bottomIndexRow + k
+                        headCol = blockFirstCol + k
                         ' Names starting with "- - -" get an empty heading but still take a
                         ' column, so positions stay in step with the field order.
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
@@ -382,7 +381,7 @@ HeadingCheckDone:
                 Else
                     CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Columns(indexCol).ColumnWidth = 15
                     For k = 0 To UBound(fieldSplit)
-                        headRow = leftIndexCol + k
+                        headRow = blockFirstRow + k
                         ' Same rule as the Columns case: such names leave a blank label but still
                         ' take a row.
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
@@ -399,13 +398,13 @@ HeadingCheckDone:
                 End If
 
             End If
-            startRow = leftIndexCol
-            startCol = bottomIndexRow
+            startRow = blockFirstRow
+            startCol = blockFirstCol
             If UserSession.Headings Then
 
                 If UserSession.IndexList = UserSession.IndexType.Columns Then
                     For k = 0 To UBound(fieldSplit)
-                        startCol = bottomIndexRow + k
+                        startCol = blockFirstCol + k
 
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).cells(cellRowIndex, startCol).Font
@@ -436,7 +435,7 @@ HeadingCheckDone:
                 Else
                     cellEndIndexAddress = Common.ColumnLetter(indexCol)
                     For k = 0 To UBound(fieldSplit)
-                        startRow = leftIndexCol + k
+                        startRow = blockFirstRow + k
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellEndIndexAddress & startRow).Font
                                 .FontStyle = "Bold"
@@ -465,22 +464,22 @@ HeadingCheckDone:
 
                 End If
             End If
-            startCol = bottomIndexRow
-            startRow = leftIndexCol
+            startCol = blockFirstCol
+            startRow = blockFirstRow
             If UserSession.Formatting Then
                 If UserSession.Formatting And UserSession.IndexList = UserSession.IndexType.Columns Then
 
 
                     For k = 0 To UBound(fieldSplit)
-                        startCol = bottomIndexRow + k
+                        startCol = blockFirstCol + k
                         cellStartLastField = Common.ColumnLetter(startCol)
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Columns(startCol)
                                 .ColumnWidth = 15
                             End With
                             ' Each field column is formatted over the index rows only, from the
-                            ' first index row for fieldCount rows.
-                            With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellStartLastField & indexStartRow & ":" & cellStartLastField & (indexStartRow + (fieldCount - 1))).Font
+                            ' first index row for indexCount rows.
+                            With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellStartLastField & indexStartRow & ":" & cellStartLastField & (indexStartRow + (indexCount - 1))).Font
                                 .FontStyle = "Regular"
                                 .Size = 8
 
@@ -491,7 +490,7 @@ HeadingCheckDone:
                                 .Shadow = False
                                 .Underline = Excel.XlUnderlineStyle.xlUnderlineStyleNone
                             End With
-                            With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellStartLastField & indexStartRow & ":" & cellStartLastField & (indexStartRow + (fieldCount - 1)))
+                            With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellStartLastField & indexStartRow & ":" & cellStartLastField & (indexStartRow + (indexCount - 1)))
                                 .HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                                 .VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
                                 .WrapText = False
@@ -507,16 +506,16 @@ HeadingCheckDone:
 
                     ' RowHeight applies to whole rows, so column A only serves to name the data
                     ' rows.
-                    CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).range("A" & indexStartRow & ":A" & indexStartRow + (fieldCount - 1)).RowHeight = 18
+                    CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).range("A" & indexStartRow & ":A" & indexStartRow + (indexCount - 1)).RowHeight = 18
 
                 Else
                     For k = 0 To UBound(fieldSplit)
-                        startRow = leftIndexCol + k
+                        startRow = blockFirstRow + k
                         If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
                             cellStartLastField = Common.ColumnLetter(firstFieldStartCol)
-                            cellEndLastField = Common.ColumnLetter(firstFieldStartCol + fieldCount - 1)
+                            cellEndLastField = Common.ColumnLetter(firstFieldStartCol + indexCount - 1)
                             ' In Rows mode each field row is formatted over the same columns as
-                            ' the index, fieldCount columns from the first index column.
+                            ' the index, indexCount columns from the first index column.
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellStartLastField & startRow & ":" & cellEndLastField & startRow).Font
                                 .FontStyle = "Regular"
                                 .Size = 8
@@ -543,7 +542,7 @@ HeadingCheckDone:
                         End If
                     Next
 
-                    For startCol = firstFieldStartCol To firstFieldStartCol + fieldCount - 1
+                    For startCol = firstFieldStartCol To firstFieldStartCol + indexCount - 1
                         With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName)
                             .Columns(startCol).ColumnWidth = 15
 
@@ -551,13 +550,13 @@ HeadingCheckDone:
                     Next
                 End If
             End If
-            startCol = bottomIndexRow
-            startRow = leftIndexCol
+            startCol = blockFirstCol
+            startRow = blockFirstRow
 
             ' Cancels any pending cut or copy before cells are written.
             ExcelApp.CutCopyMode = False
-            leftInsertCol = Common.ColumnLetter(bottomIndexRow)
-            rightInsertCol = Common.ColumnLetter(topIndexRow)
+            leftInsertCol = Common.ColumnLetter(blockFirstCol)
+            rightInsertCol = Common.ColumnLetter(blockLastCol)
             cellEndIndexAddress = Common.ColumnLetter(indexCol)
 
             If UserSession.Headings Then
@@ -566,21 +565,21 @@ HeadingCheckDone:
                 With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName)
                     If UserSession.IndexList = UserSession.IndexType.Columns Then
                         ' Medium outline around headings and data together, with no inner lines.
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeRight).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Excel.XlLineStyle.xlLineStyleNone
-                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Excel.XlLineStyle.xlLineStyleNone
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeRight).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Excel.XlLineStyle.xlLineStyleNone
+                        .Range(leftInsertCol & cellRowIndex & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Excel.XlLineStyle.xlLineStyleNone
                     Else
                         ' In Rows mode the outline starts at the heading column, so the labels are
                         ' inside it.
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlEdgeRight).Weight = Excel.XlBorderWeight.xlMedium
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Excel.XlLineStyle.xlLineStyleNone
-                        .Range(cellEndIndexAddress & leftIndexCol & ":" & rightInsertCol & rightIndexCol).Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Excel.XlLineStyle.xlLineStyleNone
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeLeft).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeTop).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeBottom).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlEdgeRight).Weight = Excel.XlBorderWeight.xlMedium
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Excel.XlLineStyle.xlLineStyleNone
+                        .Range(cellEndIndexAddress & blockFirstRow & ":" & rightInsertCol & blockLastRow).Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Excel.XlLineStyle.xlLineStyleNone
                     End If
                 End With
             End If
@@ -605,12 +604,12 @@ HeadingCheckDone:
 
             If UserSession.InsertOpt = UserSession.InsertType.Values Then
 
-                ' leftIndexCol and bottomIndexRow now point at the first data cell, past any
+                ' blockFirstRow and blockFirstCol now point at the first data cell, past any
                 ' heading row or column.
-                LoadData(firstFieldStartRow, firstFieldStartCol, fieldCount, leftIndexCol, bottomIndexRow, gstrFirstField, IDList, FieldList)
+                LoadData(firstFieldStartRow, firstFieldStartCol, indexCount, blockFirstRow, blockFirstCol, gstrFirstField, IDList, FieldList)
             Else 'insert formulas here
 
-                InsertFormulas(ExcelApp, fieldCount, leftIndexCol, bottomIndexRow, firstFieldStartRow, firstFieldStartCol)
+                InsertFormulas(ExcelApp, indexCount, blockFirstRow, blockFirstCol, firstFieldStartRow, firstFieldStartCol)
 
             End If
 
