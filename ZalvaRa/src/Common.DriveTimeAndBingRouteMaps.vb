@@ -134,11 +134,11 @@ Partial Public Class Common
         Dim lForm As New JALRAREN.ZipStream.Utilities.Licensing
         Dim userName As String = lForm.IpAddress
         Dim positionNum As Integer
-        Dim vhmark As Object
-        Dim strOpti As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType
-        Dim strTMode As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType
+        Dim confidence As Object
+        Dim optimize As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType
+        Dim travelMode As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType
         Dim strAvoid As String = ""
-        Dim i1 As Integer = 0
+        Dim hasAvoid As Integer = 0
         Dim Error1 As String
 
         ' Without a key nothing is requested.
@@ -151,30 +151,30 @@ Partial Public Class Common
         ' "highways,tolls", and with none set it stays empty.
         If UDF.BingAvoidHighways = 1 Then
             strAvoid = "highways"
-            i1 = 1
+            hasAvoid = 1
         End If
         If UDF.BingAvoidTolls = 1 Then
-            If i1 = 1 Then
+            If hasAvoid = 1 Then
                 strAvoid = strAvoid & ",tolls"
             Else
                 strAvoid = "tolls"
-                i1 = 1
+                hasAvoid = 1
             End If
         End If
         If UDF.BingAvoidmHighways = 1 Then
-            If i1 = 1 Then
+            If hasAvoid = 1 Then
                 strAvoid = strAvoid & ",minimizeHighways"
             Else
                 strAvoid = "minimizeHighways"
-                i1 = 1
+                hasAvoid = 1
             End If
         End If
         If UDF.BingAvoidmTolls = 1 Then
-            If i1 = 1 Then
+            If hasAvoid = 1 Then
                 strAvoid = strAvoid & ",minimizeTolls"
             Else
                 strAvoid = "minimizeTolls"
-                i1 = 1
+                hasAvoid = 1
             End If
         End If
 
@@ -227,12 +227,12 @@ Partial Public Class Common
                             ' BingValidateWP is 1; otherwise it is passed to Bing unchecked.
                             If valid = False Then
                                 If UDF.BingValidateWP = 1 Then
-                                    vhmark = CheckLocateBing(10, WPoint, "", "", "", "", 1)
+                                    confidence = CheckLocateBing(10, WPoint, "", "", "", "", 1)
                                 Else
-                                    vhmark = "High"
+                                    confidence = "High"
                                 End If
                             End If
-                            If vhmark = "High" Or valid = True Then
+                            If confidence = "High" Or valid = True Then
                                 If valid = False Then
                                     strBingWP(i) = WPoint
                                 Else
@@ -273,12 +273,12 @@ Partial Public Class Common
                     End If
                     If valid = False Then
                         If UDF.BingValidateWP = 1 Then
-                            vhmark = CheckLocateBing(10, WPoints2, "", "", "", "", 1)
+                            confidence = CheckLocateBing(10, WPoints2, "", "", "", "", 1)
                         Else
-                            vhmark = "High"
+                            confidence = "High"
                         End If
                     End If
-                    If vhmark = "High" Or valid = True Then
+                    If confidence = "High" Or valid = True Then
                         If valid = False Then
                             strBingWP(i) = WPoints2
                         Else
@@ -311,24 +311,24 @@ Partial Public Class Common
 
             Select Case oType
                 Case 0  'jalrarenRouteTypeByDistance
-                    strOpti = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.distance
+                    optimize = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.distance
                 Case 1  'jalrarenRouteTypeByDistanceAndTime
-                    strOpti = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.time
+                    optimize = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.time
                 Case 2  'jalrarenRouteTypeByTime
-                    strOpti = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.timeWithTraffic
+                    optimize = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.timeWithTraffic
                 Case Else
-                    strOpti = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.distance
+                    optimize = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.OptimizeType.distance
             End Select
 
             Select Case tType
                 Case 0  'jalrarenTravelModeDriving
-                    strTMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.driving
+                    travelMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.driving
                 Case 1  'jalrarenTravelModeWalking
-                    strTMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.walking
+                    travelMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.walking
                 Case 2  'jalrarenTravelModeTransit
-                    strTMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.transit
+                    travelMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.transit
                 Case Else
-                    strTMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.driving
+                    travelMode = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TravelModeType.driving
             End Select
 
             ' The array holds slots 0 to 25; trimming to i - 1 sends only the filled slots, and
@@ -383,7 +383,7 @@ Partial Public Class Common
                     mapSize1 = "400,400"
             End Select
             ' The time sent is today's date plus UDF.BingStartTime, treated as the arrival time.
-            Dim r1 As JALRAREN.Data.Entities.ZipStream.BingMaps.Response = UserSession.BingMaps.GetRouteGraphic(mapStyle1, strBingWP, strTMode, strOpti, mapSize1, strAvoid, Today & " " & UDF.BingStartTime, False, JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TransitTimeType.ArrivedBy, Nothing)
+            Dim r1 As JALRAREN.Data.Entities.ZipStream.BingMaps.Response = UserSession.BingMaps.GetRouteGraphic(mapStyle1, strBingWP, travelMode, optimize, mapSize1, strAvoid, Today & " " & UDF.BingStartTime, False, JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.TransitTimeType.ArrivedBy, Nothing)
 
             strTempFolder = Path.GetTempPath
             ' A fixed name means each route image overwrites the previous temp file.

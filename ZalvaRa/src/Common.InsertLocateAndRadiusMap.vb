@@ -13,11 +13,11 @@ Partial Public Class Common
         Dim Pinnedit As String
 
         Dim intLoc As Long
-        Dim fraddress As Object
-        Dim ctylid As Object
-        Dim diagasset As String
+        Dim lng As Object
+        Dim lat As Object
+        Dim pinLabel As String
         Dim bitmap1 As System.Drawing.Bitmap
-        Dim AddrNotFound As Integer
+        Dim coordinateLookup As Integer
 
         Try
             ' One MapPoint instance is created and then shared by later calls. Units is set only
@@ -53,33 +53,33 @@ Partial Public Class Common
             If (City = "" And State = "" And Zip = "") Or (IsNumeric(WPoint) And IsNumeric(City) And State = "" And Zip = "") Then
                 Pinnedit = IIf(City <> "", WPoint & " | " & City, WPoint)
                 intLoc = InStr(1, Pinnedit, "|")
-                diagasset = Pinnedit
+                pinLabel = Pinnedit
                 If intLoc > 0 Then
                     ' The text is split at the first "|". For example, WPoint "47.6" and City
-                    ' "-122.3" give "47.6 | -122.3", so ctylid is 47.6 and fraddress is -122.3.
-                    ctylid = (Trim(Left(Pinnedit, intLoc - 1)))
-                    fraddress = (Trim(Right(Pinnedit, Len(Pinnedit) - intLoc)))
-                    If IsNumeric(ctylid) And IsNumeric(fraddress) Then
-                        ctylid = CDbl(ctylid)
-                        fraddress = CDbl(fraddress)
-                        objPinRecSet = objMap.GetLocation(ctylid, fraddress, 1)
+                    ' "-122.3" give "47.6 | -122.3", so lat is 47.6 and lng is -122.3.
+                    lat = (Trim(Left(Pinnedit, intLoc - 1)))
+                    lng = (Trim(Right(Pinnedit, Len(Pinnedit) - intLoc)))
+                    If IsNumeric(lat) And IsNumeric(lng) Then
+                        lat = CDbl(lat)
+                        lng = CDbl(lng)
+                        objPinRecSet = objMap.GetLocation(lat, lng, 1)
                         objPinRecSet.Goto()
                         ' Flags a coordinate lookup: it has no result set, so the quality check
                         ' below is skipped and the altitude floor further down applies.
-                        AddrNotFound = 1
+                        coordinateLookup = 1
                     Else
                         objRecSet = objMap.FindResults(WPoint)
-                        diagasset = WPoint
+                        pinLabel = WPoint
                     End If
                 Else
                     objRecSet = objMap.FindResults(WPoint)
-                    diagasset = WPoint
+                    pinLabel = WPoint
                 End If
             Else
                 If Len(Zip) < 5 And Zip <> "" Then
                     Zip = FormatZip(Zip)
                 End If
-                diagasset = WPoint & ", " & City & ", " & State & ", " & Zip & " " & Country
+                pinLabel = WPoint & ", " & City & ", " & State & ", " & Zip & " " & Country
                 Select Case Country
                     Case ""
                         objRecSet = objMap.FindAddressResults(WPoint, City, , State, Zip)
@@ -92,7 +92,7 @@ Partial Public Class Common
 
             ' Only result quality 1 or 2 is accepted. Anything else tells the user and jumps past
             ' the copy and insert.
-            If AddrNotFound = 0 Then
+            If coordinateLookup = 0 Then
                 i = objRecSet.ResultsQuality
                 If i <> 1 And i <> 2 Then
                     MsgBox("Location Not Found!", vbInformation, "Insert Location Map")
@@ -102,9 +102,9 @@ Partial Public Class Common
             End If
 
             objPinRecSet.Goto()
-            objPins = objMap.AddPushpin(objPinRecSet, diagasset)
+            objPins = objMap.AddPushpin(objPinRecSet, pinLabel)
             objPins.BalloonState = 1 'GeoBalloonDisplayNone:=0 
-            If AddrNotFound = 1 Then
+            If coordinateLookup = 1 Then
                 ' Coordinate lookups are kept at an altitude of at least 5.
                 If objMap.Altitude < 2 Then
                     objMap.Altitude = 5

@@ -31,12 +31,12 @@ Partial Public Class Common
         Dim posy As Object
         Dim pos As Long
         Dim mapvalue As List(Of String)
-        Dim imageURL As String, pathImage As Object
+        Dim imagePath As String, pathImage As Object
         Dim tmpbmp As System.Drawing.Bitmap
         Dim imagery As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType
         Dim counter As Integer = 0
         Try
-            Dim XX
+            Dim confidence
 
             If ChkWpoint(WPoint) = False Then
                 WPoint = ""
@@ -94,8 +94,8 @@ Partial Public Class Common
             ' pass the geocode check before a map is made.
             If valid = 0 Then
 
-                XX = CheckLocateBing(10, tmpWPoint, "", "", "", "", 1)
-                If XX <> "High" And XX <> "Medium" Then
+                confidence = CheckLocateBing(10, tmpWPoint, "", "", "", "", 1)
+                If confidence <> "High" And confidence <> "Medium" Then
                     MsgBox("Location Not Found!", MsgBoxStyle.Information, "Insert Location Map Bing")
                     System.Windows.Forms.Application.DoEvents()
                     Exit Function
@@ -170,14 +170,14 @@ Partial Public Class Common
             ' The temp file keeps the same name and is overwritten on every call. The picture is
             ' embedded (LinkToFile False, SaveWithDocument True), so the sheet does not depend on
             ' the file.
-            imageURL = tmpFolder & "ZalvaRaLocateBing.bmp"
+            imagePath = tmpFolder & "ZalvaRaLocateBing.bmp"
 
-            tmpbmp.Save(imageURL, System.Drawing.Imaging.ImageFormat.Bmp)
+            tmpbmp.Save(imagePath, System.Drawing.Imaging.ImageFormat.Bmp)
 
             ' Passing -1 as width and height keeps the picture's own size.
             Const msoTrue As Int32 = -1
             pathImage = objExcel.ActiveSheet.Shapes.AddPicture _
-                (imageURL, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
+                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
 
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
@@ -213,14 +213,14 @@ Partial Public Class Common
         Dim posy As Object
         Dim pos As Object
         Dim mapvalue As List(Of String)
-        Dim imageURL As String, pathImage As Object
+        Dim imagePath As String, pathImage As Object
         Dim tmpbmp As System.Drawing.Bitmap
         Dim imagery As JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType
         Dim counter As Integer = 0
 
         Try
             Dim ii As Integer = 0
-            Dim XX
+            Dim confidence
 
             ' Entries are counted before any lookup, so a list of more than 100 is refused without
             ' calling the service.
@@ -290,15 +290,15 @@ Partial Public Class Common
 
                 ' An empty LocateAmbBing setting counts as 1. With 1, Medium confidence is
                 ' accepted; otherwise only High is accepted.
-                Dim vl As String = RegistryHelper.GetValue("LocateAmbBing")
-                If vl = "" Then
-                    vl = 1
+                Dim locateAmbiguous As String = RegistryHelper.GetValue("LocateAmbBing")
+                If locateAmbiguous = "" Then
+                    locateAmbiguous = 1
                 End If
 
                 If Not valid And tmpWPoint <> "" Then
-                    If vl = 1 Then
-                        XX = CheckLocateBing(10, tmpWPoint, "", "", "", "", 1)
-                        If XX <> "High" And XX <> "Medium" Then
+                    If locateAmbiguous = 1 Then
+                        confidence = CheckLocateBing(10, tmpWPoint, "", "", "", "", 1)
+                        If confidence <> "High" And confidence <> "Medium" Then
                             ' The first place that is not found stops the whole map, and its text
                             ' is shown in the message.
                             MsgBox("Location Not Found! (" & tmpWPoint & ")",
@@ -308,8 +308,8 @@ Partial Public Class Common
                             Exit Function
                         End If
                     Else
-                        XX = CheckLocateBing(10, tmpWPoint, "", "", "", "", 0)
-                        If XX <> "High" Then
+                        confidence = CheckLocateBing(10, tmpWPoint, "", "", "", "", 0)
+                        If confidence <> "High" Then
                             MsgBox("Location Not Found! (" & tmpWPoint & ")",
                                    MsgBoxStyle.Information,
                                    "Insert Location Map Bing")
@@ -329,7 +329,7 @@ Partial Public Class Common
                 Else
                     If tmpWPoint <> "" Then
                         Dim mapvaluesub As String
-                        If vl = 1 Then
+                        If locateAmbiguous = 1 Then
                             mapvaluesub = CheckLocateBing(3, tmpWPoint, "", "", "", "", 1)
                         Else
                             mapvaluesub = CheckLocateBing(3, tmpWPoint, "", "", "", "", 0)
@@ -393,14 +393,14 @@ Partial Public Class Common
 
             ' This uses a different file name from the single-location map, so the two do not
             ' overwrite each other.
-            imageURL = tmpFolder & "ZalvaRaPushPinBing.bmp"
+            imagePath = tmpFolder & "ZalvaRaPushPinBing.bmp"
 
 
-            tmpbmp.Save(imageURL, System.Drawing.Imaging.ImageFormat.Bmp)
+            tmpbmp.Save(imagePath, System.Drawing.Imaging.ImageFormat.Bmp)
 
             Const msoTrue As Int32 = -1
             pathImage = objExcel.ActiveSheet.Shapes.AddPicture _
-                (imageURL, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
+                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
 
             System.Windows.Forms.Application.DoEvents()
 

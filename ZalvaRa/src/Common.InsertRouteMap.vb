@@ -26,7 +26,7 @@ Partial Public Class Common
         Dim MSize, MSizeC, iCnt As Integer
         Dim AdrsVar As Object, LatVar As Object, LngVar As Object, QAttr As Object
         Dim shpReturn As Object
-        Dim NM As Double
+        Dim flexibility As Double
         Dim strTempFile As String, strTempPath As String
         Dim objBMP As System.Drawing.Bitmap
         Dim iArr As Integer
@@ -206,22 +206,22 @@ Partial Public Class Common
                         Select Case UDF.Flexibility
                             Case "1 min"
                                 ' Each value is minutes / 1440. For example, 1 min is 1/1440 and 2
-                                ' hours is 120/1440 = 0.0833. Unmatched text keeps NM at 0.
-                                NM = 0.0006944444444444445
+                                ' hours is 120/1440 = 0.0833. Unmatched text keeps flexibility at 0.
+                                flexibility = 0.0006944444444444445
                             Case "5 mins"
-                                NM = 0.003472222222222222
+                                flexibility = 0.003472222222222222
                             Case "10 mins"
-                                NM = 0.006944444444444444
+                                flexibility = 0.006944444444444444
                             Case "1/4 hour"
-                                NM = 0.010416666666666666
+                                flexibility = 0.010416666666666666
                             Case "1/2 hour"
-                                NM = 0.020833333333333332
+                                flexibility = 0.020833333333333332
                             Case "1 hour"
-                                NM = 0.041666666666666664
+                                flexibility = 0.041666666666666664
                             Case "2 hours"
-                                NM = 0.08333333333333333
+                                flexibility = 0.08333333333333333
                         End Select
-                        .TimeFlexibility = NM
+                        .TimeFlexibility = flexibility
                         If UDF.FuelWarn = 1 Then
                             .IncludeRefuelWarnings = True
                         Else

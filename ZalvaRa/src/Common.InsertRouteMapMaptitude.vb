@@ -35,8 +35,8 @@ Partial Public Class Common
         End If
 
 
-        Dim wpoint As String, f1
-        Dim I2 As Boolean
+        Dim wpoint As String, pipePos
+        Dim isCoordinate As Boolean
         Dim lat As Double = 0.0R, lon As Double = 0.0R
         Dim I3
         Dim for_pntcnt As Integer
@@ -75,16 +75,16 @@ Partial Public Class Common
                     zipcitystate_cmb(0, dr_cnt) = PNT
                     dr_cnt = dr_cnt + 1
 
-                    I2 = False
-                    ' A "lat|lon" input such as "40.7|-74.0" gives f1 = 5, so lat = 40.7 and
+                    isCoordinate = False
+                    ' A "lat|lon" input such as "40.7|-74.0" gives pipePos = 5, so lat = 40.7 and
                     ' lon = -74.0.
-                    f1 = InStr(1, PNT, "|")
-                    If f1 > 0 Then
+                    pipePos = InStr(1, PNT, "|")
+                    If pipePos > 0 Then
                         ' lat and lon are Doubles, so each trimmed part is converted as it is
                         ' assigned. A part that is not a number raises an error here, which
                         ' the Catch at the end reports, before IsNumeric is ever reached.
-                        lat = Trim(Left(PNT, f1 - 1))
-                        lon = Trim(Right(PNT, Len(PNT) - f1))
+                        lat = Trim(Left(PNT, pipePos - 1))
+                        lon = Trim(Right(PNT, Len(PNT) - pipePos))
                         If IsNumeric(lat) And IsNumeric(lon) Then
                             lat = CDbl(lat)
                             lon = CDbl(lon)
@@ -92,16 +92,16 @@ Partial Public Class Common
                             ' coordinates, and anything outside them is treated as an address
                             ' or postal code.
                             If lat < -90.0 Or lat > 90.0 Or lon < -180.0 Or lon > 180.0 Then
-                                I2 = False
+                                isCoordinate = False
                             Else
-                                I2 = True
+                                isCoordinate = True
                             End If
                         Else
-                            I2 = False
+                            isCoordinate = False
                         End If
                     End If
 
-                    If Not I2 Then
+                    If Not isCoordinate Then
                         If PNT.ToString.IsValidZip Then
                             am = UserSession.Maptitude.GetLocationByPostalCode(PNT, True, 1)
                         Else
@@ -118,8 +118,8 @@ Partial Public Class Common
                         End If
                         arC.Add(am)
                     Else
-                        If I3 = 1 Or I3 = 2 Or I2 = True Then
-                            If I2 = False Then
+                        If I3 = 1 Or I3 = 2 Or isCoordinate = True Then
+                            If isCoordinate = False Then
                                 mp = m.ParseAddress(PNT)
                                 If mp Is Nothing Then
                                     InsertRouteMapMaptitude = "Unknown or Invalid Address (" & PNT & ")"
@@ -161,25 +161,25 @@ Partial Public Class Common
                             Else
                                 formattedAddress = Common.FormatZip(wpoint)
                             End If
-                            I2 = False
-                            f1 = InStr(1, wpoint, "|")
-                            If f1 > 0 Then
-                                lat = Trim(Left(wpoint, f1 - 1))
-                                lon = Trim(Right(wpoint, Len(wpoint) - f1))
+                            isCoordinate = False
+                            pipePos = InStr(1, wpoint, "|")
+                            If pipePos > 0 Then
+                                lat = Trim(Left(wpoint, pipePos - 1))
+                                lon = Trim(Right(wpoint, Len(wpoint) - pipePos))
                                 If IsNumeric(lat) And IsNumeric(lon) Then
                                     lat = CDbl(lat)
                                     lon = CDbl(lon)
                                     If lat < -90.0 Or lat > 90.0 Or lon < -180.0 Or lon > 180.0 Then
-                                        I2 = False
+                                        isCoordinate = False
                                     Else
-                                        I2 = True
+                                        isCoordinate = True
                                     End If
                                 Else
-                                    I2 = False
+                                    isCoordinate = False
                                 End If
                             End If
 
-                            If Not I2 Then
+                            If Not isCoordinate Then
                                 If formattedAddress.IsValidZip Then
                                     am = UserSession.Maptitude.GetLocationByPostalCode(formattedAddress, False, 0)
                                 Else
@@ -193,8 +193,8 @@ Partial Public Class Common
                                 End If
                                 arC.Add(am)
                             Else
-                                If I3 = 1 Or I3 = 2 Or I2 = True Then
-                                    If I2 = False Then
+                                If I3 = 1 Or I3 = 2 Or isCoordinate = True Then
+                                    If isCoordinate = False Then
                                         mp = m.ParseAddress(wpoint)
                                         If mp Is Nothing Then
                                             InsertRouteMapMaptitude = "Unknown or Invalid Address (" & wpoint & ")"
@@ -521,7 +521,7 @@ Public Class RegistryHelper
     Public Shared Function GetValueIntl(RegKey As String) As String
 
         Dim ret As String = "" 'Ret value as an expression with intl decimal marks
-        Dim dcmlSprtr As String = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+        Dim decimalMark As String = CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
         Try
 
@@ -532,7 +532,7 @@ Public Class RegistryHelper
             End If
             ret = CStr(rk.GetValue(RegKey, "")) 'get stored value without decimal marks
             'create expression with intl decimal marks
-            If dcmlSprtr = "," Then
+            If decimalMark = "," Then
                 ret = Replace(ret, ".", ",")
             Else
                 ' For any separator other than a comma, every comma becomes a dot, including

@@ -15,7 +15,7 @@ Partial Public Class Common
     Public Shared Function Radius_CountOld(ByVal ZipCode1 As String, ByVal Mileage As Double, _
                                      Optional ByVal dType As String = "", Optional ByVal DB_Type As Integer = 0) As Object
         UDF.Radius_set = 0
-        Dim rowFlag As Double
+        Dim rowDistance As Double
         Dim ZipCode As String
         Dim LocX As Object
         Dim LocY As Object
@@ -145,7 +145,7 @@ Partial Public Class Common
                         ZipArray(RowNum, 1) = dsZip.Rows(RowNum).Item(1).ToString
                         ZipArray(RowNum, 2) = dsZip.Rows(RowNum).Item(2).ToString
 
-                        rowFlag = Math.Round(distance(LocX, LocY, ZipArray(RowNum, 1), ZipArray(RowNum, 2), dType), 4)
+                        rowDistance = Math.Round(distance(LocX, LocY, ZipArray(RowNum, 1), ZipArray(RowNum, 2), dType), 4)
                         ' Growth is checked for every row, matched or not, so column i always
                         ' exists before a write. Columns grow from 1001 to 2000, then 4000.
                         If i > UBound(RadiusArray, 2) Then
@@ -153,9 +153,9 @@ Partial Public Class Common
                         End If
                         ' The distance is rounded to 4 decimals before the inclusive comparison. A
                         ' point at Mileage + 0.00004 therefore still counts.
-                        If rowFlag <= Mileage Then
+                        If rowDistance <= Mileage Then
                             RadiusArray(0, i) = ZipArray(RowNum, 0) 'If N2D is matched then add ZipCode and Distance to return array
-                            RadiusArray(1, i) = rowFlag
+                            RadiusArray(1, i) = rowDistance
                             i += 1
                         End If
 
@@ -171,14 +171,14 @@ Partial Public Class Common
                         'if blank meaning end of array
                         Exit Do
                     End If
-                    rowFlag = Math.Round(distance(LocX, LocY, ZipArray(RowNum, 1), ZipArray(RowNum, 2), dType), 4)
+                    rowDistance = Math.Round(distance(LocX, LocY, ZipArray(RowNum, 1), ZipArray(RowNum, 2), dType), 4)
                     If i > UBound(RadiusArray, 2) Then
                         ReDim Preserve RadiusArray(1, 2 * UBound(RadiusArray, 2))
                     End If
-                    If rowFlag <= Mileage Then
+                    If rowDistance <= Mileage Then
 
                         RadiusArray(0, i) = ZipArray(RowNum, 0) 'If N2D is matched then add ZipCode and Distance to return array
-                        RadiusArray(1, i) = rowFlag
+                        RadiusArray(1, i) = rowDistance
                         i += 1
                     End If
                     RowNum = RowNum + 1
@@ -317,30 +317,30 @@ Partial Public Class Common
             If LocX < 49 Then d = Mileage / 50
 
             If d < 0.25 Then d = 0.25
-            Dim difLat As Double = LocX - d
-            Dim sumLat As Double = LocX + d
-            Dim difLng As Double = LocY - d
-            Dim sumLng As Double = LocY + d
+            Dim minLat As Double = LocX - d
+            Dim maxLat As Double = LocX + d
+            Dim minLng As Double = LocY - d
+            Dim maxLng As Double = LocY + d
 
-            Dim zipcodes2 = ZipcodeCoordinates.ToList(Of ZipLatLong)().Where(
-                Function(z) difLat < z.Latitude AndAlso z.Latitude < sumLat AndAlso
-                            difLng < z.Longitude AndAlso z.Longitude < sumLng).ToList()
+            Dim zipsInBox = ZipcodeCoordinates.ToList(Of ZipLatLong)().Where(
+                Function(z) minLat < z.Latitude AndAlso z.Latitude < maxLat AndAlso
+                            minLng < z.Longitude AndAlso z.Longitude < maxLng).ToList()
             ' An empty box returns "Database Error" rather than 0. This includes a box with no zip
             ' codes near the point.
-            If zipcodes2.Count > 0 Then
-                Dim rowCnt As Long = zipcodes2.Count - 1
+            If zipsInBox.Count > 0 Then
+                Dim rowCnt As Long = zipsInBox.Count - 1
                 rowNum = 0
                 For rowNum = 0 To rowCnt
 
-                    Dim _distance As Double = Math.Round(distance(LocX, LocY, zipcodes2(rowNum).Latitude, zipcodes2(rowNum).Longitude, dType), 4)
+                    Dim zipDistance As Double = Math.Round(distance(LocX, LocY, zipsInBox(rowNum).Latitude, zipsInBox(rowNum).Longitude, dType), 4)
                     If i > UBound(RadiusArray, 2) Then
                         ReDim Preserve RadiusArray(1, 2 * UBound(RadiusArray, 2))
                     End If
 
-                    If _distance <= Mileage Then
+                    If zipDistance <= Mileage Then
 
-                        RadiusArray(0, i) = zipcodes2(rowNum).Zipcode 'If N2D is matched then add ZipCode and Distance to return array
-                        RadiusArray(1, i) = _distance
+                        RadiusArray(0, i) = zipsInBox(rowNum).Zipcode 'If N2D is matched then add ZipCode and Distance to return array
+                        RadiusArray(1, i) = zipDistance
                         i += 1
                     End If
                 Next
@@ -416,8 +416,8 @@ L0:
         Return Direction
     End Function
 
-    Private Shared ZipCode_lat As Object
-    Private Shared ZipCode_lon As Object
+    Private Shared northPole As Object
+    Private Shared equatorWest90 As Object
     Private Shared earth_diameter As Double
     Private Shared earth_radius As Double
     Private Shared PI As Double
@@ -426,12 +426,12 @@ L0:
 
         '  http://www.imc-networks.com/telecom/2006/08/21/geolocation-without-maps-a-mathematical-approach/
 
-        ZipCode_lat = objMap.GetLocation(90, 0)
-        ZipCode_lon = objMap.GetLocation(0, -90)
+        northPole = objMap.GetLocation(90, 0)
+        equatorWest90 = objMap.GetLocation(0, -90)
 
         ' This is the distance between the two poles in the map's units. Every distance below is
         ' scaled against it.
-        earth_diameter = objMap.distance(ZipCode_lat, objMap.GetLocation(-90, 0))
+        earth_diameter = objMap.distance(northPole, objMap.GetLocation(-90, 0))
 
         earth_radius = earth_diameter / 2
         PI = 3.14159265358979
@@ -439,7 +439,7 @@ L0:
 
         ' Latitude is taken as proportional to the distance from the north pole. A quarter of the
         ' pole-to-pole distance gives 45, and half gives 0.
-        dblLat = 90 - (180 * objMap.distance(ZipCode_lat, Locx)) / earth_diameter
+        dblLat = 90 - (180 * objMap.distance(northPole, Locx)) / earth_diameter
         Dim latDistance As Double = objMap.distance(objMap.GetLocation(dblLat, 0), Locx)
         Dim latRadians As Double = dblLat / 180 * PI
         ' This solves the spherical law of cosines, cos c = sin²lat + cos²lat·cos Δlon, for Δlon.
@@ -451,7 +451,7 @@ L0:
         ' The reference point sits on the equator at longitude -90. Being closer to it than half
         ' the pole-to-pole distance puts the location in the western hemisphere, so the longitude
         ' becomes negative.
-        If objMap.distance(ZipCode_lon, Locx) < earth_radius Then
+        If objMap.distance(equatorWest90, Locx) < earth_radius Then
             dblLon = -dblLon
         End If
 

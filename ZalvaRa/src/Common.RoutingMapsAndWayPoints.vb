@@ -269,7 +269,7 @@ Partial Public Class Common
 
         Try
 
-            Dim ipcount As Single = 1
+            Dim repeatCount As Single = 1
             Dim cities As New List(Of City)()
 
             For Each pt In WayPoints
@@ -290,13 +290,14 @@ Partial Public Class Common
                 clat = clat + 6371
                 clon = clon + 6371
 
-                ' An entry whose text matches an existing city's key gets clat raised by ipcount *
-                ' 0.00001, so repeated waypoints do not sit on the same point. ipcount grows after
-                ' each repeat, so a second repeat is shifted 0.00002 and a third 0.00003.
+                ' An entry whose text matches an existing city's key gets clat raised by
+                ' repeatCount * 0.00001, so repeated waypoints do not sit on the same point.
+                ' repeatCount grows after each repeat, so a second repeat is shifted 0.00002 and a
+                ' third 0.00003.
                 For X = 0 To cities.Count - 1
                     If pt.Item1 = cities.Item(X).GetKey Then
-                        clat = clat + (ipcount * 0.00001)
-                        ipcount = ipcount + 1
+                        clat = clat + (repeatCount * 0.00001)
+                        repeatCount = repeatCount + 1
                         Exit For
                     End If
                 Next

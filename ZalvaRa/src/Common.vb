@@ -14,22 +14,22 @@ Partial Public Class Common
     Public Shared ZipcodeCoordinates As DataTable = Nothing
 
 
-    Public Shared Function RefAddress_chk(ByRef objApp As Object, ByVal RefEdit1 As String) As String
+    Public Shared Function RefAddress_chk(ByRef objApp As Object, ByVal reference As String) As String
         Dim ReturnString As String = ""
         With objApp
-            If Mid(RefEdit1, 1, 1) = "R" Then
+            If Mid(reference, 1, 1) = "R" Then
                 ' A leading "R" with a "C" somewhere in characters 3 to 10 is read as R1C1 style,
                 ' such as "R12C3", and is converted to A1 style first. Anything else goes straight
                 ' to Range.
-                If Mid(RefEdit1, 3, 1) = "C" Or Mid(RefEdit1, 4, 1) = "C" Or Mid(RefEdit1, 5, 1) = "C" Or Mid(RefEdit1, 6, 1) = "C" Or Mid(RefEdit1, 7, 1) = "C" Or Mid(RefEdit1, 8, 1) = "C" Or Mid(RefEdit1, 9, 1) = "C" Or Mid(RefEdit1, 10, 1) = "C" Then
+                If Mid(reference, 3, 1) = "C" Or Mid(reference, 4, 1) = "C" Or Mid(reference, 5, 1) = "C" Or Mid(reference, 6, 1) = "C" Or Mid(reference, 7, 1) = "C" Or Mid(reference, 8, 1) = "C" Or Mid(reference, 9, 1) = "C" Or Mid(reference, 10, 1) = "C" Then
                     ' Reference style 2 is R1C1 and style 1 is A1.
-                    ReturnString = objApp.ConvertFormula(Formula:=RefEdit1, fromReferenceStyle:=2, toReferenceStyle:=1)
+                    ReturnString = objApp.ConvertFormula(Formula:=reference, fromReferenceStyle:=2, toReferenceStyle:=1)
                     ReturnString = .Range(ReturnString).Address
                 Else
-                    ReturnString = .Range(RefEdit1).Address
+                    ReturnString = .Range(reference).Address
                 End If
             Else
-                ReturnString = .Range(RefEdit1).Address
+                ReturnString = .Range(reference).Address
             End If
         End With
         Return ReturnString
@@ -93,7 +93,7 @@ Partial Public Class Common
     Public Shared Function QuickSort(ByRef SortArray As Object, ByVal First As Long, ByVal Last As Long, ByVal PrimeSort As Integer, ByVal Ascending As Boolean) As Object
         ' Holds one column during a swap. Whole columns are exchanged so that every row stays
         ' aligned with the sort row PrimeSort.
-        Dim vcArryX(0 To UBound(SortArray)) As Object, i As Long, j As Long, x As Long
+        Dim swapColumn(0 To UBound(SortArray)) As Object, i As Long, j As Long, x As Long
         Dim varMidPt As Object
 
         i = First                           ' set up looping variables
@@ -118,13 +118,13 @@ Partial Public Class Common
             End If
             If (i <= j) Then
                 For x = LBound(SortArray, 1) To UBound(SortArray, 1)
-                    vcArryX(x) = SortArray(x, i)     ' Swap elements around
+                    swapColumn(x) = SortArray(x, i)     ' Swap elements around
                 Next
                 For x = LBound(SortArray, 1) To UBound(SortArray, 1)
                     SortArray(x, i) = SortArray(x, j)
                 Next
                 For x = LBound(SortArray, 1) To UBound(SortArray, 1)
-                    SortArray(x, j) = vcArryX(x)
+                    SortArray(x, j) = swapColumn(x)
                 Next
                 i = i + 1
                 j = j - 1
@@ -137,7 +137,7 @@ Partial Public Class Common
     End Function
 
     Public Shared Function distance(ByVal Lat1, ByVal Lon1, ByVal Lat2, ByVal Lon2, ByVal Unit) As Object
-        Dim tf As Object
+        Dim unitName As Object
         Dim theta As Object
         Dim dist As Object
         Try
@@ -160,10 +160,10 @@ Partial Public Class Common
                 ' One degree of arc is 60 nautical miles, and 60 × 1.1515 = 69.09 statute miles.
                 ' This is 111.19 km after the KM factor, or about 60.0 after the NM factor.
                 dist = dist * 60 * 1.1515
-                tf = UCase(Unit)
-                If tf = "KM" Then
+                unitName = UCase(Unit)
+                If unitName = "KM" Then
                     dist = dist * KM
-                ElseIf tf = "NM" Then
+                ElseIf unitName = "NM" Then
                     dist = dist * 0.8684
                 End If
                 distance = dist
