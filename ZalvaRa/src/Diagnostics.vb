@@ -131,8 +131,8 @@ Public Class Diagnostics
         Try
             ' Add-in logs are per user under LocalApplicationData, while the service log is shared
             ' under CommonApplicationData.
-            Dim DataFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData).ToString & "\\" & "Temp\JALRAREN.ZipStream" & "\\"
-            Process.Start(DataFolderName)
+            Dim logFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData).ToString & "\\" & "Temp\JALRAREN.ZipStream" & "\\"
+            Process.Start(logFolderName)
 
         Catch ex As Exception
             MessageBox.Show("Unable to open your data folder: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)

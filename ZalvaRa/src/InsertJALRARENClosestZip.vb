@@ -50,10 +50,10 @@ Public Class InsertJALRARENClosestZip
 #End Region
 #Region " Private Functions "
     Private Sub GetData()
-        Dim MyInt As Integer
-        Dim MyCell1, MyCell2 As String
+        Dim outputCode As Integer
+        Dim targetQuote, listQuote As String
 
-        Dim UseThis As String = String.Empty
+        Dim formula As String = String.Empty
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -62,8 +62,8 @@ Public Class InsertJALRARENClosestZip
             ' formula as a string literal. The quotes are dropped when Excel resolves the text as
             ' a range, so the argument is passed as a reference. For example, target B2 with list
             ' Zips and miles gives =JALRARENClosestZip(B2,1,Zips).
-            MyCell1 = Chr(34)
-            MyCell2 = Chr(34)
+            targetQuote = Chr(34)
+            listQuote = Chr(34)
 
             If txtZipCode1.Text = "" Then
                 If Canada_flg Or isInternational = True Then
@@ -84,12 +84,12 @@ Public Class InsertJALRARENClosestZip
             End If
 
             If TestAddress(txtZipCode1.Text) Then
-                MyCell1 = ""
+                targetQuote = ""
             End If
 
             ' The list must resolve to a range or name, so it is never passed as a quoted literal.
             If TestAddress(txtZipCode2.Text) Then
-                MyCell2 = ""
+                listQuote = ""
             Else
                 If Canada_flg Or isInternational = True Then
                     MsgBox("You must enter a valid Excel range or name of your Zip (Postal Code) list in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
@@ -105,42 +105,43 @@ Public Class InsertJALRARENClosestZip
 
             ' Codes run in the same order as the combo items: four per rank (nearest code, miles,
             ' kilometres, nautical miles), so code = 4 × (rank − 1) + kind. For example, "2nd
-            ' Distance in Kilometers" is 4 × 1 + 2 = 6. Text matching no case leaves MyInt at 0.
+            ' Distance in Kilometers" is 4 × 1 + 2 = 6. Text matching no case leaves outputCode
+            ' at 0.
             Select Case cmbDistanceIn.Text
                 Case "Closest Zip Code", "Closest Zip (Postal Code)"
-                    MyInt = 0
+                    outputCode = 0
                 Case "Distance in Miles"
-                    MyInt = 1
+                    outputCode = 1
                 Case "Distance in Kilometers"
-                    MyInt = 2
+                    outputCode = 2
                 Case "Distance in Nautical Miles"
-                    MyInt = 3
+                    outputCode = 3
                 Case "2nd Closest Zip Code", "2nd Closest Zip (Postal Code)"
-                    MyInt = 4
+                    outputCode = 4
                 Case "2nd Distance in Miles"
-                    MyInt = 5
+                    outputCode = 5
                 Case "2nd Distance in Kilometers"
-                    MyInt = 6
+                    outputCode = 6
                 Case "2nd Distance in Nautical Miles"
-                    MyInt = 7
+                    outputCode = 7
                 Case "3rd Closest Zip Code", "3rd Closest Zip (Postal Code)"
-                    MyInt = 8
+                    outputCode = 8
                 Case "3rd Distance in Miles"
-                    MyInt = 9
+                    outputCode = 9
                 Case "3rd Distance in Kilometers"
-                    MyInt = 10
+                    outputCode = 10
                 Case "3rd Distance in Nautical Miles"
-                    MyInt = 11
+                    outputCode = 11
             End Select
 
-            UseThis = "=JALRARENClosestZip(" & MyCell1 & txtZipCode1.Text & _
-            MyCell1 & "," & MyInt & "," & _
-            MyCell2 & txtZipCode2.Text & MyCell2 & _
+            formula = "=JALRARENClosestZip(" & targetQuote & txtZipCode1.Text & _
+            targetQuote & "," & outputCode & "," & _
+            listQuote & txtZipCode2.Text & listQuote & _
               ")"
 
             ' If writing to the active cell fails, the Catch shows the message and the dialog
             ' stays open.
-            _objApp.ActiveCell.Value = UseThis
+            _objApp.ActiveCell.Value = formula
             Me.Close()
 
         Catch ex As Exception

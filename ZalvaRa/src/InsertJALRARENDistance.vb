@@ -105,17 +105,17 @@ Public Class InsertJALRARENDistance
 
     ''' <summary>
     ''' Checks whether the text is a cell reference. With On Error Resume Next, a failed Range
-    ''' lookup leaves strTestCell as Nothing, so text that Range rejects returns False instead of
+    ''' lookup leaves testRange as Nothing, so text that Range rejects returns False instead of
     ''' throwing.
     ''' </summary>
     Private Function TestAddress(ByVal argCell As String) As Boolean
         On Error Resume Next
 
-        Dim strTestCell As Excel.Range
+        Dim testRange As Excel.Range
 
-        strTestCell = _objApp.Range(argCell)
+        testRange = _objApp.Range(argCell)
 
-        TestAddress = IIf(strTestCell Is Nothing, False, True)
+        TestAddress = IIf(testRange Is Nothing, False, True)
 
         On Error GoTo 0
     End Function

@@ -55,10 +55,10 @@ Public Class InsertJALRARENDistance2WP
     End Sub
 
     Private Sub GetData()
-        Dim strLat1 As String
-        Dim strLong1 As String
-        Dim strLat2 As String
-        Dim strLong2 As String
+        Dim lat1Quote As String
+        Dim long1Quote As String
+        Dim lat2Quote As String
+        Dim long2Quote As String
         Dim blnLat As Boolean
         blnLat = False
         Dim result As String = ""
@@ -68,10 +68,10 @@ Public Class InsertJALRARENDistance2WP
 
             ' Each argument is wrapped in this quote character, so a number such as 40.7 is
             ' written as "40.7", a string argument.
-            strLat1 = """"
-            strLong1 = """"
-            strLat2 = """"
-            strLong2 = """"
+            lat1Quote = """"
+            long1Quote = """"
+            lat2Quote = """"
+            long2Quote = """"
 
             If txtLatitude1.Text = "" Then
                 MsgBox("You must enter a latitude for WayPoint 1 to continue.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Missing Required Data")
@@ -156,23 +156,23 @@ Public Class InsertJALRARENDistance2WP
             End If
 
             ' Cell references take no quotes, so A1 goes into the formula as A1 and not as "A1".
-            If TestAddress(txtLatitude1.Text) Then strLat1 = ""
-            If TestAddress(txtLongitude1.Text) Then strLong1 = ""
-            If TestAddress(txtLatitude2.Text) Then strLat2 = ""
-            If TestAddress(txtLongitude2.Text) Then strLong2 = ""
+            If TestAddress(txtLatitude1.Text) Then lat1Quote = ""
+            If TestAddress(txtLongitude1.Text) Then long1Quote = ""
+            If TestAddress(txtLatitude2.Text) Then lat2Quote = ""
+            If TestAddress(txtLongitude2.Text) Then long2Quote = ""
 
             ' If the combo text matches none of the three items, result stays empty and the active
             ' cell gets an empty string.
             If cmbDistanceIn.Text = "distance in miles" Then
                 ' Miles passes no unit argument. The other branches append "KM" or "NM", and the
                 ' doubled quotes become single quotes in the formula.
-                result = "=" + "JALRARENDistance2WP(" & strLat1 & txtLatitude1.Text & strLat1 & "," & strLong1 & txtLongitude1.Text & strLong1 & "," & strLat2 & txtLatitude2.Text & strLat2 & "," & strLong2 & txtLongitude2.Text & strLong2 & ")"
+                result = "=" + "JALRARENDistance2WP(" & lat1Quote & txtLatitude1.Text & lat1Quote & "," & long1Quote & txtLongitude1.Text & long1Quote & "," & lat2Quote & txtLatitude2.Text & lat2Quote & "," & long2Quote & txtLongitude2.Text & long2Quote & ")"
             Else
                 If cmbDistanceIn.Text = "distance in kilometers" Then
-                    result = "=" + "JALRARENDistance2WP(" & strLat1 & txtLatitude1.Text & strLat1 & "," & strLong1 & txtLongitude1.Text & strLong1 & "," & strLat2 & txtLatitude2.Text & strLat2 & "," & strLong2 & txtLongitude2.Text & strLong2 & ",""KM"")"
+                    result = "=" + "JALRARENDistance2WP(" & lat1Quote & txtLatitude1.Text & lat1Quote & "," & long1Quote & txtLongitude1.Text & long1Quote & "," & lat2Quote & txtLatitude2.Text & lat2Quote & "," & long2Quote & txtLongitude2.Text & long2Quote & ",""KM"")"
                 Else
                     If cmbDistanceIn.Text = "distance in nautical miles" Then
-                        result = "=" + "JALRARENDistance2WP(" & strLat1 & txtLatitude1.Text & strLat1 & "," & strLong1 & txtLongitude1.Text & strLong1 & "," & strLat2 & txtLatitude2.Text & strLat2 & "," & strLong2 & txtLongitude2.Text & strLong2 & ",""NM"")"
+                        result = "=" + "JALRARENDistance2WP(" & lat1Quote & txtLatitude1.Text & lat1Quote & "," & long1Quote & txtLongitude1.Text & long1Quote & "," & lat2Quote & txtLatitude2.Text & lat2Quote & "," & long2Quote & txtLongitude2.Text & long2Quote & ",""NM"")"
                     End If
                 End If
             End If

@@ -69,7 +69,7 @@ Public Class InsertJALRARENLocateGoogle
         Dim z2 As String = """"
         Dim z3 As String = """"
         Dim z4 As String = """"
-        Dim ret As String
+        Dim zip As String
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -201,10 +201,10 @@ Public Class InsertJALRARENLocateGoogle
                 End If
 
                 'Zip (Postal Code)
-                ret = txtZip.Text
+                zip = txtZip.Text
                 If TestAddress(txtZip.Text) Then
                     z4 = ""
-                    ret = (_objApp.Range(txtZip.Text).Cells(1, 1).Text)
+                    zip = (_objApp.Range(txtZip.Text).Cells(1, 1).Text)
                 End If
 
                 'Country
@@ -237,7 +237,7 @@ Public Class InsertJALRARENLocateGoogle
                     If Option1.Checked Then
                         Common.InsertLocateMapGoogle(_objApp, arg2, "", "", "", "")
                     Else
-                        Common.InsertLocateMapGoogle(_objApp, arg3, arg4, arg5, ret, arg6)
+                        Common.InsertLocateMapGoogle(_objApp, arg3, arg4, arg5, zip, arg6)
                     End If
                 End If
             Else

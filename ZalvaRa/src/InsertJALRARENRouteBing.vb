@@ -52,8 +52,8 @@ Public Class InsertJALRARENRouteBing
         _cancelled = False
         Dim myString As String
         ' Literal addresses are quoted in the formula; a cell reference or range goes in unquoted.
-        Dim JALRARENAddress1 As String = Chr(34)
-        Dim JALRARENAddress2 As String = Chr(34)
+        Dim address1Quote As String = Chr(34)
+        Dim address2Quote As String = Chr(34)
         Dim RouteOpt As Integer, RouteCal As Integer, TravelType As Integer
         Dim vCount As Long
         Dim Depart As Object = Nothing, Arrive As Object = Nothing
@@ -92,7 +92,7 @@ Public Class InsertJALRARENRouteBing
 
             Depart = txtAddress1.Text
             If TestAddress(txtAddress1.Text) = True Then
-                JALRARENAddress1 = ""
+                address1Quote = ""
                 If Add2RangeTest = 0 Then
                     Depart = _objApp.Range(txtAddress1.Text).Text
                 Else
@@ -115,7 +115,7 @@ Public Class InsertJALRARENRouteBing
             If txtAddress2.Text <> "" Then
                 Arrive = txtAddress2.Text
                 If TestAddress(txtAddress2.Text) = True Then
-                    JALRARENAddress2 = ""
+                    address2Quote = ""
                     Arrive = _objApp.Range(txtAddress2.Text).Text
                 End If
             End If
@@ -127,8 +127,8 @@ Public Class InsertJALRARENRouteBing
 
             ' For example =JALRARENRouteBing(1,0,0,"Seattle, WA","Portland, OR") or, for a range,
             ' =JALRARENRouteBing(1,5,0,A1:A5).
-            myString = "=JALRARENRouteBing(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & JALRARENAddress1 & txtAddress1.Text & JALRARENAddress1
-            If txtAddress2.Text <> "" Then myString &= "," & JALRARENAddress2 & txtAddress2.Text & JALRARENAddress2
+            myString = "=JALRARENRouteBing(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & address1Quote & txtAddress1.Text & address1Quote
+            If txtAddress2.Text <> "" Then myString &= "," & address2Quote & txtAddress2.Text & address2Quote
             myString &= ")"
 
             intRow = _objApp.ActiveCell.Row
@@ -214,7 +214,7 @@ Leave:
         Dim ActiveCellColumn As Long = _objApp.ActiveCell.Column
         Dim LeftColumn As Long = ActiveCellColumn - 1
         Dim RowStart As Long = _objApp.ActiveCell.Row
-        Dim RowEnd As Long, RowEndAdd2 As Long
+        Dim maxRows As Long, lastRow As Long
 
         If TestAddress(txtAddress1.Text) = True Then LeftColumn = _objApp.Range(txtAddress1.Text).Column
         If LeftColumn = 0 Then
@@ -224,20 +224,20 @@ Leave:
 
         Dim ExcVer As String = _objApp.Version
         If DecimalSeparator = "," Then ExcVer = Replace(ExcVer, ".", ",")
-        RowEnd = If(CDbl(ExcVer) >= 12, 1048576, 65536)
+        maxRows = If(CDbl(ExcVer) >= 12, 1048576, 65536)
 
-        For Count As Integer = 1 To RowEnd
-            If RowStart + Count = RowEnd + 1 Then
-                RowEndAdd2 = RowEnd
+        For Count As Integer = 1 To maxRows
+            If RowStart + Count = maxRows + 1 Then
+                lastRow = maxRows
                 Exit For
             End If
             If Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart + Count, LeftColumn).Value) = "" Then
-                RowEndAdd2 = RowStart + Count - 1
+                lastRow = RowStart + Count - 1
                 Exit For
             End If
         Next
 
-        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(RowEndAdd2, ActiveCellColumn)).Select()
+        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(lastRow, ActiveCellColumn)).Select()
         _objApp.Selection.Formula = myString
         If CheckBox2.Checked = True Then
             _objApp.Selection.copy()

@@ -58,8 +58,8 @@ Public Class InsertJALRARENRouteGoogle
         _cancelled = False
         Dim myString As String
         ' Literal addresses are quoted in the formula; a cell reference or range goes in unquoted.
-        Dim JALRARENAddress1 As String = Chr(34)
-        Dim JALRARENAddress2 As String = Chr(34)
+        Dim address1Quote As String = Chr(34)
+        Dim address2Quote As String = Chr(34)
         Dim RouteCal As Integer, TravelType As Integer
         Dim vCount As Long
         Dim intRow As Long, intColumn As Long, EndRow As Long, EndColumn As Long
@@ -93,7 +93,7 @@ Public Class InsertJALRARENRouteGoogle
             TravelType = Math.Max(cmbTravelType.SelectedIndex, 0)
 
             If TestAddress(txtAddress1.Text) = True Then
-                JALRARENAddress1 = ""
+                address1Quote = ""
                 If Add2RangeTest = 1 Then
                     vCount = _objApp.Range(txtAddress1.Text).Count
                     If vCount > 25 Then
@@ -105,12 +105,12 @@ Public Class InsertJALRARENRouteGoogle
                     End If
                 End If
             End If
-            If txtAddress2.Text <> "" AndAlso TestAddress(txtAddress2.Text) = True Then JALRARENAddress2 = ""
+            If txtAddress2.Text <> "" AndAlso TestAddress(txtAddress2.Text) = True Then address2Quote = ""
 
             ' For example =JALRARENRouteGoogle(0,0,"Seattle, WA","Portland, OR") or, for a range,
             ' =JALRARENRouteGoogle(5,0,A1:A5).
-            myString = "=JALRARENRouteGoogle(" & RouteCal & "," & TravelType & "," & JALRARENAddress1 & txtAddress1.Text & JALRARENAddress1
-            If txtAddress2.Text <> "" Then myString &= "," & JALRARENAddress2 & txtAddress2.Text & JALRARENAddress2
+            myString = "=JALRARENRouteGoogle(" & RouteCal & "," & TravelType & "," & address1Quote & txtAddress1.Text & address1Quote
+            If txtAddress2.Text <> "" Then myString &= "," & address2Quote & txtAddress2.Text & address2Quote
             myString &= ")"
 
             intRow = _objApp.ActiveCell.Row
@@ -194,7 +194,7 @@ Leave:
         Dim ActiveCellColumn As Long = _objApp.ActiveCell.Column
         Dim LeftColumn As Long = ActiveCellColumn - 1
         Dim RowStart As Long = _objApp.ActiveCell.Row
-        Dim RowEnd As Long, RowEndAdd2 As Long
+        Dim maxRows As Long, lastRow As Long
 
         If TestAddress(txtAddress1.Text) = True Then LeftColumn = _objApp.Range(txtAddress1.Text).Column
         If LeftColumn = 0 Then
@@ -204,20 +204,20 @@ Leave:
 
         Dim ExcVer As String = _objApp.Version
         If DecimalSeparator = "," Then ExcVer = Replace(ExcVer, ".", ",")
-        RowEnd = If(CDbl(ExcVer) >= 12, 1048576, 65536)
+        maxRows = If(CDbl(ExcVer) >= 12, 1048576, 65536)
 
-        For Count As Integer = 1 To RowEnd
-            If RowStart + Count = RowEnd + 1 Then
-                RowEndAdd2 = RowEnd
+        For Count As Integer = 1 To maxRows
+            If RowStart + Count = maxRows + 1 Then
+                lastRow = maxRows
                 Exit For
             End If
             If Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart + Count, LeftColumn).Value) = "" Then
-                RowEndAdd2 = RowStart + Count - 1
+                lastRow = RowStart + Count - 1
                 Exit For
             End If
         Next
 
-        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(RowEndAdd2, ActiveCellColumn)).Select()
+        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(lastRow, ActiveCellColumn)).Select()
         _objApp.Selection.Formula = myString
         If CheckBox2.Checked = True Then
             _objApp.Selection.copy()

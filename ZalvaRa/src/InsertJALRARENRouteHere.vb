@@ -84,21 +84,21 @@ Public Class InsertJALRARENRouteHere
             ' when the text is a cell reference, so the reference goes in unquoted. For example,
             ' "Paris" and "Lyon" give =JALRARENRouteHere(0,0,0,"Paris","Lyon"), while A1:A5 alone
             ' gives =JALRARENRouteHere(0,5,0,A1:A5).
-            Dim JALRARENAddress1 As String = Chr(34)
-            Dim JALRARENAddress2 As String = Chr(34)
+            Dim address1Quote As String = Chr(34)
+            Dim address2Quote As String = Chr(34)
 
             Dim RouteOpt As Integer
             Dim RouteCal As Integer
             Dim TravelType As Integer
             Dim ActiveCellColumn As Long
-            Dim RowEnd As Long
-            Dim RowEndAdd1 As Long
-            Dim RowEndAdd2 As Long
+            Dim maxRows As Long
+            Dim maxColumns As Long
+            Dim lastRow As Long
             Dim vCount As Long
 
             Dim Depart As Object
 
-            Dim DepartTimeHere As String
+            Dim arrive As String
 
             Dim vArray() As Object
 
@@ -168,7 +168,7 @@ Public Class InsertJALRARENRouteHere
                 End If
 
                 If TestAddress(txtAddress1.Text) = True Then
-                    JALRARENAddress1 = ""
+                    address1Quote = ""
                     If Add2RangeTest = 0 Then
                         Depart = _objApp.Range(txtAddress1.Text).Text
                     Else
@@ -243,17 +243,17 @@ Public Class InsertJALRARENRouteHere
                 End If
 
                 If txtAddress2.Text <> "" Then
-                    DepartTimeHere = txtAddress2.Text
+                    arrive = txtAddress2.Text
                     If TestAddress(txtAddress2.Text) = True Then
-                        JALRARENAddress2 = ""
-                        DepartTimeHere = _objApp.Range(txtAddress2.Text).Text
+                        address2Quote = ""
+                        arrive = _objApp.Range(txtAddress2.Text).Text
                     End If
                 End If
 
                 If txtAddress2.Text <> "" Then
-                    myString = "=JALRARENRouteHere(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & JALRARENAddress1 & txtAddress1.Text & JALRARENAddress1 & "," & JALRARENAddress2 & txtAddress2.Text & JALRARENAddress2 & ")"
+                    myString = "=JALRARENRouteHere(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & address1Quote & txtAddress1.Text & address1Quote & "," & address2Quote & txtAddress2.Text & address2Quote & ")"
                 Else
-                    myString = "=JALRARENRouteHere(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & JALRARENAddress1 & txtAddress1.Text & JALRARENAddress1 & ")"
+                    myString = "=JALRARENRouteHere(" & RouteOpt & "," & RouteCal & "," & TravelType & "," & address1Quote & txtAddress1.Text & address1Quote & ")"
                 End If
 
                 intRow = _objApp.ActiveCell.Row
@@ -397,11 +397,11 @@ Public Class InsertJALRARENRouteHere
                         ' Version 12 and later sheets have 1,048,576 rows. Earlier ones have
                         ' 65,536.
                         If CDbl(ExcVer) >= 12 Then
-                            RowEnd = 1048576
-                            RowEndAdd1 = 16384
+                            maxRows = 1048576
+                            maxColumns = 16384
                         Else
-                            RowEnd = 65536
-                            RowEndAdd1 = 256
+                            maxRows = 65536
+                            maxColumns = 256
                         End If
 
                         RowStart = _objApp.ActiveCell.Row
@@ -410,22 +410,22 @@ Public Class InsertJALRARENRouteHere
                         ' empty or whitespace-only cell in LeftColumn. For example, active row 2
                         ' with values in rows 2 to 6 fills rows 2 to 6. If the next row is already
                         ' empty, only the active cell is filled.
-                        For Count As Integer = 1 To RowEnd Step 1
+                        For Count As Integer = 1 To maxRows Step 1
 
                             'Need to test for bottom of sheet
-                            If RowStart + Count = RowEnd + 1 Then
-                                RowEndAdd2 = RowEnd
+                            If RowStart + Count = maxRows + 1 Then
+                                lastRow = maxRows
                                 Exit For
                             End If
 
                             If Trim((_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart + Count, LeftColumn).Value)) = "" Then
-                                RowEndAdd2 = RowStart + Count - 1
+                                lastRow = RowStart + Count - 1
                                 Exit For
                             End If
 
                         Next Count
 
-                        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(RowEndAdd2, ActiveCellColumn)).Select()
+                        _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(RowStart, ActiveCellColumn), _objApp.ActiveWorkbook.ActiveSheet.Cells(lastRow, ActiveCellColumn)).Select()
                         ' Setting Formula on a multi-cell range shifts relative references row by
                         ' row, so each row uses its own addresses.
                         _objApp.Selection.Formula = myString

@@ -51,11 +51,11 @@ Public Class InsertJALRARENRouteMaptitude
 
     Private Sub GetData()
         Dim strRtn As String = ""
-        Dim Row1 As Integer
+        Dim rangeMode As Integer
         Dim Col1 As Long
         Dim Row2 As Long
-        Dim strAddress1 As String
-        Dim strAddress2 As String
+        Dim address1Quote As String
+        Dim address2Quote As String
         Dim varOut2 As String
         Dim lngRouteOption As Integer
         Dim lngRouteCalc As Integer
@@ -65,12 +65,12 @@ Public Class InsertJALRARENRouteMaptitude
         Dim i As Integer
         Dim strAddressRng() As Object
         Dim StartRow As Long
-        Dim StartCol As Long
+        Dim waypointCount As Long
         Dim varOutPut As Object
-        Dim varWaypoints As Object
+        Dim answer As Object
         Dim blnExit As Boolean = False
         Dim str As String
-        Dim strSmallHouse As Long
+        Dim keyColumn As Long
         Dim lMaxRow As Long
         Dim lMaxCol As Long
 
@@ -84,9 +84,9 @@ Public Class InsertJALRARENRouteMaptitude
         Try
             Cursor = Cursors.WaitCursor
             'Defines the Default Formula Text
-            strAddress1 = """"
-            strAddress2 = """"
-            Row1 = 0
+            address1Quote = """"
+            address2Quote = """"
+            rangeMode = 0
 
             'Tests for the Address Range Function Parameters
 
@@ -101,9 +101,9 @@ Public Class InsertJALRARENRouteMaptitude
                 Exit Sub
             End If
 
-            ' Row1 = 1 marks range mode, where every cell of Address 1 is one waypoint.
+            ' In range mode (rangeMode = 1) every cell of Address 1 is one waypoint.
             If (TestAddress(txtAddress1.Text) = True And txtAddress2.Text = "") Then
-                Row1 = 1
+                rangeMode = 1
             End If
 
             ' Settings are saved once the required fields pass, even if a later check closes the
@@ -132,10 +132,10 @@ Public Class InsertJALRARENRouteMaptitude
             lngRouteCalc = cmbRouteCalc.SelectedIndex
 
 
-            If (Row1 = 0) Then varOutPut = txtAddress1.Text
+            If (rangeMode = 0) Then varOutPut = txtAddress1.Text
             If (TestAddress(txtAddress1.Text) = True) Then
-                strAddress1 = ""
-                If (Row1 = 0) Then
+                address1Quote = ""
+                If (rangeMode = 0) Then
                     varOutPut = _objApp.Range(txtAddress1.Text).Text
                 Else
                     'Tests for the expected address range
@@ -143,39 +143,39 @@ Public Class InsertJALRARENRouteMaptitude
                     rng = _objApp.Range(txtAddress1.Text)
 
                     ' Collect all cells first, growing by 1000 slots whenever full; with 201
-                    ' cells, StartCol reaches 201 after index 200 and the array grows to 1200
-                    ' slots.
+                    ' cells, waypointCount reaches 201 after index 200 and the array grows to
+                    ' 1200 slots.
                     ReDim Preserve strAddressRng(200)
-                    StartCol = 0
+                    waypointCount = 0
                     For Each cell In rng
-                        strAddressRng(StartCol) = cell.Text
-                        StartCol += 1
-                        If StartCol > UBound(strAddressRng) Then
+                        strAddressRng(waypointCount) = cell.Text
+                        waypointCount += 1
+                        If waypointCount > UBound(strAddressRng) Then
                             ReDim Preserve strAddressRng(UBound(strAddressRng) + 1000)
                         End If
 
                     Next
 
-                    ' StartCol now holds the cell count, so the 200 limit is checked on the whole
-                    ' range.
-                    If (StartCol > 200) Then
+                    ' waypointCount now holds the cell count, so the 200 limit is checked on the
+                    ' whole range.
+                    If (waypointCount > 200) Then
                         MsgBox("Please use 200 waypoints or less.", vbExclamation, "WayPoint Maximum Reached")
                         Close()
                         Exit Sub
-                    ElseIf (StartCol = 1) Then
+                    ElseIf (waypointCount = 1) Then
                         MsgBox("Address1 must contain multiple waypoints when Address 2 is empty.", vbExclamation, "Missing Required Data")
                         Close()
                         Exit Sub
-                    ElseIf StartCol > 25 And UDF.RouteOptimizeMaptitude = 1 Then
-                        varWaypoints = MsgBox("You have requested to optimize " & StartCol & " waypoints. This may take a number minutes to run. Do you wish to proceed?", vbYesNo, "Alert")
-                        If (varWaypoints = vbNo) Then
+                    ElseIf waypointCount > 25 And UDF.RouteOptimizeMaptitude = 1 Then
+                        answer = MsgBox("You have requested to optimize " & waypointCount & " waypoints. This may take a number minutes to run. Do you wish to proceed?", vbYesNo, "Alert")
+                        If (answer = vbNo) Then
                             Close()
                             Exit Sub
                         End If
                     End If
 
                     ' Trim to exactly the waypoint count so no empty slots reach the route map.
-                    ReDim Preserve strAddressRng(StartCol - 1)
+                    ReDim Preserve strAddressRng(waypointCount - 1)
 
                 End If
             End If
@@ -184,14 +184,14 @@ Public Class InsertJALRARENRouteMaptitude
             If txtAddress2.Text <> "" Then
                 varOut2 = txtAddress2.Text
                 If TestAddress(txtAddress2.Text) = True Then
-                    strAddress2 = ""
+                    address2Quote = ""
                     varOut2 = _objApp.Range(txtAddress2.Text).Text
                 End If
             End If
 
             If (cmbRouteCalc.Text = "Insert Route Map") Then
 
-                If (Row1 = 0) Then
+                If (rangeMode = 0) Then
                     Common.InsertRouteMapMaptitude(_objApp, lngRouteOption, lngRouteCalc, New Object() {varOutPut, varOut2})
                 Else
                     Common.InsertRouteMapMaptitude(_objApp, lngRouteOption, lngRouteCalc, strAddressRng)
@@ -200,9 +200,9 @@ Public Class InsertJALRARENRouteMaptitude
             Else
                 'Inserting the formula
                 If txtAddress2.Text <> "" Then
-                    strRtn = "=JALRARENRouteMaptitude(" & lngRouteOption & "," & lngRouteCalc & "," & strAddress1 & txtAddress1.Text & strAddress1 & "," & strAddress2 & txtAddress2.Text & strAddress2 & ")"
+                    strRtn = "=JALRARENRouteMaptitude(" & lngRouteOption & "," & lngRouteCalc & "," & address1Quote & txtAddress1.Text & address1Quote & "," & address2Quote & txtAddress2.Text & address2Quote & ")"
                 Else
-                    strRtn = "=JALRARENRouteMaptitude(" & lngRouteOption & "," & lngRouteCalc & "," & strAddress1 & txtAddress1.Text & strAddress1 & ")"
+                    strRtn = "=JALRARENRouteMaptitude(" & lngRouteOption & "," & lngRouteCalc & "," & address1Quote & txtAddress1.Text & address1Quote & ")"
 
                 End If
 
@@ -215,8 +215,8 @@ Public Class InsertJALRARENRouteMaptitude
                     ' Excel refuses edits to part of an array formula, so the whole existing array
                     ' is cleared before writing.
                     If .HasArray = True Then
-                        varWaypoints = MsgBox("This operation will overwrite an Excel formula array in the specified range. Do you wish to proceed?", vbYesNo, "Alert")
-                        If varWaypoints = vbNo Then
+                        answer = MsgBox("This operation will overwrite an Excel formula array in the specified range. Do you wish to proceed?", vbYesNo, "Alert")
+                        If answer = vbNo Then
                             Me.Hide()
                             Exit Sub
                         Else
@@ -229,11 +229,11 @@ Public Class InsertJALRARENRouteMaptitude
                 ' Stops output is one row per stop; with lRow = 10 and 4 waypoints, lStop is 13,
                 ' or 14 when looping back to the start. Two addresses give two rows.
                 If ((lngRouteCalc = 5) And UDF.DirArrayMaptitude = 0) Then
-                    If (Row1 = 1) Then
+                    If (rangeMode = 1) Then
                         If (UDF.LoopMaptitude = 0) Then
-                            lStop = (lRow + StartCol) - 1
+                            lStop = (lRow + waypointCount) - 1
                         Else
-                            lStop = lRow + StartCol
+                            lStop = lRow + waypointCount
                         End If
                     Else
                         lStop = lRow + 1
@@ -241,12 +241,12 @@ Public Class InsertJALRARENRouteMaptitude
 
                     ' The output block must not overlap the waypoint range, or the array formula
                     ' would overwrite its own input.
-                    If (Row1 = 1) Then
+                    If (rangeMode = 1) Then
                         With _objApp
                             If Not .Intersect(_objApp.ActiveSheet.Range(_objApp.ActiveSheet.Cells(lRow, lCol), _
                             _objApp.ActiveSheet.Cells(lStop, lCol)), _
                             _objApp.ActiveSheet.Range(txtAddress1.Text)) Is Nothing Then
-                                varWaypoints = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
+                                answer = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
                                 Me.Hide()
                                 Exit Sub
                             End If
@@ -259,12 +259,12 @@ Public Class InsertJALRARENRouteMaptitude
                 ElseIf ((lngRouteCalc = 9 And UDF.DirArrayMaptitude = 0) Or (lngRouteCalc = 10 And UDF.DirArrayMaptitude = 0)) Then
                     ' A fixed 1000-row block, from lRow to lRow + 999.
                     lStop = lRow + 999
-                    If (Row1 = 1) Then
+                    If (rangeMode = 1) Then
                         With _objApp
                             If Not .Intersect(_objApp.ActiveSheet.Range(_objApp.ActiveSheet.Cells(lRow, lCol), _
                             _objApp.ActiveSheet.Cells(lStop, lCol)), _
                             _objApp.ActiveSheet.Range(txtAddress1.Text)) Is Nothing Then
-                                varWaypoints = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
+                                answer = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
                                 Me.Hide()
                                 Exit Sub
                             End If
@@ -283,18 +283,18 @@ Public Class InsertJALRARENRouteMaptitude
                     If UDF.WayPointListMaptitude = 0 Then
                         lStop = lRow + 4
                     Else
-                        If (Row1 = 1) Then
-                            lStop = lRow + 4 + StartCol + UDF.LoopMaptitude
+                        If (rangeMode = 1) Then
+                            lStop = lRow + 4 + waypointCount + UDF.LoopMaptitude
                         Else
                             lStop = lRow + 6
                         End If
                     End If
-                    If (Row1 = 1) Then
+                    If (rangeMode = 1) Then
                         With _objApp
                             If Not .Intersect(_objApp.ActiveSheet.Range(_objApp.ActiveSheet.Cells(lRow, lCol), _
                             _objApp.ActiveSheet.Cells(lStop, lStopCol)), _
                             _objApp.ActiveSheet.Range(txtAddress1.Text)) Is Nothing Then
-                                varWaypoints = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
+                                answer = MsgBox("This operation will overwrite your address range. Please select another cell and try again.", vbCritical, "Alert")
                                 Me.Hide()
                                 Exit Sub
                             End If
@@ -309,7 +309,7 @@ Public Class InsertJALRARENRouteMaptitude
                         lStop = lStop + 2
                         _objApp.ActiveSheet.Range(_objApp.ActiveSheet.Cells(lStop, lCol), _
                         _objApp.ActiveSheet.Cells(lStop, lCol)).Select()
-                        If Row1 = 0 Then
+                        If rangeMode = 0 Then
                             Common.InsertRouteMapMaptitude(_objApp, lngRouteOption, lngRouteCalc, New Object() {varOutPut, varOut2})
                         Else
                             Common.InsertRouteMapMaptitude(_objApp, lngRouteOption, lngRouteCalc, strAddressRng)
@@ -325,15 +325,15 @@ Public Class InsertJALRARENRouteMaptitude
                         ' Autocopy fills down as far as the data runs in the column left of the
                         ' active cell. In two-address mode with a reference in Address 1, it uses
                         ' that reference's column instead.
-                        strSmallHouse = Col1 - 1
-                        If Row1 = 0 Then
+                        keyColumn = Col1 - 1
+                        If rangeMode = 0 Then
                             If (TestAddress(txtAddress1.Text) = True) Then
-                                strSmallHouse = _objApp.Range(txtAddress1.Text).Column
+                                keyColumn = _objApp.Range(txtAddress1.Text).Column
                             End If
                         End If
 
                         ' Column A has no column to its left, which gives 0 here.
-                        If (strSmallHouse = 0) Then
+                        If (keyColumn = 0) Then
                             _objApp.ActiveCell.Value = "Error: Autocopy can't be used in Column A"
                             Exit Sub
                         End If
@@ -363,7 +363,7 @@ Public Class InsertJALRARENRouteMaptitude
                                 Row2 = lMaxRow
                                 Exit For
                             End If
-                            With CType(_objApp.ActiveWorkbook, Excel._Workbook).ActiveSheet.Cells(StartRow + i, strSmallHouse)
+                            With CType(_objApp.ActiveWorkbook, Excel._Workbook).ActiveSheet.Cells(StartRow + i, keyColumn)
                                 If Trim(.Value) = "" Then
                                     Row2 = StartRow + i - 1
                                     Exit For

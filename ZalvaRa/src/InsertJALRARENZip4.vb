@@ -61,7 +61,7 @@ Public Class InsertJALRARENZip4
 
 
 			Dim strFormula As String
-			Dim sOption As Long
+			Dim formulaCol As Long
 			Dim strCell As String
 
 			Dim strQ1 As String = """"
@@ -238,14 +238,14 @@ Public Class InsertJALRARENZip4
 				Dim lEndRow As Long		   ' End Row Position at Data End
 				Dim lCol As Long			 'Col Position
 				Dim i As Integer			 ' General variable
-				Dim PasteCol As Long		'Col To Paste on In Sheet
+				Dim keyCol As Long		'Col Checked For Data End
 				Dim rRow, rBelow, rPaste As Object 'Range Variables in Code
 
 				'Get Active Col
-				sOption = _objApp.ActiveCell.Column
+				formulaCol = _objApp.ActiveCell.Column
 
 				'Set LastCol To Get To Last Row
-				PasteCol = sOption - 1
+				keyCol = formulaCol - 1
 
 				'Check if address was from multi-cell range
 				'if it was change the col to eliminate looping through large table
@@ -254,15 +254,15 @@ Public Class InsertJALRARENZip4
 					If TestAddress(txtAddress1.Text) Then
 						' When the input is a cell reference, its column is scanned instead, so
 						' the fill stops where the source data ends.
-						PasteCol = _objApp.Range(txtAddress1.Text).Column
+						keyCol = _objApp.Range(txtAddress1.Text).Column
 					End If
 				End If
 				If Option2.Checked Then
 					If TestAddress(txtStreet.Text) Then
-						PasteCol = _objApp.Range(txtStreet.Text).Column
+						keyCol = _objApp.Range(txtStreet.Text).Column
 					End If
 				End If
-				If PasteCol = 0 Then
+				If keyCol = 0 Then
 					_objApp.ActiveCell.Value = "Error: Autocopy can't be used in Column A"
 					Exit Sub
 				End If
@@ -294,15 +294,15 @@ Public Class InsertJALRARENZip4
 						lEndRow = lLastRow
 						Exit For
 					End If
-					If Microsoft.VisualBasic.Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(lFormulaRow + i, PasteCol).Value) = "" Then
+					If Microsoft.VisualBasic.Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(lFormulaRow + i, keyCol).Value) = "" Then
 						lEndRow = lFormulaRow + i - 1
 						Exit For
 					End If
 				Next i
 				' The formula is assigned to the whole range. Excel shifts relative references row
 				' by row, so B2 in the first row becomes B3 in the next.
-				rRow = _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(lFormulaRow, sOption), _
-				_objApp.ActiveWorkbook.ActiveSheet.Cells(lEndRow, sOption))
+				rRow = _objApp.ActiveWorkbook.ActiveSheet.Range(_objApp.ActiveWorkbook.ActiveSheet.Cells(lFormulaRow, formulaCol), _
+				_objApp.ActiveWorkbook.ActiveSheet.Cells(lEndRow, formulaCol))
 				'Select Range To Paste
 				rRow.Select()
 				'Paste Formula In Range

@@ -67,8 +67,8 @@ Public Class InsertZipList
 		Dim mystartingrow, mystartingcolumn, myendingrow, myendingcolumn As Long
         Dim SQLString As String
         Dim Quote As String
-        Dim objPropValue As Object
-        Dim val2 As Object
+        Dim arrayAddress As Object
+        Dim answer As Object
 
 		Dim feednamesource As String
 
@@ -211,11 +211,11 @@ Public Class InsertZipList
 
                 End If
 
-                Dim dapter As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
+                Dim manager As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
                 Dim dt As DataTable
                 ' On the array formula path the worksheet function produces the values itself.
                 ' This query only decides how many rows the formula range covers.
-                dt = dapter.ExecuteSql(SQLString.ToString())
+                dt = manager.ExecuteSql(SQLString.ToString())
                 Dim ErrorString As Object = "Unknown Request Error"
 
                 ' The row count caps the requested maximum: entering 3000 with 120 matching rows
@@ -259,15 +259,15 @@ Public Class InsertZipList
 				' CurrentArray is cleared, because Excel will not let part of an array be
 				' overwritten.
 				If _objApp.ActiveSheet.Cells(mystartingrow, mystartingcolumn).HasArray = True Then
-					val2 = MsgBox("This operation will overwrite an Excel formula array in the specified range. Do you wish to proceed?", MsgBoxStyle.YesNo, "Alert")
+					answer = MsgBox("This operation will overwrite an Excel formula array in the specified range. Do you wish to proceed?", MsgBoxStyle.YesNo, "Alert")
 					' 7 is the No answer of a Yes/No message box. It closes the dialog without
 					' writing anything.
-					If val2 = 7 Then
+					If answer = 7 Then
 						Me.Close()
 						Exit Sub
 					Else
-						objPropValue = _objApp.ActiveSheet.Cells(mystartingrow, mystartingcolumn).CurrentArray.Address
-						_objApp.ActiveSheet.Range(objPropValue).ClearContents()
+						arrayAddress = _objApp.ActiveSheet.Cells(mystartingrow, mystartingcolumn).CurrentArray.Address
+						_objApp.ActiveSheet.Range(arrayAddress).ClearContents()
 					End If
 				End If
 
@@ -361,9 +361,9 @@ Public Class InsertZipList
                 End If
             End If
 
-            Dim dapter As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
+            Dim manager As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
             Dim dt As DataTable
-            dt = dapter.ExecuteSql(Sql.ToString())
+            dt = manager.ExecuteSql(Sql.ToString())
 
             Dim ErrorString As Object
 
@@ -429,9 +429,9 @@ Public Class InsertZipList
                 End If
             End If
 
-            Dim dapter As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
+            Dim manager As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
             Dim dt As DataTable
-            dt = dapter.ExecuteSql(Sql.ToString())
+            dt = manager.ExecuteSql(Sql.ToString())
 
             ErrorString = "Unknown Request Error"
 
@@ -560,9 +560,9 @@ Public Class InsertZipList
                 End If
             End If
 
-            Dim dapter As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
+            Dim manager As JALRAREN.ZipStream.DataClient.FeedManager = New FeedManager()
             Dim dt As DataTable
-            dt = dapter.ExecuteSql(Sql.ToString())
+            dt = manager.ExecuteSql(Sql.ToString())
 
             ErrorString = "Unknown Request Error"
 
