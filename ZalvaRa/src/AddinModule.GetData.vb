@@ -471,8 +471,7 @@ Merged_Cells_Cleared:
                             ' The range runs across the index columns on each field row. For
                             ' example, a first index in column C (3) with 4 entries spans C:F.
                             ' CInt is enough because the largest column is 16384.
-                            ColLetter2 = CStr(lFILColStart + lRowCount - 1)
-                            ColLetter2 = ColumnLetter(CInt(ColLetter2))
+                            ColLetter2 = ColumnLetter(CInt(lFILColStart + lRowCount - 1))
 
                             With objExcel.Workbooks(wbName).Worksheets(wsName).Range(ColLetter & lTmpHeadingCol & ":" & ColLetter2 & lTmpHeadingCol & vbNullString).Font
                                 .FontStyle = "Regular"

@@ -23,7 +23,7 @@ Partial Public Class AddinModule
 	''' </summary>
 	Private Sub LoadData(Row_sel As Integer, Col_sel As Integer, Posnum As Integer, Rowtop As Integer, Colleft As Integer, FirstSymbolLocation As String, SelectedFieldIDs As String, SelectedFieldNames As String)
 
-		Dim ActiveWorkbookName As String = ExcelApp.ActiveWorkbook.Name.ToString()
+		Dim ActiveWorkbookName As String = ExcelApp.ActiveWorkbook.Name
 		Dim ActiveSheetName As String = ExcelApp.ActiveSheet.Name.ToString()
 		Dim selectColumns As String = ""
 

@@ -366,9 +366,9 @@ HeadingCheckDone:
                         headCol = blockFirstCol + k
                         ' Names starting with "- - -" get an empty heading but still take a
                         ' column, so positions stay in step with the field order.
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
 
-                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(cellRowIndex, headCol) = fieldSplit(k).ToString
+                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(cellRowIndex, headCol) = fieldSplit(k)
                             CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Columns(headCol).ColumnWidth = 15
                         Else
                             CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(cellRowIndex, headCol) = ""
@@ -384,9 +384,9 @@ HeadingCheckDone:
                         headRow = blockFirstRow + k
                         ' Same rule as the Columns case: such names leave a blank label but still
                         ' take a row.
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
 
-                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(headRow, indexCol) = fieldSplit(k).ToString
+                            CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(headRow, indexCol) = fieldSplit(k)
                             CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Rows(headRow).RowHeight = 18
                         Else
                             CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(headRow, indexCol) = ""
@@ -406,7 +406,7 @@ HeadingCheckDone:
                     For k = 0 To UBound(fieldSplit)
                         startCol = blockFirstCol + k
 
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).cells(cellRowIndex, startCol).Font
                                 .FontStyle = "Bold"
                                 .Size = 7
@@ -436,7 +436,7 @@ HeadingCheckDone:
                     cellEndIndexAddress = Common.ColumnLetter(indexCol)
                     For k = 0 To UBound(fieldSplit)
                         startRow = blockFirstRow + k
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Range(cellEndIndexAddress & startRow).Font
                                 .FontStyle = "Bold"
                                 .Size = 7
@@ -473,7 +473,7 @@ HeadingCheckDone:
                     For k = 0 To UBound(fieldSplit)
                         startCol = blockFirstCol + k
                         cellStartLastField = Common.ColumnLetter(startCol)
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
                             With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Columns(startCol)
                                 .ColumnWidth = 15
                             End With
@@ -511,7 +511,7 @@ HeadingCheckDone:
                 Else
                     For k = 0 To UBound(fieldSplit)
                         startRow = blockFirstRow + k
-                        If Left(fieldSplit(k).ToString, 5) <> "- - -" Then
+                        If Left(fieldSplit(k), 5) <> "- - -" Then
                             cellStartLastField = Common.ColumnLetter(firstFieldStartCol)
                             cellEndLastField = Common.ColumnLetter(firstFieldStartCol + indexCount - 1)
                             ' In Rows mode each field row is formatted over the same columns as

@@ -57,7 +57,7 @@ Partial Public Class Common
             ' returns the code unchanged.
             If IsNumeric(PostalCodeFormat) Then
                 ZipCode1 = Microsoft.VisualBasic.Left(ZipCode1, CType(PostalCodeFormat, Integer))
-                ZipCode1 = ZipCode1.ToString().PadLeft(CType(PostalCodeFormat, Integer), "0"c)
+                ZipCode1 = ZipCode1.PadLeft(CType(PostalCodeFormat, Integer), "0"c)
                 Return ZipCode1
             Else
                 Return ZipCode1

@@ -29,7 +29,7 @@ Public Class Diagnostics
     ''' </summary>
     Private Sub LoadDataServiceLog()
         'get log file content
-        Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
+        Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
         Dim sLogData As String = String.Empty
         ' A missing log file is treated the same as an empty one, so opening the form never fails
         ' for lack of a log.
@@ -62,7 +62,7 @@ Public Class Diagnostics
             Try
                 ' This path must match the one LoadDataServiceLog reads, because each method
                 ' builds it separately.
-                Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
+                Dim LogFileName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\" & "ZalvaRaService.log"
                 ' Writing an empty string truncates the file instead of deleting it, so the log
                 ' file stays at the same path. If the file is missing, this creates it empty.
                 System.IO.File.WriteAllText(LogFileName, String.Empty)
@@ -90,7 +90,7 @@ Public Class Diagnostics
     ''' <param name="e">An <see cref="EventArgs">event </see> that contains no event data</param>
     Private Sub btnOpenDataFolder_Click(sender As Object, e As EventArgs) Handles btnOpenDataFolder.Click
         Try
-            Dim DataFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\"
+            Dim DataFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\\" & "JALRARENTechnologies\ZalvaRa" & "\\"
             ' Passing a folder path to Process.Start opens it in the Windows shell.
             Process.Start(DataFolderName)
 
@@ -112,7 +112,7 @@ Public Class Diagnostics
         Dim ApplicationFolderName As String = Nothing
 
         Try
-            ApplicationFolderName = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString & "\\" & "ZalvaRa" & "\\"
+            ApplicationFolderName = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\\" & "ZalvaRa" & "\\"
             Process.Start(ApplicationFolderName)
 
         Catch ex As Exception
@@ -131,7 +131,7 @@ Public Class Diagnostics
         Try
             ' Add-in logs are per user under LocalApplicationData, while the service log is shared
             ' under CommonApplicationData.
-            Dim logFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData).ToString & "\\" & "Temp\JALRAREN.ZipStream" & "\\"
+            Dim logFolderName As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\\" & "Temp\JALRAREN.ZipStream" & "\\"
             Process.Start(logFolderName)
 
         Catch ex As Exception

@@ -187,7 +187,7 @@ Public Class InsertJALRARENLocateBing
                             Exit For
                         End If
                         If Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(intR + intC, lngC1).Value) = "" Then
-                            lngEnd = CLng(intR) + intC - 1
+                            lngEnd = intR + intC - 1
                             Exit For
                         End If
                     Next

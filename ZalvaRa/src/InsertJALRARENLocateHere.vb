@@ -248,10 +248,10 @@ Public Class InsertJALRARENLocateHere
                 If CheckBox1.Checked = False Then
                     ' Assigning text that starts with = to Value makes Excel enter it as a
                     ' formula.
-                    _objApp.ActiveCell.Value = CType(SendData, String)
+                    _objApp.ActiveCell.Value = SendData
                 Else
 
-                    _objApp.ActiveCell.Value = CType(SendData, String)
+                    _objApp.ActiveCell.Value = SendData
 
                     ' The fill length is set by the column left of the active cell, or by the
                     ' referenced input's column. In column A that gives 0.
@@ -305,7 +305,7 @@ Public Class InsertJALRARENLocateHere
                         End If
 
                         If Trim(_objApp.ActiveWorkbook.ActiveSheet.Cells(intR + intC, lngC1).Value) = "" Then
-                            lngEnd = CLng(intR) + intC - 1
+                            lngEnd = intR + intC - 1
                             Exit For
                         End If
 

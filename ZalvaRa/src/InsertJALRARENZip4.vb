@@ -340,7 +340,7 @@ Public Class InsertJALRARENZip4
 		rData = _objApp.Range(argCell)
 		' Any text Excel cannot resolve as a range makes the Range call fail. rData then stays
 		' Nothing and the result is False.
-		TestAddress = CBool(rData IsNot Nothing)
+		TestAddress = (rData IsNot Nothing)
 
 		On Error GoTo 0
 

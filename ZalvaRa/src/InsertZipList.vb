@@ -468,7 +468,7 @@ Public Class InsertZipList
 		rng = _objApp.Range(argCell)
 		' An address that cannot be parsed leaves rng as Nothing under Resume Next, so the
 		' function returns False.
-		TestAddress = CBool((Not (rng Is Nothing)))
+		TestAddress = (Not (rng Is Nothing))
 		On Error GoTo 0
 	End Function
 	
