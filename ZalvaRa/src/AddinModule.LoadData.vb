@@ -220,7 +220,6 @@ Partial Public Class AddinModule
 		Dim SendRow As String
 
 		Dim SendColumn As String
-		Dim SendColumnNumber As String
 		Dim Sendposition As String
 		Dim DiscardCell As String
 		Dim ElementPosition As Long
@@ -283,9 +282,7 @@ Partial Public Class AddinModule
 						SendColumn = Chr(UseColumn + 64)
 					End If
 
-					SendColumnNumber = SendColumn
-
-					Sendposition = SendColumnNumber & SendRow
+					Sendposition = SendColumn & SendRow
 
 
 					If attriballarray(jj) <> "- - -" Then

@@ -592,9 +592,7 @@ HeadingCheckDone:
             fieldSplit = Split(FieldList, ",", , CompareMethod.Binary)
             ' Wraps each field name in brackets. Example: "A,B" becomes "[A],[B]".
             FieldList = "["
-            Dim length As Integer
-            length = fieldSplit.Length - 1
-            For w = 0 To length
+            For w = 0 To fieldSplit.Length - 1
                 If Not w = fieldSplit.Length - 1 Then
                     FieldList = FieldList & fieldSplit(w) & "],["
                 Else

@@ -212,8 +212,6 @@ Partial Public Class Common
                                 lat = Trim(Left(WPoint, positionNum - 1))
                                 lon = Trim(Right(WPoint, Len(WPoint) - positionNum))
                                 If IsNumeric(lat) And IsNumeric(lon) Then
-                                    lat = lat
-                                    lon = lon
                                     If (lat < -90 Or lat > 90) Or (lon < -180 Or lon > 180) Then
                                         valid = False
                                     Else
@@ -260,8 +258,6 @@ Partial Public Class Common
                         lat = Trim(Left(WPoints2, positionNum - 1))
                         lon = Trim(Right(WPoints2, Len(WPoints2) - positionNum))
                         If IsNumeric(lat) And IsNumeric(lon) Then
-                            lat = lat
-                            lon = lon
                             If (lat < -90 Or lat > 90) Or (lon < -180 Or lon > 180) Then
                                 valid = False
                             Else

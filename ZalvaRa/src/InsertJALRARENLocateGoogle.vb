@@ -301,18 +301,14 @@ Public Class InsertJALRARENLocateGoogle
                         ' With a reference entered, the key column is the reference's column. In
                         ' multi-line mode only the street field decides it.
                         If TestAddress(txtAddress1.Text) Then
-                            Dim rx As Long
-                            rx = _objApp.Range(txtAddress1.Text).Column
-                            p = rx
+                            p = _objApp.Range(txtAddress1.Text).Column
 
                         End If
                     End If
 
                     If Option2.Checked = True Then
                         If TestAddress(txtStreet.Text) Then
-                            Dim rx As Long
-                            rx = _objApp.Range(txtStreet.Text).Column
-                            p = rx
+                            p = _objApp.Range(txtStreet.Text).Column
 
                         End If
                     End If
