@@ -106,17 +106,17 @@ Partial Public Class Common
             ' 4 are swapped, and unknown settings fall back to the same value as 4.
             Select Case UDF.MapStyle
                 Case 0
-                    imagery = 0
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.Road
                 Case 1
-                    imagery = 1
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.Aerial
                 Case 2
-                    imagery = 4
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.AerialWithLabels
                 Case 3
-                    imagery = 3
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasLight
                 Case 4
-                    imagery = 2
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasDark
                 Case Else
-                    imagery = 2
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasDark
             End Select
 
             If valid = 1 Then
@@ -175,9 +175,9 @@ Partial Public Class Common
             tmpbmp.Save(imagePath, System.Drawing.Imaging.ImageFormat.Bmp)
 
             ' Passing -1 as width and height keeps the picture's own size.
-            Const msoTrue As Int32 = -1
+            Const OriginalSize As Int32 = -1
             pathImage = objExcel.ActiveSheet.Shapes.AddPicture _
-                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
+                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, OriginalSize, OriginalSize)
 
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
@@ -349,17 +349,17 @@ Partial Public Class Common
 
             Select Case UDF.MapStyle
                 Case 0
-                    imagery = 0
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.Road
                 Case 1
-                    imagery = 1
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.Aerial
                 Case 2
-                    imagery = 4
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.AerialWithLabels
                 Case 3
-                    imagery = 3
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasLight
                 Case 4
-                    imagery = 2
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasDark
                 Case Else
-                    imagery = 2
+                    imagery = JALRAREN.Data.Entities.ZipStream.BingMaps.Enums.ImagerySetType.CanvasDark
             End Select
 
             Dim mapSizeValue As String = "400,400"
@@ -398,9 +398,9 @@ Partial Public Class Common
 
             tmpbmp.Save(imagePath, System.Drawing.Imaging.ImageFormat.Bmp)
 
-            Const msoTrue As Int32 = -1
+            Const OriginalSize As Int32 = -1
             pathImage = objExcel.ActiveSheet.Shapes.AddPicture _
-                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, msoTrue, msoTrue)
+                (imagePath, False, True, objExcel.ActiveCell.Left, objExcel.ActiveCell.Top, OriginalSize, OriginalSize)
 
             System.Windows.Forms.Application.DoEvents()
 

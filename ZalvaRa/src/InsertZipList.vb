@@ -260,9 +260,8 @@ Public Class InsertZipList
 				' overwritten.
 				If _objApp.ActiveSheet.Cells(mystartingrow, mystartingcolumn).HasArray = True Then
 					answer = MsgBox("This operation will overwrite an Excel formula array in the specified range. Do you wish to proceed?", MsgBoxStyle.YesNo, "Alert")
-					' 7 is the No answer of a Yes/No message box. It closes the dialog without
-					' writing anything.
-					If answer = 7 Then
+					' No closes the dialog without writing anything.
+					If answer = vbNo Then
 						Me.Close()
 						Exit Sub
 					Else
