@@ -173,15 +173,15 @@ Partial Public Class AddinModule
             UserSession.SetFeedDataTableName()
 
             Dim dfArray(300) As DataField
-            Dim dataFeed As DataFeed
+            Dim feed As DataFeed
 
             Try
                 ' FirstOrDefault returns Nothing when the feed is absent, so reading
                 ' AvailableDataFields throws and the Catch sets the flag False. The flag is True
                 ' only when the feed exists and its field list can be read.
-                dataFeed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENTract").FirstOrDefault()
+                feed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENTract").FirstOrDefault()
 
-                dfArray = dataFeed.AvailableDataFields.ToArray()
+                dfArray = feed.AvailableDataFields.ToArray()
                 UDF.HasTractData = True
             Catch ex As Exception
                 UDF.HasTractData = False
@@ -189,9 +189,9 @@ Partial Public Class AddinModule
 
             End Try
             Try
-                dataFeed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENCanada").FirstOrDefault()
+                feed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENCanada").FirstOrDefault()
 
-                dfArray = dataFeed.AvailableDataFields.ToArray()
+                dfArray = feed.AvailableDataFields.ToArray()
                 UDF.Canada_flg = True
             Catch ex As Exception
                 UDF.Canada_flg = False
@@ -199,9 +199,9 @@ Partial Public Class AddinModule
 
             End Try
             Try
-                dataFeed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENZipCodePremium").FirstOrDefault()
+                feed = UserSession.DataFeeds.Where(Function(m) m.FeedName = "JALRARENZipCodePremium").FirstOrDefault()
 
-                dfArray = dataFeed.AvailableDataFields.ToArray()
+                dfArray = feed.AvailableDataFields.ToArray()
                 UDF.HasPremiumDataTables = True
             Catch ex As Exception
                 UDF.HasPremiumDataTables = False
