@@ -35,9 +35,9 @@ Partial Public Class UDF
     ''' <returns>Several Options.  If Source=Zips, then zero distance and Source looping is ignored, i.e. first occurence is returned.</returns>
     Public Function JALRARENClosestZipWrapper(TargetZipIn As Object, Output As Integer, ParamArray Zips() As Object) As Object
         Dim Unit As String
-        Dim FirstFound As Object = Nothing, ClosestValue As Object = Nothing, CurrentValue As Object
-        Dim ClosestAddress As Object = Nothing, CurrentAddress As Object = Nothing
-        Dim SecondValue As Object = Nothing, SecondAddress As Object = Nothing
+        Dim FirstValue As Object = Nothing, SecondValue As Object = Nothing, CurrentValue As Object
+        Dim SecondAddress As Object = Nothing, FirstAddress As Object = Nothing
+        Dim ThirdValue As Object = Nothing, ThirdAddress As Object = Nothing
         Dim ArrayItem As Object
         Dim ArrayItemText As String
         Dim TargetZip As String = RangeCheck(TargetZipIn)
@@ -92,65 +92,64 @@ Partial Public Class UDF
                         ' looked up. For example, a zip shown with leading zeros keeps them.
                         ArrayItemText = ZipCell.Text
                         CurrentValue = JALRARENDistance2(TargetZip, ArrayItemText, Unit)
-                        ' Three ranked slots are kept: FirstFound is the nearest distance,
-                        ' ClosestValue the second and SecondValue the third, so FirstFound <=
-                        ' ClosestValue <= SecondValue whenever they are set. CurrentAddress,
-                        ' ClosestAddress and SecondAddress follow their values. For example,
+                        ' Three ranked slots are kept, nearest first, so FirstValue <=
+                        ' SecondValue <= ThirdValue whenever they are set. FirstAddress,
+                        ' SecondAddress and ThirdAddress follow their values. For example,
                         ' distances 5, 2, 8, 1 end as 1, 2, 5.
-                        If FirstFound Is Nothing Then
+                        If FirstValue Is Nothing Then
                             ' Only numeric distances become candidates. Anything else returned by
                             ' JALRARENDistance2 is skipped.
                             If IsNumeric(CurrentValue) Then
-                                FirstFound = CurrentValue
-                                CurrentAddress = ZipCell.Text
+                                FirstValue = CurrentValue
+                                FirstAddress = ZipCell.Text
                             End If
                         Else
                             If IsNumeric(CurrentValue) Then
                                 ' A new nearest value pushes the old nearest down one slot. If the
-                                ' old nearest ties with ClosestValue, nothing shifts.
-                                If CurrentValue < FirstFound Then
-                                    If ClosestValue Is Nothing Then
-                                        ClosestValue = FirstFound
-                                        ClosestAddress = CurrentAddress
+                                ' old nearest ties with SecondValue, nothing shifts.
+                                If CurrentValue < FirstValue Then
+                                    If SecondValue Is Nothing Then
+                                        SecondValue = FirstValue
+                                        SecondAddress = FirstAddress
                                     Else
-                                        If FirstFound < ClosestValue Then
-                                            If SecondValue Is Nothing Then
-                                                SecondValue = ClosestValue
-                                                SecondAddress = ClosestAddress
+                                        If FirstValue < SecondValue Then
+                                            If ThirdValue Is Nothing Then
+                                                ThirdValue = SecondValue
+                                                ThirdAddress = SecondAddress
                                             Else
-                                                If ClosestValue < SecondValue Then
-                                                    SecondValue = ClosestValue
-                                                    SecondAddress = ClosestAddress
+                                                If SecondValue < ThirdValue Then
+                                                    ThirdValue = SecondValue
+                                                    ThirdAddress = SecondAddress
                                                 End If
                                             End If
-                                            ClosestValue = FirstFound
-                                            ClosestAddress = CurrentAddress
+                                            SecondValue = FirstValue
+                                            SecondAddress = FirstAddress
                                         End If
                                     End If
-                                    FirstFound = CurrentValue
-                                    CurrentAddress = ZipCell.Text
+                                    FirstValue = CurrentValue
+                                    FirstAddress = ZipCell.Text
                                 Else
                                     ' A distance equal to the nearest lands here, so a repeated
                                     ' distance fills the second slot.
-                                    If ClosestValue Is Nothing Then
-                                        ClosestValue = CurrentValue
-                                        ClosestAddress = ZipCell.Text
+                                    If SecondValue Is Nothing Then
+                                        SecondValue = CurrentValue
+                                        SecondAddress = ZipCell.Text
                                     Else
-                                        If CurrentValue < ClosestValue Then
-                                            ' ClosestValue is never above SecondValue, so it can
+                                        If CurrentValue < SecondValue Then
+                                            ' SecondValue is never above ThirdValue, so it can
                                             ' move down without a comparison.
-                                            SecondValue = ClosestValue
-                                            SecondAddress = ClosestAddress
-                                            ClosestValue = CurrentValue
-                                            ClosestAddress = ZipCell.Text
+                                            ThirdValue = SecondValue
+                                            ThirdAddress = SecondAddress
+                                            SecondValue = CurrentValue
+                                            SecondAddress = ZipCell.Text
                                         Else
-                                            If SecondValue Is Nothing Then
-                                                SecondValue = CurrentValue
-                                                SecondAddress = ZipCell.Text
+                                            If ThirdValue Is Nothing Then
+                                                ThirdValue = CurrentValue
+                                                ThirdAddress = ZipCell.Text
                                             Else
-                                                If CurrentValue < SecondValue Then
-                                                    SecondValue = CurrentValue
-                                                    SecondAddress = ZipCell.Text
+                                                If CurrentValue < ThirdValue Then
+                                                    ThirdValue = CurrentValue
+                                                    ThirdAddress = ZipCell.Text
                                                 End If
                                             End If
                                         End If
@@ -163,52 +162,52 @@ Partial Public Class UDF
                     ArrayItem = ZipItem
                     ArrayItemText = CStr(ArrayItem)
                     CurrentValue = JALRARENDistance2(TargetZip, ArrayItemText, Unit)
-                    If FirstFound Is Nothing Then
+                    If FirstValue Is Nothing Then
                         If IsNumeric(CurrentValue) Then 'don't include non-Zips
-                            FirstFound = CurrentValue
-                            CurrentAddress = ArrayItem
+                            FirstValue = CurrentValue
+                            FirstAddress = ArrayItem
                         End If
                     Else
                         If IsNumeric(CurrentValue) Then
-                            If CurrentValue < FirstFound Then
-                                If ClosestValue Is Nothing Then
-                                    ClosestValue = FirstFound
-                                    ClosestAddress = CurrentAddress
+                            If CurrentValue < FirstValue Then
+                                If SecondValue Is Nothing Then
+                                    SecondValue = FirstValue
+                                    SecondAddress = FirstAddress
                                 Else
-                                    If FirstFound < ClosestValue Then
-                                        If SecondValue Is Nothing Then
-                                            SecondValue = ClosestValue
-                                            SecondAddress = ClosestAddress
+                                    If FirstValue < SecondValue Then
+                                        If ThirdValue Is Nothing Then
+                                            ThirdValue = SecondValue
+                                            ThirdAddress = SecondAddress
                                         Else
-                                            If ClosestValue < SecondValue Then
-                                                SecondValue = ClosestValue
-                                                SecondAddress = ClosestAddress
+                                            If SecondValue < ThirdValue Then
+                                                ThirdValue = SecondValue
+                                                ThirdAddress = SecondAddress
                                             End If
                                         End If
-                                        ClosestValue = FirstFound
-                                        ClosestAddress = CurrentAddress
+                                        SecondValue = FirstValue
+                                        SecondAddress = FirstAddress
                                     End If
                                 End If
-                                FirstFound = CurrentValue
-                                CurrentAddress = ArrayItem
+                                FirstValue = CurrentValue
+                                FirstAddress = ArrayItem
                             Else
-                                If ClosestValue Is Nothing Then
-                                    ClosestValue = CurrentValue
-                                    ClosestAddress = ArrayItem
+                                If SecondValue Is Nothing Then
+                                    SecondValue = CurrentValue
+                                    SecondAddress = ArrayItem
                                 Else
-                                    If CurrentValue < ClosestValue Then
-                                        SecondValue = ClosestValue
-                                        SecondAddress = ClosestAddress
-                                        ClosestValue = CurrentValue
-                                        ClosestAddress = ArrayItem
+                                    If CurrentValue < SecondValue Then
+                                        ThirdValue = SecondValue
+                                        ThirdAddress = SecondAddress
+                                        SecondValue = CurrentValue
+                                        SecondAddress = ArrayItem
                                     Else
-                                        If SecondValue Is Nothing Then
-                                            SecondValue = CurrentValue
-                                            SecondAddress = ArrayItem
+                                        If ThirdValue Is Nothing Then
+                                            ThirdValue = CurrentValue
+                                            ThirdAddress = ArrayItem
                                         Else
-                                            If CurrentValue < SecondValue Then
-                                                SecondValue = CurrentValue
-                                                SecondAddress = ArrayItem
+                                            If CurrentValue < ThirdValue Then
+                                                ThirdValue = CurrentValue
+                                                ThirdAddress = ArrayItem
                                             End If
                                         End If
                                     End If
@@ -219,19 +218,19 @@ Partial Public Class UDF
                 End If
             Next ZipItem
             ' No item produced a numeric distance.
-            If FirstFound Is Nothing Then Return CStr("Error - Invalid Zip Codes")
+            If FirstValue Is Nothing Then Return CStr("Error - Invalid Zip Codes")
             Dim Result As Object
             ' Outputs 0 and 1-3 give the nearest address or distance, 4 and 5-7 the second
             ' nearest, and 8 and 9-11 the third. If fewer valid zips were found than the slot
             ' needs, the result is Nothing.
             Select Case Output
-                Case 0 : Result = CurrentAddress 'full address will be in single column
-                Case 1, 2, 3 : Result = FirstFound
-                Case 4 : Result = ClosestAddress
-                Case 5, 6, 7 : Result = ClosestValue
-                Case 8 : Result = SecondAddress
-                Case 9, 10, 11 : Result = SecondValue
-                Case Else : Result = CurrentAddress 'full address will be in single column
+                Case 0 : Result = FirstAddress 'full address will be in single column
+                Case 1, 2, 3 : Result = FirstValue
+                Case 4 : Result = SecondAddress
+                Case 5, 6, 7 : Result = SecondValue
+                Case 8 : Result = ThirdAddress
+                Case 9, 10, 11 : Result = ThirdValue
+                Case Else : Result = FirstAddress 'full address will be in single column
             End Select
             If IsRegistered = False Then
                 ClosestZip = New clsZipCode
