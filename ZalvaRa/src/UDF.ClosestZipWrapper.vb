@@ -218,7 +218,7 @@ Partial Public Class UDF
                 End If
             Next ZipItem
             ' No item produced a numeric distance.
-            If FirstValue Is Nothing Then Return CStr("Error - Invalid Zip Codes")
+            If FirstValue Is Nothing Then Return "Error - Invalid Zip Codes"
             Dim Result As Object
             ' Outputs 0 and 1-3 give the nearest address or distance, 4 and 5-7 the second
             ' nearest, and 8 and 9-11 the third. If fewer valid zips were found than the slot
