@@ -284,8 +284,8 @@ Partial Public Class UDF
             Else
                 RouteOptimize_mt = "nullify"
             End If
-            Dim RouteAvoid_mt As String = StartTimeMaptitude
-            Dim RouteSearchOptions_mt As String = EndTimeMaptitude
+            Dim StartTime_mt As String = StartTimeMaptitude
+            Dim EndTime_mt As String = EndTimeMaptitude
             Dim DriveFlexible_mt As Integer = 0
 
             ' Flexibility text is mapped to minutes. For example, "1/4 hour" is 15. Text not
@@ -331,9 +331,9 @@ Partial Public Class UDF
             Dim FuelPrice As Double = 0.0
             FuelPrice = CostFuelMaptitude
 
-            Dim LabelConsumption As Boolean = False
-            ' LabelConsumption needs StopForMaptitude to be exactly 1.
-            If StopForMaptitude = 1 Then LabelConsumption = True
+            Dim IncludeStops_mt As Boolean = False
+            ' IncludeStops_mt needs StopForMaptitude to be exactly 1.
+            If StopForMaptitude = 1 Then IncludeStops_mt = True
 
             StopTime_mt = StopTimeMaptitude
 
@@ -350,17 +350,17 @@ Partial Public Class UDF
             Dim dStartTime As Date = Today & " " & StopAfterMaptitude
             ' This gives minutes from midnight today to the time of day in StopAfterMaptitude.
             ' For example, "08:30" gives 510.
-            Dim StartAfter_mt As Integer = DateDiff(DateInterval.Minute, dCurTime, dStartTime)
+            Dim TimeBetweenRests_mt As Integer = DateDiff(DateInterval.Minute, dCurTime, dStartTime)
 
-            Dim StopRandomly_mt As Boolean = False
-            If WaitForMaptitude = 1 Then StopRandomly_mt = True
+            Dim UseStopTime_mt As Boolean = False
+            If WaitForMaptitude = 1 Then UseStopTime_mt = True
             dStartTime = Today & " " & StopWaitMaptitude
             ' StopWaitMaptitude goes through the same conversion, so "00:45" gives 45 minutes.
-            Dim StopRandomly_min_mt As Single = DateDiff(DateInterval.Minute, dCurTime, dStartTime)
-            Dim RouteOption_mt As Boolean = False
+            Dim StopWait_mt As Single = DateDiff(DateInterval.Minute, dCurTime, dStartTime)
+            Dim UseFixedRate_mt As Boolean = False
             ' When CostTypeMaptitude is 1, cost uses the fixed rate per distance. Otherwise it
             ' uses the fuel price.
-            If CostTypeMaptitude = 1 Then RouteOption_mt = True
+            If CostTypeMaptitude = 1 Then UseFixedRate_mt = True
 
             Dim TripSummary_mt As Boolean = False
 
@@ -370,8 +370,8 @@ Partial Public Class UDF
             Dim SaveRoute_mt As Boolean = False
 
             ' GetRoute takes its twenty arguments by position, so their order must match its
-            ' parameter list. The local names do not always match the settings they come from.
-            Dim rt = UserSession.Maptitude.GetRoute(LocList, RouteType, RouteOptimize_mt, RouteLoopAlways_mt, RouteAvoid_mt, RouteSearchOptions_mt, DriveFlexible_mt, LabelConsumption, StopTime_mt, StartAfter_mt, FuelPrice, FuelMeas_mt, CityMPG_mt, HighwayMPG_mt, StopRandomly_mt, StopRandomly_min_mt, RouteOption_mt, CostFixedRate_mt, SaveRoute_mt, TripSummary_mt)
+            ' parameter list.
+            Dim rt = UserSession.Maptitude.GetRoute(LocList, RouteType, RouteOptimize_mt, RouteLoopAlways_mt, StartTime_mt, EndTime_mt, DriveFlexible_mt, IncludeStops_mt, StopTime_mt, TimeBetweenRests_mt, FuelPrice, FuelMeas_mt, CityMPG_mt, HighwayMPG_mt, UseStopTime_mt, StopWait_mt, UseFixedRate_mt, CostFixedRate_mt, SaveRoute_mt, TripSummary_mt)
             Timer.Stop()
             tString = Timer.Elapsed.Seconds.ToString
             ' An error from the engine is returned as the cell text before any output is
@@ -530,7 +530,7 @@ Partial Public Class UDF
                     TripSumm(1, 1) = Math.Round(dMinutes, 5)
                     TripSumm(2, 1) = ""
                     TripSumm(0, 2) = "Driving Cost"
-                    If Not RouteOption_mt Then 'Based on Fuel Price
+                    If Not UseFixedRate_mt Then 'Based on Fuel Price
                         ' The engine's Cost value is multiplied by the price per fuel unit.
                         ' For example, 12.5 × 3.40 = 42.50.
                         TripSumm(1, 2) = rt.Cost * FuelPrice
@@ -596,7 +596,7 @@ Partial Public Class UDF
 
                 Case 8  'rCost
                     Try
-                        If Not RouteOption_mt Then
+                        If Not UseFixedRate_mt Then
                             retStr = rt.Cost * FuelPrice
                         Else
                             retStr = rt.Distance * CostFixedRateMaptitude
