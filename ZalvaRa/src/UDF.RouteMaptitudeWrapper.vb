@@ -497,7 +497,7 @@ Partial Public Class UDF
                     Dim ii As Object
                     myLat = 0
                     myLon = 0
-                    Dim dMinutes As Double
+                    Dim dHours As Double
                     Try
                         ' TripSumm keeps the label, value and note columns in the first
                         ' dimension and the rows in the last one, because ReDim Preserve can
@@ -505,9 +505,9 @@ Partial Public Class UDF
                         ' PlotPrompt further down.
                         ReDim Preserve TripSumm(2, 4 + WayPoint)
                         If rt.Time <> 0 Then
-                            ' dMinutes holds hours here, because Time is divided by 60 to
-                            ' match the "Driving Time (hrs)" label.
-                            dMinutes = rt.Time / 60
+                            ' Time is in minutes and is divided by 60 to match the
+                            ' "Driving Time (hrs)" label.
+                            dHours = rt.Time / 60
                         Else
                             retStr = 0
                         End If
@@ -527,7 +527,7 @@ Partial Public Class UDF
                     End If
                     If iMPType = 1 Then TripSumm(2, 0) = "Quickest Route" Else TripSumm(2, 0) = "Shortest Route"
                     TripSumm(0, 1) = "Driving Time (hrs)"
-                    TripSumm(1, 1) = Math.Round(dMinutes, 5)
+                    TripSumm(1, 1) = Math.Round(dHours, 5)
                     TripSumm(2, 1) = ""
                     TripSumm(0, 2) = "Driving Cost"
                     If Not UseFixedRate_mt Then 'Based on Fuel Price
