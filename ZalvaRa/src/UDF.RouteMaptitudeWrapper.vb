@@ -22,7 +22,7 @@ Partial Public Class UDF
     Public Function JALRARENRouteMaptitudeWrapper(iMPType As Integer, Output As Integer, WPoints As Object) As Object
         Dim WayPoint As Integer
         Dim Flag As Boolean
-        Dim Comb As Boolean
+        Dim FilterRegistered As Boolean
 
         ' The licence is loaded only when DataProvided has not been set yet. The Maptitude
         ' check runs once per MaptitudeChecked flag.
@@ -258,12 +258,12 @@ Partial Public Class UDF
             ' Fewer than two waypoints cannot form a route.
             If WayPoint < 2 Then Return "You must have at least two valid addresses."
 
-            Comb = False
-            ' The OLE message filter is registered only for three or more waypoints. Comb
-            ' records this, so Revoke runs only when Register did.
+            FilterRegistered = False
+            ' The OLE message filter is registered only for three or more waypoints.
+            ' FilterRegistered records this, so Revoke runs only when Register did.
             If WayPoint >= 3 Then
                 OleMessageFilter.Register()
-                Comb = True
+                FilterRegistered = True
             End If
 
             Dim RouteType As String
@@ -612,7 +612,7 @@ Partial Public Class UDF
 
             Return retStr
         Catch ex As Exception
-            If Comb Then OleMessageFilter.Revoke()
+            If FilterRegistered Then OleMessageFilter.Revoke()
             ' Err.Number 429 is the VB runtime error raised when a COM object cannot be
             ' created.
             If Err.Number = 429 Then
@@ -622,7 +622,7 @@ Partial Public Class UDF
             End If
             Return retStr
         Finally
-            If Comb Then OleMessageFilter.Revoke()
+            If FilterRegistered Then OleMessageFilter.Revoke()
         End Try
     End Function
 
