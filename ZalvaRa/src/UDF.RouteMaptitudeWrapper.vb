@@ -21,7 +21,7 @@ Partial Public Class UDF
     ''' </summary>
     Public Function JALRARENRouteMaptitudeWrapper(iMPType As Integer, Output As Integer, WPoints As Object) As Object
         Dim WayPoint As Integer
-        Dim Flag As Boolean
+        Dim IsCoordinate As Boolean
         Dim FilterRegistered As Boolean
 
         ' The licence is loaded only when DataProvided has not been set yet. The Maptitude
@@ -109,7 +109,7 @@ Partial Public Class UDF
                                 wpt = Common.FormatZip(wpt)
                             End If
 
-                            Flag = False
+                            IsCoordinate = False
                             ' A pipe marks a "lat|lon" pair. For "40.7|-74.0", sPos is 5, Left
                             ' takes the 4 characters "40.7" and Right takes 10 - 5 = 5
                             ' characters "-74.0".
@@ -122,20 +122,20 @@ Partial Public Class UDF
                                 If (IsNumeric(Lat) And IsNumeric(Lon)) Then
                                     Lat = CDbl(Lat)
                                     Lon = CDbl(Lon)
-                                    ' Flag becomes True only when both parts are numeric and
-                                    ' within -90..90 and -180..180. A pair out of range falls
+                                    ' IsCoordinate becomes True only when both parts are numeric
+                                    ' and within -90..90 and -180..180. A pair out of range falls
                                     ' through to the postal code or address lookup.
                                     If (Lat < -90 Or Lat > 90 Or Lon < -180 Or Lon > 180) Then
-                                        Flag = False
+                                        IsCoordinate = False
                                     Else
-                                        Flag = True
+                                        IsCoordinate = True
                                     End If
                                 Else 'Lat lon is not numeric
-                                    Flag = False
+                                    IsCoordinate = False
                                 End If
                             End If  'Is this a lat lon (with a pipe)
 
-                            If Flag = False Then  'Get lat-lons of addresses
+                            If IsCoordinate = False Then  'Get lat-lons of addresses
                                 If wpt.IsValidZip Then
                                     MptLoc = UserSession.Maptitude.GetLocationByPostalCode(wpt, True, 0)
                                 Else
@@ -155,8 +155,8 @@ Partial Public Class UDF
                                 End If
                                 LocList.Add(MptLoc)
                             Else 'This is a lat lon, not address
-                                If (((iMPType = 1 Or iMPType = 2) Or Flag)) Then
-                                    If Flag = False Then
+                                If (((iMPType = 1 Or iMPType = 2) Or IsCoordinate)) Then
+                                    If IsCoordinate = False Then
                                         parsedAddress = addrParser.ParseAddress(wpt)
                                         If parsedAddress IsNot Nothing Then
                                             MptLoc = UserSession.Maptitude.GetLocationByAddress(parsedAddress.StreetLine,
@@ -194,7 +194,7 @@ Partial Public Class UDF
                     Points(0, wpIter) = cRange
                     wpIter += 1
 
-                    Flag = False
+                    IsCoordinate = False
                     sPos = InStr(1, CStr(cRange), "|", CompareMethod.Binary)
                     If sPos > 0 Then
                         Lat = Trim(Left(CStr(cRange), sPos - 1))
@@ -203,16 +203,16 @@ Partial Public Class UDF
                             Lat = CDbl(Lat)
                             Lon = CDbl(Lon)
                             If (Lat < -90 Or Lat > 90 Or Lon < -180 Or Lon > 180) Then
-                                Flag = False
+                                IsCoordinate = False
                             Else
-                                Flag = True
+                                IsCoordinate = True
                             End If
                         Else 'Lat lon is not numeric
-                            Flag = False
+                            IsCoordinate = False
                         End If
                     End If  'Is this a lat lon (with a pipe)
 
-                    If Flag = False Then  'Get lat-lons of addresses
+                    If IsCoordinate = False Then  'Get lat-lons of addresses
                         If cRange.ToString.IsValidZip Then
                             MptLoc = UserSession.Maptitude.GetLocationByPostalCode(CStr(cRange), True, 1)
                         Else
@@ -230,8 +230,8 @@ Partial Public Class UDF
                         End If
                         LocList.Add(MptLoc)
                     Else 'This is a lat lon, not address
-                        If (((iMPType = 1 Or iMPType = 2) Or Flag)) Then
-                            If Flag = False Then
+                        If (((iMPType = 1 Or iMPType = 2) Or IsCoordinate)) Then
+                            If IsCoordinate = False Then
                                 parsedAddress = addrParser.ParseAddress(CStr(cRange))
                                 If parsedAddress IsNot Nothing Then
                                     MptLoc = UserSession.Maptitude.GetLocationByAddress(parsedAddress.StreetLine,
@@ -589,7 +589,7 @@ Partial Public Class UDF
                         PlotPrompt(i, 1) = TripSumm(1, i)
                         PlotPrompt(i, 2) = TripSumm(2, i)
                         'replace commas in the waypoint string
-                        If Flag And i > 4 Then PlotPrompt(i, 1) = Replace(PlotPrompt(i, 1), ",", "|")
+                        If IsCoordinate And i > 4 Then PlotPrompt(i, 1) = Replace(PlotPrompt(i, 1), ",", "|")
                     Next
 
                     retStr = PlotPrompt
