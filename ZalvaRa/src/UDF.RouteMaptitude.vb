@@ -368,9 +368,9 @@ nxtWPCell:
             Dim FuelPriceUnitMT As Double = 0
             FuelPriceUnitMT = CostFuelMaptitude
 
-            Dim UsefFC As Boolean = False
+            Dim IncludeStops As Boolean = False
             If StopForMaptitude = 1 Then
-                UsefFC = True
+                IncludeStops = True
             End If
 
             StopForTimeMT = StopTimeMaptitude
@@ -386,7 +386,7 @@ nxtWPCell:
             dtNow = DateTime.Today
             ' Converts the time-of-day setting to minutes after midnight. For example, "02:30"
             ' gives 150.
-            Dim WPMapPt2 As Integer = DateDiff(DateInterval.Minute, dtNow, CDate(CStr(DateTime.Today) & " " & StopAfterMaptitude))
+            Dim StopAfterMinutes As Integer = DateDiff(DateInterval.Minute, dtNow, CDate(CStr(DateTime.Today) & " " & StopAfterMaptitude))
 
             Dim OPATMT As Boolean = False 'Optimize Per Arrival Time
             If WaitForMaptitude = 1 Then
@@ -394,11 +394,11 @@ nxtWPCell:
             End If
 
             ' Same conversion as above. For example, "00:45" gives 45.
-            Dim WPMapPt3 As Single = DateDiff(DateInterval.Minute, dtNow, CDate(CStr(DateTime.Today) & " " & StopWaitMaptitude))
+            Dim StopWaitMinutes As Single = DateDiff(DateInterval.Minute, dtNow, CDate(CStr(DateTime.Today) & " " & StopWaitMaptitude))
 
-            Dim UsedCostMaptitude As Boolean = False 'True = Use Fixed Rate for Cost, False = Use Fuel Price for Cost
+            Dim UseFixedRateMT As Boolean = False 'True = Use Fixed Rate for Cost, False = Use Fuel Price for Cost
             If CostTypeMaptitude = 1 Then
-                UsedCostMaptitude = True
+                UseFixedRateMT = True
             End If
 
             Dim OutputFullCost As Boolean = False
@@ -408,10 +408,10 @@ nxtWPCell:
                 OutputFullCost = True
             End If
 
-            Dim OutputIdemt As Boolean = False
+            Dim SaveRouteMT As Boolean = False
 
-            Dim RouteSum As RoutePath = UserSession.Maptitude.GetRoute(allLocations, MPType, RouteOptMT, LoopMT, TimeStartMt, TimeEndMT, FlexTimeMT, UsefFC, StopForTimeMT,
-                                                                           WPMapPt2, FuelPriceUnitMT, FuelUnitMT, CityMPGMT, HighwayMPGMT, OPATMT, WPMapPt3, UsedCostMaptitude, CostFixedRateMT, OutputIdemt, OutputFullCost)
+            Dim RouteSum As RoutePath = UserSession.Maptitude.GetRoute(allLocations, MPType, RouteOptMT, LoopMT, TimeStartMt, TimeEndMT, FlexTimeMT, IncludeStops, StopForTimeMT,
+                                                                           StopAfterMinutes, FuelPriceUnitMT, FuelUnitMT, CityMPGMT, HighwayMPGMT, OPATMT, StopWaitMinutes, UseFixedRateMT, CostFixedRateMT, SaveRouteMT, OutputFullCost)
             sw.Stop()
 
             Dim dispTime As String = sw.Elapsed.Seconds.ToString
@@ -585,7 +585,7 @@ nxtWPCell:
 
                     WP2Sum(0, 2) = "Driving Cost"
 
-                    If Not UsedCostMaptitude Then
+                    If Not UseFixedRateMT Then
                         ' Fuel cost is the route's fuel quantity times the price per unit.
                         ' Fixed-rate cost is miles times the rate, so 200 miles at 0.5 gives 100.
                         ' Output 8 uses the same two formulas.
@@ -668,7 +668,7 @@ nxtWPCell:
                 Case 8
                     ' Output=8, Driving Cost
                     Try
-                        If Not UsedCostMaptitude Then
+                        If Not UseFixedRateMT Then
                             Return RouteSum.Cost * FuelPriceUnitMT
                         Else
                             Return RouteSum.Distance * CostFixedRateMaptitude
