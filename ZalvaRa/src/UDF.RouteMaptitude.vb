@@ -47,7 +47,7 @@ Partial Public Class UDF
         Dim reco As Integer
         Dim s As Object
         Dim j As Integer
-        Dim RSUp As Boolean
+        Dim IsCoordinate As Boolean
         Dim RSDr As Boolean
         Dim WP2Arr As Object
         Dim WP2Sum As Object
@@ -144,7 +144,7 @@ Partial Public Class UDF
                         End If
 
                         ' See if this address is in lat/long format
-                        RSUp = False
+                        IsCoordinate = False
                         ' Coordinates are written "lat|lon". For example, "40.7128|-74.006" gives
                         ' lat 40.7128 and lon -74.006. A part that is not numeric makes CDbl
                         ' throw, which ends the call through the outer Catch.
@@ -155,19 +155,19 @@ Partial Public Class UDF
                             If IsNumeric(WPLat) And IsNumeric(WPLon) Then
                                 WPLat = WPLat
                                 WPLon = WPLon
-                                ' Out-of-range coordinates leave RSUp False, so the text falls
-                                ' through to ZIP or address lookup.
+                                ' Out-of-range coordinates leave IsCoordinate False, so the text
+                                ' falls through to ZIP or address lookup.
                                 If WPLat < -90 Or WPLat > 90 Or WPLon < -180 Or WPLon > 180 Then
-                                    RSUp = False
+                                    IsCoordinate = False
                                 Else
-                                    RSUp = True
+                                    IsCoordinate = True
                                 End If
                             Else
-                                RSUp = False
+                                IsCoordinate = False
                             End If
                         End If
 
-                        If Not RSUp Then
+                        If Not IsCoordinate Then
                             Dim addressLocation As Location
                             If StringExtensions.IsValidZip(WPCell.ToString) Then
                                 addressLocation = UserSession.Maptitude.GetLocationByPostalCode(WPCell, True, 0)
@@ -187,8 +187,8 @@ Partial Public Class UDF
                         Else
                             ' We have a Lat/Long
                             Dim addressLocation As Location
-                            If (Output = 6 Or Output = 7 Or RSUp) Then
-                                If RSUp Then
+                            If (Output = 6 Or Output = 7 Or IsCoordinate) Then
+                                If IsCoordinate Then
                                     addressLocation = UserSession.Maptitude.GetLocationByCoordinatesRev(WPLat, WPLon, True)
                                 Else
                                     Dim details As AddressParseResult = parser.ParseAddress(WPstr)
@@ -227,7 +227,7 @@ nxtWPCell:
                     LocsArr(0, LocCount) = WP
                     LocCount += 1
 
-                    RSUp = False
+                    IsCoordinate = False
                     s = InStr(1, WP, "|")
                     If s > 0 Then
                         WPLat = CDbl(Trim(Left(WP, s - 1)))
@@ -236,17 +236,17 @@ nxtWPCell:
                             WPLat = WPLat
                             WPLon = WPLon
                             If WPLat < -90 Or WPLat > 90 Or WPLon < -180 Or WPLon > 180 Then
-                                RSUp = False
+                                IsCoordinate = False
                             Else
-                                RSUp = True
+                                IsCoordinate = True
                             End If
                         Else
-                            RSUp = False
+                            IsCoordinate = False
                         End If
                     End If
 
 
-                    If Not RSUp Then
+                    If Not IsCoordinate Then
                         Dim addressLocation As Location
                         If StringExtensions.IsValidZip(WP.ToString) Then
                             addressLocation = UserSession.Maptitude.GetLocationByPostalCode(WP, True, 1)
@@ -264,8 +264,8 @@ nxtWPCell:
                     Else
                         ' We have a Lat/Long
                         Dim addressLocation As Location
-                        If (Output = 6 Or Output = 7) Or RSUp = True Then
-                            If RSUp Then
+                        If (Output = 6 Or Output = 7) Or IsCoordinate = True Then
+                            If IsCoordinate Then
                                 addressLocation = UserSession.Maptitude.GetLocationByCoordinatesRev(WPLat, WPLon, True)
                             Else
                                 Dim details As AddressParseResult = parser.ParseAddress(WP)
@@ -654,10 +654,10 @@ nxtWPCell:
                         WP2Arr(j, 0) = WP2Sum(0, j)
                         WP2Arr(j, 1) = WP2Sum(1, j)
                         WP2Arr(j, 2) = WP2Sum(2, j)
-                        ' RSUp reflects only the last waypoint processed. When it is set, every
-                        ' comma in each waypoint row becomes "|", including commas inside address
-                        ' text.
-                        If RSUp And j > 4 Then
+                        ' IsCoordinate reflects only the last waypoint processed. When it is set,
+                        ' every comma in each waypoint row becomes "|", including commas inside
+                        ' address text.
+                        If IsCoordinate And j > 4 Then
                             WP2Arr(j, 1) = Replace(WP2Arr(j, 1), ",", "|")
                         End If
                     Next
