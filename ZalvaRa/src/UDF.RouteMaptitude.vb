@@ -48,7 +48,7 @@ Partial Public Class UDF
         Dim s As Object
         Dim j As Integer
         Dim IsCoordinate As Boolean
-        Dim RSDr As Boolean
+        Dim FilterRegistered As Boolean
         Dim WP2Arr As Object
         Dim WP2Sum As Object
         Dim Timeh As Double
@@ -293,12 +293,12 @@ nxtWPCell:
                 Return "You must have at least two valid addresses."
             End If
 
-            RSDr = False
-            ' RSDr records that the filter was registered, so Revoke runs on exit only when
-            ' Register ran.
+            FilterRegistered = False
+            ' FilterRegistered records that the filter was registered, so Revoke runs on exit
+            ' only when Register ran.
             If reco >= 3 Then
                 OleMessageFilter.Register() 'need this message filter to allow Maptitude to be called in a timely manner
-                RSDr = True
+                FilterRegistered = True
             End If
 
             Dim MPType As String
@@ -686,7 +686,7 @@ nxtWPCell:
 
             ' Revoke must run on the error path too, or Excel's message handling would stay under
             ' the filter.
-            If RSDr Then
+            If FilterRegistered Then
                 OleMessageFilter.Revoke() 'need to return to normal processing
             End If
             ' 429 is Visual Basic's "cannot create object" error, raised when the mapping
@@ -699,7 +699,7 @@ nxtWPCell:
 
         Finally
 
-            If RSDr Then
+            If FilterRegistered Then
                 OleMessageFilter.Revoke() 'need to return to normal processing
             End If
 
