@@ -682,7 +682,7 @@ nxtWPCell:
 
             End Select
 
-        Catch ld As Exception
+        Catch ex As Exception
 
             ' Revoke must run on the error path too, or Excel's message handling would stay under
             ' the filter.
@@ -694,7 +694,7 @@ nxtWPCell:
             If Err.Number = 429 Then
                 Return "Maptitude Not Installed!"
             Else
-                Return "ZalvaRa.JALRARENRouteMaptitude:" & ld.Message
+                Return "ZalvaRa.JALRARENRouteMaptitude:" & ex.Message
             End If
 
         Finally
