@@ -153,8 +153,6 @@ Partial Public Class UDF
                             WPLat = CDbl(Trim(Left(WPstr, s - 1)))
                             WPLon = CDbl(Trim(Right(WPstr, Len(WPstr) - s)))
                             If IsNumeric(WPLat) And IsNumeric(WPLon) Then
-                                WPLat = WPLat
-                                WPLon = WPLon
                                 ' Out-of-range coordinates leave IsCoordinate False, so the text
                                 ' falls through to ZIP or address lookup.
                                 If WPLat < -90 Or WPLat > 90 Or WPLon < -180 Or WPLon > 180 Then
@@ -233,8 +231,6 @@ nxtWPCell:
                         WPLat = CDbl(Trim(Left(WP, s - 1)))
                         WPLon = CDbl(Trim(Right(WP, Len(WP) - s)))
                         If IsNumeric(WPLat) And IsNumeric(WPLon) Then
-                            WPLat = WPLat
-                            WPLon = WPLon
                             If WPLat < -90 Or WPLat > 90 Or WPLon < -180 Or WPLon > 180 Then
                                 IsCoordinate = False
                             Else
