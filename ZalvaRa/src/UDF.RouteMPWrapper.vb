@@ -42,7 +42,7 @@ Partial Public Class UDF
         Dim objDirBreaks As Object = Nothing
         Dim redisval As Object
 
-        Dim ROErr As Boolean
+        Dim filterRegistered As Boolean
 
         Dim struri As String = ""
 
@@ -180,7 +180,7 @@ Partial Public Class UDF
             Dim mpLoop As Integer
 
             mpLoop = 1
-            ROErr = False
+            filterRegistered = False
 ' The retries at 910 and 923 jump back here. The route is cleared and rebuilt from WPoints, and
 ' the demo counter is not charged again. mpLoop allows only one retry.
 trydifferentmp:
@@ -469,12 +469,12 @@ trydifferentmp:
 
 
             ' Optimization is only attempted from four waypoints up. The summary at 745 and 861
-            ' reports "Optimized" under the same test, so the two must change together. ROErr
+            ' reports "Optimized" under the same test, so the two must change together. filterRegistered
             ' records that Register ran, so Revoke at 929 runs only then.
             If objRoute.WayPoints.Count >= 4 Then
 
                 OleMessageFilter.Register()
-                ROErr = True
+                filterRegistered = True
 
                 If RouteOptimize = 1 Then objRoute.WayPoints.Optimize()
 
@@ -1033,7 +1033,7 @@ trydifferentmp:
 SkipXXXStep:
 
             ' Revoke runs only when Register ran at 421.
-            If ROErr = True Then OleMessageFilter.Revoke()
+            If filterRegistered = True Then OleMessageFilter.Revoke()
             objMap.Saved = True
             objMap = Nothing
 
