@@ -47,7 +47,7 @@ Partial Public Class UDF
         Dim struri As String = ""
 
         Dim vAddress As String
-        Dim OSythTrimmed As String
+        Dim fuelCostText As String
         Dim bWPointCoord As Boolean
         Dim bFlx As Double
 
@@ -811,25 +811,25 @@ trydifferentmp:
 
                         Select Case CostUnits
                             Case 1
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per Liter"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per Liter"
                             Case 2
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per U.S. Gallon"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per U.S. Gallon"
                             Case 3
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per U.K. Gallon"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per U.K. Gallon"
                         End Select
 
                         Select Case CityUnits
                             Case 1
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 100 KM, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 100 KM, " & fuelCostText
                             Case 2
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 10 KM, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 10 KM, " & fuelCostText
                             Case 3
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.S. Gallon, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.S. Gallon, " & fuelCostText
                             Case 4
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.K. Gallon, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.K. Gallon, " & fuelCostText
                         End Select
 
-                        OSythTrimmed = ""
+                        fuelCostText = ""
 
                     End If
 
@@ -935,22 +935,22 @@ trydifferentmp:
 
                         Select Case CostUnits
                             Case 1
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per Liter"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per Liter"
                             Case 2
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per U.S. Gallon"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per U.S. Gallon"
                             Case 3
-                                OSythTrimmed = "Fuel Cost=" & CostFuel & " per U.K. Gallon"
+                                fuelCostText = "Fuel Cost=" & CostFuel & " per U.K. Gallon"
                         End Select
 
                         Select Case CityUnits
                             Case 1
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 100 KM, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 100 KM, " & fuelCostText
                             Case 2
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 10 KM, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Liters per 10 KM, " & fuelCostText
                             Case 3
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.S. Gallon, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.S. Gallon, " & fuelCostText
                             Case 4
-                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.K. Gallon, " & OSythTrimmed
+                                vOutput(2, 3) = "(City=" & CityMPG & ", Highway= " & HighwayMPG & ") Miles per U.K. Gallon, " & fuelCostText
                         End Select
 
                     End If
