@@ -49,7 +49,7 @@ Partial Public Class UDF
         Dim vAddress As String
         Dim fuelCostText As String
         Dim bWPointCoord As Boolean
-        Dim bFlx As Double
+        Dim timeFlexibility As Double
 
         Dim vOutput As Object
         Dim iValue As Long
@@ -429,28 +429,29 @@ trydifferentmp:
                 objDrvProf.TimeBetweenRests = DateDiff("n", "12:00:00 AM", StopAfter) / 1440
                 objDrvProf.RestStopDuration = StopTime / 1440
 
-                ' The text must match one of these labels exactly. Anything else leaves bFlx at 0
-                ' for this call. For example, "1/4 hour" gives 15 / 1440 ≈ 0.0104 day.
+                ' The text must match one of these labels exactly. Anything else leaves
+                ' timeFlexibility at 0 for this call. For example, "1/4 hour" gives 15 / 1440 ≈
+                ' 0.0104 day.
                 Select Case Flexibility
 
                     Case "1 min"
-                        bFlx = CDbl(1.0 / 1440.0)
+                        timeFlexibility = CDbl(1.0 / 1440.0)
                     Case "5 mins"
-                        bFlx = CDbl(5.0 / 1440.0)
+                        timeFlexibility = CDbl(5.0 / 1440.0)
                     Case "10 mins"
-                        bFlx = CDbl(10.0 / 1440.0)
+                        timeFlexibility = CDbl(10.0 / 1440.0)
                     Case "1/4 hour"
-                        bFlx = CDbl(15.0 / 1440.0)
+                        timeFlexibility = CDbl(15.0 / 1440.0)
                     Case "1/2 hour"
-                        bFlx = CDbl(30.0 / 1440.0)
+                        timeFlexibility = CDbl(30.0 / 1440.0)
                     Case "1 hour"
-                        bFlx = CDbl(60.0 / 1440.0)
+                        timeFlexibility = CDbl(60.0 / 1440.0)
                     Case "2 hours"
-                        bFlx = CDbl(120.0 / 1440.0)
+                        timeFlexibility = CDbl(120.0 / 1440.0)
 
                 End Select
 
-                objDrvProf.TimeFlexibility = bFlx
+                objDrvProf.TimeFlexibility = timeFlexibility
 
                 If FuelWarn = 1 Then
                     objDrvProf.IncludeRefuelWarnings = True
