@@ -37,7 +37,7 @@ Partial Public Class UDF
         Dim OCntTmp
         Dim dlat As Double
         Dim dlong As Double
-        Dim varat As Object
+        Dim resultsQuality As Object
 
         Dim objDirBreaks As Object = Nothing
         Dim redisval As Object
@@ -247,10 +247,10 @@ trydifferentmp:
                             If bWPointCoord = False Then 'it's an address
                                 ' Only quality values 1 and 2 are accepted. FindResults is run
                                 ' again at 220 and its first match becomes the waypoint.
-                                varat = objMap.FindResults(vAddress).ResultsQuality
+                                resultsQuality = objMap.FindResults(vAddress).ResultsQuality
                             End If
 
-                            If varat = 1 Or varat = 2 Or bWPointCoord = True Then
+                            If resultsQuality = 1 Or resultsQuality = 2 Or bWPointCoord = True Then
 
                                 If bWPointCoord = False Then
                                     objRoute.WayPoints.Add(objMap.FindResults(vAddress).Item(1))
@@ -325,10 +325,10 @@ trydifferentmp:
                     End If
 
                     If bWPointCoord = False Then 'it's an address
-                        varat = objMap.FindResults(arrAddTmp).ResultsQuality
+                        resultsQuality = objMap.FindResults(arrAddTmp).ResultsQuality
                     End If
 
-                    If varat = 1 Or varat = 2 Or bWPointCoord = True Then
+                    If resultsQuality = 1 Or resultsQuality = 2 Or bWPointCoord = True Then
 
                         If bWPointCoord = False Then
                             objRoute.WayPoints.Add(objMap.FindResults(arrAddTmp).Item(1))
