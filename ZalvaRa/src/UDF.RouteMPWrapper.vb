@@ -34,7 +34,7 @@ Partial Public Class UDF
         Dim MapPoint_Globaltmp As Integer
 
         Dim bWPointViaMapPoint As Boolean
-        Dim OCntTmp
+        Dim pipePos
         Dim dlat As Double
         Dim dlong As Double
         Dim resultsQuality As Object
@@ -226,11 +226,11 @@ trydifferentmp:
                             ' A "lat|long" pair such as "47.6|-122.3" becomes a coordinate
                             ' waypoint. A pair outside ±90 latitude or ±180 longitude is not
                             ' rejected; it falls through to the address lookup.
-                            OCntTmp = InStr(1, vAddress, "|")
-                            If OCntTmp > 0 Then
+                            pipePos = InStr(1, vAddress, "|")
+                            If pipePos > 0 Then
 
-                                dlat = Trim(Left(vAddress, OCntTmp - 1))
-                                dlong = Trim(Right(vAddress, Len(vAddress) - OCntTmp))
+                                dlat = Trim(Left(vAddress, pipePos - 1))
+                                dlong = Trim(Right(vAddress, Len(vAddress) - pipePos))
                                 If IsNumeric(dlat) = True And IsNumeric(dlong) = True Then
                                     dlat = CDbl(dlat)
                                     dlong = CDbl(dlong)
@@ -306,11 +306,11 @@ trydifferentmp:
                     End If
 
                     bWPointCoord = False
-                    OCntTmp = InStr(1, arrAddTmp, "|")
-                    If OCntTmp > 0 Then
+                    pipePos = InStr(1, arrAddTmp, "|")
+                    If pipePos > 0 Then
 
-                        dlat = Trim(Left(arrAddTmp, OCntTmp - 1))
-                        dlong = Trim(Right(arrAddTmp, Len(arrAddTmp) - OCntTmp))
+                        dlat = Trim(Left(arrAddTmp, pipePos - 1))
+                        dlong = Trim(Right(arrAddTmp, Len(arrAddTmp) - pipePos))
                         If IsNumeric(dlat) = True And IsNumeric(dlong) = True Then
                             dlat = CDbl(dlat)
                             dlong = CDbl(dlong)
