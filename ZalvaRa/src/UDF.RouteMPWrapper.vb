@@ -435,19 +435,19 @@ trydifferentmp:
                 Select Case Flexibility
 
                     Case "1 min"
-                        timeFlexibility = CDbl(1.0 / 1440.0)
+                        timeFlexibility = 1.0 / 1440.0
                     Case "5 mins"
-                        timeFlexibility = CDbl(5.0 / 1440.0)
+                        timeFlexibility = 5.0 / 1440.0
                     Case "10 mins"
-                        timeFlexibility = CDbl(10.0 / 1440.0)
+                        timeFlexibility = 10.0 / 1440.0
                     Case "1/4 hour"
-                        timeFlexibility = CDbl(15.0 / 1440.0)
+                        timeFlexibility = 15.0 / 1440.0
                     Case "1/2 hour"
-                        timeFlexibility = CDbl(30.0 / 1440.0)
+                        timeFlexibility = 30.0 / 1440.0
                     Case "1 hour"
-                        timeFlexibility = CDbl(60.0 / 1440.0)
+                        timeFlexibility = 60.0 / 1440.0
                     Case "2 hours"
-                        timeFlexibility = CDbl(120.0 / 1440.0)
+                        timeFlexibility = 120.0 / 1440.0
 
                 End Select
 
