@@ -281,7 +281,7 @@ trydifferentmp:
 
 
                                 objMap.Saved = True
-                                JALRARENRouteMPWrapper = JALRARENRouteMPWrapper & " (" & CStr(vAddress) & ")"
+                                JALRARENRouteMPWrapper = JALRARENRouteMPWrapper & " (" & vAddress & ")"
                                 ' This jumps past SkipXXXStep. The message filter has not been
                                 ' registered at this point, so there is nothing to revoke, and
                                 ' Finally still releases objMap.
