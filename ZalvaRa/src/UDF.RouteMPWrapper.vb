@@ -113,7 +113,7 @@ Partial Public Class UDF
                     objappMP.ActiveMap.Saved = True
                     objappMP.Quit()
                     objappMP = Nothing
-                    ' Clearing the profile forces it to be rebuilt from settings at 335 for the
+                    ' Clearing the profile forces it to be rebuilt from settings below for the
                     ' new instance.
                     objDrvProf = Nothing
                 End If
@@ -126,8 +126,8 @@ Partial Public Class UDF
             Dim bRestart As Boolean = (MPRestart <> 0)
             Dim dRestartNum As Double = RestartNum
             ' The instance is restarted once RestartNum calculations have run since it was
-            ' created. MPCalc_num is reset to 0 at 146, so the count starts again with each new
-            ' instance.
+            ' created. MPCalc_num is reset to 0 when the instance is created below, so the
+            ' count starts again with each new instance.
             If objappMP IsNot Nothing And bRestart Then
                 If MPCalc_num >= dRestartNum Then
                     objappMP.ActiveMap.Saved = True
@@ -143,8 +143,9 @@ Partial Public Class UDF
 
             If objappMP Is Nothing Then
 
-                ' Matches the messages at 227: 1 is North America and 2 is Europe. Any other value
-                ' creates nothing, and the Units assignment below then throws into the Catch.
+                ' Matches the "is ambiguous or invalid" messages below: 1 is North America and 2
+                ' is Europe. Any other value creates nothing, and the Units assignment below then
+                ' throws into the Catch.
                 Select Case MapPoint_Globaltmp
 
                     Case 0
@@ -168,7 +169,7 @@ Partial Public Class UDF
                 MPCalc_num = 0
 
                 ' A European instance sets MPVersion_Val to 1, which turns off the short ZIP
-                ' padding at 190 and 262.
+                ' padding with FormatZip below.
                 If InStr(1, objappMP.Caption, "Europe") > 0 Then
                     MPVersion_Val = 1
                 Else
@@ -181,8 +182,8 @@ Partial Public Class UDF
 
             mpLoop = 1
             filterRegistered = False
-' The retries at 910 and 923 jump back here. The route is cleared and rebuilt from WPoints, and
-' the demo counter is not charged again. mpLoop allows only one retry.
+' The empty-result and zero-cost retries below jump back here. The route is cleared and rebuilt
+' from WPoints, and the demo counter is not charged again. mpLoop allows only one retry.
 trydifferentmp:
 
             objMap = objappMP.ActiveMap
@@ -246,7 +247,7 @@ trydifferentmp:
 
                             If bWPointCoord = False Then 'it's an address
                                 ' Only quality values 1 and 2 are accepted. FindResults is run
-                                ' again at 220 and its first match becomes the waypoint.
+                                ' again below and its first match becomes the waypoint.
                                 resultsQuality = objMap.FindResults(vAddress).ResultsQuality
                             End If
 
@@ -377,8 +378,8 @@ trydifferentmp:
 
 
             ' The driver profile is cached across calls. It is reapplied only when MPSet is 1 or
-            ' the cache was cleared by a restart or region change. MPSet is reset at 414 so later
-            ' calls reuse it.
+            ' the cache was cleared by a restart or region change. MPSet is reset to 0 at the end
+            ' of this block so later calls reuse it.
             If (MPSet = 1) Or (objDrvProf Is Nothing) Then
 
                 If objDrvProf Is Nothing Then objDrvProf = objMap.Activeroute.DriverProfile
@@ -469,9 +470,9 @@ trydifferentmp:
             End If
 
 
-            ' Optimization is only attempted from four waypoints up. The summary at 745 and 861
-            ' reports "Optimized" under the same test, so the two must change together. filterRegistered
-            ' records that Register ran, so Revoke at 929 runs only then.
+            ' Optimization is only attempted from four waypoints up. The summaries of Output 10
+            ' and 11 report "Optimized" under the same test, so they must change together.
+            ' filterRegistered records that Register ran, so Revoke at SkipXXXStep runs only then.
             If objRoute.WayPoints.Count >= 4 Then
 
                 OleMessageFilter.Register()
@@ -487,15 +488,15 @@ trydifferentmp:
                 objRoute.WayPoints.Item(iValue).SegmentPreferences = iMPType
 
                 If WaitFor = 1 Then
-                    ' This converts a time of day to a fraction of a day, as at 379. For example,
-                    ' 0:45 gives 45 / 1440 ≈ 0.03125.
+                    ' This converts a time of day to a fraction of a day, as for TimeBetweenRests
+                    ' above. For example, 0:45 gives 45 / 1440 ≈ 0.03125.
                     objRoute.WayPoints.Item(iValue).StopTime = DateDiff("n", "12:00:00 AM", StopWait) / 1440
                 End If
 
             Next
 
-            ' These are applied on every call, even when the cached profile was not rebuilt at
-            ' 335.
+            ' These are applied on every call, even when the cached profile was not rebuilt
+            ' above.
             If StopFor = 1 Then
                 objDrvProf.IncludeRestStops = True
                 objDrvProf.RestStopDuration = StopTime / 1440
@@ -538,7 +539,7 @@ trydifferentmp:
                     'this return 1000 columns x 1 row
 
                     If DirArray = 0 Then
-                        ' The list is built one row wide and transposed at 492 because ReDim
+                        ' The list is built one row wide and transposed below because ReDim
                         ' Preserve can only grow the last dimension. It starts with 1000 columns
                         ' and grows by 999 whenever iValue passes the upper bound.
                         objDirBreaks = New Object(0, 999) {}
@@ -585,7 +586,7 @@ trydifferentmp:
                         'Output as Array of Strings
                         JALRARENRouteMPWrapper = redisval
                         objMap.Saved = True
-                        ' This skips the empty-result and zero-cost retry checks at 902 and 918.
+                        ' This skips the empty-result and zero-cost retry checks below.
                         GoTo SkipXXXStep
 
                     Else 'DirArray = 1, Return Value as CDelimited String
@@ -749,9 +750,9 @@ trydifferentmp:
                     JALRARENRouteMPWrapper = Math.Round(CDbl(objRoute.triptime), 5) * 24
 
                 Case 10
-                    ' This is built as 3 x 5 (label, value, detail by item) so ReDim Preserve at
-                    ' 755 can add waypoint columns. It is transposed at 766 into rows of three
-                    ' cells.
+                    ' This is built as 3 x 5 (label, value, detail by item) so the ReDim Preserve
+                    ' under WayPointList = 1 can add waypoint columns. It is transposed into
+                    ' redisval below, in rows of three cells.
                     vOutput = New Object(2, 4) {}
 
                     vOutput(0, 0) = "Distance (miles)"
@@ -1033,7 +1034,7 @@ trydifferentmp:
 
 SkipXXXStep:
 
-            ' Revoke runs only when Register ran at 421.
+            ' Revoke runs only when Register ran above.
             If filterRegistered = True Then OleMessageFilter.Revoke()
             objMap.Saved = True
             objMap = Nothing
