@@ -132,8 +132,8 @@ Partial Public Class UDF
             Dim j2 As Integer
             j2 = 1
 
-            Dim ilds As Boolean
-            ilds = False
+            Dim filterRegistered As Boolean
+            filterRegistered = False
 
 RunAgain:
             Pt = objappMP.ActiveMap
@@ -380,11 +380,11 @@ RunAgain:
 
             End If
 
-            ' The message filter and optimization are used only with four or more waypoints. ilds
-            ' records the registration so that Route_Done revokes it.
+            ' The message filter and optimization are used only with four or more waypoints.
+            ' filterRegistered records the registration so that Route_Done revokes it.
             If objRoute.WayPoints.Count >= 4 Then
                 OleMessageFilter.Register()  'this will help with some busy server errors
-                ilds = True
+                filterRegistered = True
                 If RouteOptimize = 1 Then
                     objRoute.WayPoints.Optimize()
                 End If
@@ -838,12 +838,13 @@ RunAgain:
 ' The array outputs jump straight here and skip the retry checks above. Only the scalar and string
 ' outputs can be retried.
 Route_Done:
-            If ilds = True Then OleMessageFilter.Revoke() 'reset the busy server
+            If filterRegistered = True Then OleMessageFilter.Revoke() 'reset the busy server
             Pt.Saved = True
             Pt = Nothing
 
 ' Validation failures jump here and skip the Revoke above. This cannot leave a filter registered,
-' because every such jump comes before the filter is registered and ilds is still False.
+' because every such jump comes before the filter is registered and filterRegistered is still
+' False.
 Add_regions:
             Return JALRARENRouteMP
 
