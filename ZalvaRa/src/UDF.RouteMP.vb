@@ -20,7 +20,7 @@ Partial Public Class UDF
         Dim objRoute, Fld
         Dim iLength As Long
         Dim j As Long
-        Dim rng As Integer
+        Dim waypointNumber As Integer
         Dim rtng As String
         Dim tLat, tLon As Double
         Dim rtQ
@@ -137,10 +137,10 @@ Partial Public Class UDF
 
 RunAgain:
             Pt = objappMP.ActiveMap
-            ' rng starts at 1 and goes up once per accepted waypoint, so after the loop it equals
-            ' the valid count plus 1. Inside the loop it is the position of the address being
-            ' checked, which the error message uses.
-            rng = 1
+            ' waypointNumber starts at 1 and goes up once per accepted waypoint, so after the loop
+            ' it equals the valid count plus 1. Inside the loop it is the position of the address
+            ' being checked, which the error message uses.
+            waypointNumber = 1
 
             ' The route is cleared on every pass, including a retry from RunAgain, so waypoints
             ' are never added twice.
@@ -206,11 +206,11 @@ RunAgain:
                             Else
                                 Select Case NewMP
                                     Case 0
-                                        JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid"
+                                        JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid"
                                     Case 1
-                                        JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid in MapPoint North America"
+                                        JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid in MapPoint North America"
                                     Case 2
-                                        JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid in MapPoint Europe"
+                                        JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid in MapPoint Europe"
                                 End Select
                                 ' Marking the map saved keeps MapPoint from treating the changed
                                 ' route as unsaved work.
@@ -220,7 +220,7 @@ RunAgain:
                                 GoTo Add_regions
                             End If
 
-                            rng = rng + 1
+                            waypointNumber = waypointNumber + 1
                         End If
                     Next
 
@@ -267,11 +267,11 @@ RunAgain:
                     Else
                         Select Case NewMP
                             Case 0
-                                JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid"
+                                JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid"
                             Case 1
-                                JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid in MapPoint North America"
+                                JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid in MapPoint North America"
                             Case 2
-                                JALRARENRouteMP = "Address" & rng & " is ambiguous or invalid in MapPoint Europe"
+                                JALRARENRouteMP = "Address" & waypointNumber & " is ambiguous or invalid in MapPoint Europe"
                         End Select
                         Pt.Saved = True
 
@@ -280,7 +280,7 @@ RunAgain:
                     End If
 
 
-                    rng = rng + 1
+                    waypointNumber = waypointNumber + 1
 
                 End If
 
@@ -288,7 +288,7 @@ RunAgain:
             Next
 
             ' At least two waypoints must be accepted before a route can be calculated.
-            If rng < 3 Then
+            If waypointNumber < 3 Then
                 JALRARENRouteMP = "You must have at least two valid addresses."
                 Pt.Saved = True
 
