@@ -16,7 +16,7 @@ Partial Public Class UDF
     ''' miles. Errors come back as text in the cell rather than being raised.
     ''' </summary>
     Public Function JALRARENRouteMP(ByVal iMPType As Integer, ByVal Output As Integer, ByVal ParamArray WPoints() As Object) As Object
-        Dim Pt, EachPt, ZpArray
+        Dim Pt, EachPt, cell
         Dim objRoute, Fld
         Dim iLength As Long
         Dim j As Long
@@ -151,8 +151,8 @@ RunAgain:
             ' single value.
             For Each EachPt In WPoints
                 If TypeOf EachPt Is Excel.Range Then
-                    For Each ZpArray In EachPt
-                        rtng = Trim(ZpArray.value)
+                    For Each cell In EachPt
+                        rtng = Trim(cell.value)
                         ' A value rejected by Common.ChkWpoint is blanked, so a cell in a range
                         ' that fails the check is skipped.
                         If Common.ChkWpoint(rtng) = False Then
