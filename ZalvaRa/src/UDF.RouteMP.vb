@@ -167,7 +167,7 @@ RunAgain:
                             End If
 
 
-                            Dim tmpIsNumber As Boolean = False
+                            Dim isCoordinate As Boolean = False
                             ' Text in the form "lat|lon" is read as coordinates. For example,
                             ' "40.7|-74.0" gives ipos 5, latitude "40.7" and longitude "-74.0".
                             ' Values outside ±90 / ±180, or text that is not numeric, are instead
@@ -180,23 +180,23 @@ RunAgain:
                                     tLat = CDbl(tLat)
                                     tLon = CDbl(tLon)
                                     If tLat < -90 Or tLat > 90 Or tLon < -180 Or tLon > 180 Then
-                                        tmpIsNumber = False
+                                        isCoordinate = False
                                     Else
-                                        tmpIsNumber = True
+                                        isCoordinate = True
                                     End If
                                 Else
-                                    tmpIsNumber = False
+                                    isCoordinate = False
                                 End If
                             End If
 
-                            If tmpIsNumber = False Then
+                            If isCoordinate = False Then
                                 rtQ = Pt.FindResults(rtng).ResultsQuality
                             End If
                             ' Only ResultsQuality 1 or 2 is accepted, and the first find result is
                             ' used as the waypoint. Any other quality ends the call with an
                             ' "ambiguous or invalid" message that includes the text entered.
-                            If rtQ = 1 Or rtQ = 2 Or tmpIsNumber = True Then
-                                If Not tmpIsNumber = True Then
+                            If rtQ = 1 Or rtQ = 2 Or isCoordinate = True Then
+                                If Not isCoordinate = True Then
 
                                     objRoute.WayPoints.Add(Pt.FindResults(rtng).Item(1))
                                 Else
@@ -235,7 +235,7 @@ RunAgain:
                         EachPt = Common.FormatZip(EachPt)
                     End If
 
-                    Dim tmpIsNumber As Boolean = False
+                    Dim isCoordinate As Boolean = False
                     Dim ipos As Object = InStr(1, EachPt, "|", CompareMethod.Binary)
                     If ipos > 0 Then
                         tLat = Trim(Microsoft.VisualBasic.Left(EachPt, ipos - 1))
@@ -244,22 +244,22 @@ RunAgain:
                             tLat = CDbl(tLat)
                             tLon = CDbl(tLon)
                             If tLat < -90 Or tLat > 90 Or tLon < -180 Or tLon > 180 Then
-                                tmpIsNumber = False
+                                isCoordinate = False
                             Else
-                                tmpIsNumber = True
+                                isCoordinate = True
                             End If
                         Else
-                            tmpIsNumber = False
+                            isCoordinate = False
                         End If
                     End If
 
 
-                    If tmpIsNumber = False Then
+                    If isCoordinate = False Then
                         rtQ = Pt.FindResults(EachPt).ResultsQuality
                     End If
-                    If rtQ = 1 Or rtQ = 2 Or tmpIsNumber = True Then
+                    If rtQ = 1 Or rtQ = 2 Or isCoordinate = True Then
 
-                        If Not tmpIsNumber = True Then
+                        If Not isCoordinate = True Then
                             objRoute.WayPoints.Add(Pt.FindResults(EachPt).Item(1))
                         Else
                             objRoute.WayPoints.Add(Pt.GetLocation(tLat, tLon, 1))
