@@ -23,7 +23,7 @@ Partial Public Class UDF
         Dim waypointNumber As Integer
         Dim rtng As String
         Dim tLat, tLon As Double
-        Dim rtQ
+        Dim resultsQuality
         Dim fv
         Dim dirArr
         Dim flexb As Double
@@ -190,12 +190,12 @@ RunAgain:
                             End If
 
                             If isCoordinate = False Then
-                                rtQ = Pt.FindResults(rtng).ResultsQuality
+                                resultsQuality = Pt.FindResults(rtng).ResultsQuality
                             End If
                             ' Only ResultsQuality 1 or 2 is accepted, and the first find result is
                             ' used as the waypoint. Any other quality ends the call with an
                             ' "ambiguous or invalid" message that includes the text entered.
-                            If rtQ = 1 Or rtQ = 2 Or isCoordinate = True Then
+                            If resultsQuality = 1 Or resultsQuality = 2 Or isCoordinate = True Then
                                 If Not isCoordinate = True Then
 
                                     objRoute.WayPoints.Add(Pt.FindResults(rtng).Item(1))
@@ -255,9 +255,9 @@ RunAgain:
 
 
                     If isCoordinate = False Then
-                        rtQ = Pt.FindResults(EachPt).ResultsQuality
+                        resultsQuality = Pt.FindResults(EachPt).ResultsQuality
                     End If
-                    If rtQ = 1 Or rtQ = 2 Or isCoordinate = True Then
+                    If resultsQuality = 1 Or resultsQuality = 2 Or isCoordinate = True Then
 
                         If Not isCoordinate = True Then
                             objRoute.WayPoints.Add(Pt.FindResults(EachPt).Item(1))
