@@ -223,9 +223,9 @@ TryAgain:
 
                         Select Case DataType
                             Case 1
-                                ret = CDbl(benX)
+                                ret = benX
                             Case 2
-                                ret = CDbl(benY)
+                                ret = benY
                             Case 3
                                 ret = CStr(benX) & " | " & CStr(benY)
                             Case 4
@@ -337,9 +337,9 @@ LocFound:
                 End If
                 Select Case DataType
                     Case 1
-                        ret = CDbl(benX)
+                        ret = benX
                     Case 2
-                        ret = CDbl(benY)
+                        ret = benY
                     Case 3
                         ret = CStr(benX) & " | " & CStr(benY)
                     Case 4
