@@ -24,7 +24,6 @@ Partial Public Class UDF
         Dim OValue2 As Object = ""
         Dim OKey1 As String = ""
         Dim OKey2 As String = ""
-        Dim RoundRes As Object = "Unknown Request Error"
         Dim Data1 As String = "Unknown Request Error"
         Dim Data2 As String = "Unknown Request Error"
         Try
@@ -73,8 +72,7 @@ Partial Public Class UDF
                 Lat2val = vals2(0) : Lon2val = vals2(1)
             End If
             ' The result is rounded to 4 places, so 12.345678 becomes 12.3457.
-            RoundRes = Math.Round(Common.distance(Lat1, Lon1, Lat2val, Lon2val, DType), 4)
-            Return RoundRes
+            Return Math.Round(Common.distance(Lat1, Lon1, Lat2val, Lon2val, DType), 4)
         Catch ex As Exception
             Return "ZalvaRa.Distance: " & ex.Message
         End Try
