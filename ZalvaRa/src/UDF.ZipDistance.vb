@@ -141,8 +141,8 @@ Partial Public Class UDF
         Dim OValue As Object = Nothing
         Dim OKey As String = ""
         Dim Res As Object = "Unknown Request Error"
-        Dim Lat2 As String = "Unknown Request Error"
-        Dim Lon2 As String = "Unknown Request Error"
+        Dim Data1 As String = "Unknown Request Error"
+        Dim Data2 As String = "Unknown Request Error"
         Try
             ZipCode1 = Common.FormatZip(ZipCode1)
             ZipCode2 = Common.FormatZip(ZipCode2)
@@ -165,15 +165,15 @@ Partial Public Class UDF
                 ' SkipCache is True, so demo lookups never fill DistanceCache. Because
                 ' GetDistanceData sets OZip to Nothing, the result here is built in a fresh
                 ' object.
-                Lat2 = GetDistanceData(Feed_val, ZipCode1, OZip, True)
-                If Lat2 = "ZipCode Not Found" Then Return "ZipCode1 Not Found"
-                If Lat2 = "Location data not available" Then Return "Location data not available for " & ZipCode1
-                Dim vals() As String = Lat2.Split("|"c)
+                Data1 = GetDistanceData(Feed_val, ZipCode1, OZip, True)
+                If Data1 = "ZipCode Not Found" Then Return "ZipCode1 Not Found"
+                If Data1 = "Location data not available" Then Return "Location data not available for " & ZipCode1
+                Dim vals() As String = Data1.Split("|"c)
                 Lat1 = vals(0) : Lon1 = vals(1)
-                Lon2 = GetDistanceData(Feed_val, ZipCode2, OZip, True)
-                If Lon2 = "ZipCode Not Found" Then Return "ZipCode2 Not Found"
-                If Lon2 = "Location data not available" Then Return "Location data not available for " & ZipCode2
-                Dim vals2() As String = Lon2.Split("|"c)
+                Data2 = GetDistanceData(Feed_val, ZipCode2, OZip, True)
+                If Data2 = "ZipCode Not Found" Then Return "ZipCode2 Not Found"
+                If Data2 = "Location data not available" Then Return "Location data not available for " & ZipCode2
+                Dim vals2() As String = Data2.Split("|"c)
                 Lat2val = vals2(0) : Lon2val = vals2(1)
                 Res = Math.Round(Common.distance(Lat1, Lon1, Lat2val, Lon2val, DType), 4)
                 OZip = New clsZipCode
