@@ -27,7 +27,6 @@ Partial Public Class UDF
         Dim TableName As String = UserSession.FeedDataTableName
         Dim Top As Long
         Dim jCnt As Long
-        Dim tmp As Object
         Dim DataArray As Object = ""
         Dim sqlstmt As String = ""
 
@@ -181,8 +180,7 @@ Square:
                         iCnt = iCnt + +1
                     Loop
                 Else
-                    tmp = "Database Error"
-                    Return tmp
+                    Return "Database Error"
                 End If
 
             Else
