@@ -177,7 +177,7 @@ Square:
                             RadiusArray(1, jCnt) = LocDist
                             jCnt = jCnt + 1
                         End If
-                        iCnt = iCnt + +1
+                        iCnt = iCnt + 1
                     Loop
                 Else
                     Return "Database Error"
