@@ -214,7 +214,7 @@ Partial Public Class UDF
 
             'Get the dataset
             Dim DataList As DataTable
-            DataList = UserSession.FeedManager.ExecuteSql(strCandidate.ToString)
+            DataList = UserSession.FeedManager.ExecuteSql(strCandidate)
 
             'BUILD ZIPLIST ARRAY
             'Loop to create return Array
