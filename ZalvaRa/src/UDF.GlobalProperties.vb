@@ -89,17 +89,17 @@ Partial Public Class UDF
             Dim sb As New StringBuilder
             sb.Append("SELECT PublishedDate FROM Settings WHERE DatabaseName = 'Premium' Or DatabaseName = 'Basic' or DatabaseName = 'Demo'")
 
-            Dim stuff = UserSession.FeedManager.ExecuteSql(sb.ToString)
+            Dim settingsTable = UserSession.FeedManager.ExecuteSql(sb.ToString)
 
             Dim retVal As Object = "Unknown Request Error"
             ' Only the first row is used. The query has no ORDER BY, so when several of the three
             ' databases match, the database engine decides which row comes first.
-            If stuff.Rows.Count > 0 Then
+            If settingsTable.Rows.Count > 0 Then
                 ' DBNull.ToString gives an empty string, so a null date also takes this branch.
-                If stuff.Rows(0)(0).ToString.IsNullOrEmpty Then
+                If settingsTable.Rows(0)(0).ToString.IsNullOrEmpty Then
                     Return "N/A"
                 Else
-                    retVal = stuff.Rows(0)(0).ToString
+                    retVal = settingsTable.Rows(0)(0).ToString
                 End If
             Else
                 retVal = "Field Not Found"
