@@ -223,12 +223,12 @@ Public Class RouteSettings
             End If
 
 
-            ' The MapPoint version picked now is compared with MapPoint_flg, the version loaded
+            ' The MapPoint version picked now is compared with loadedMapPoint, the version loaded
             ' when the dialog opened. If they differ, the running instance is shut down and both
             ' references are cleared. Any later use then has to start a new instance with the new
             ' version.
             If UDF.objappMP Is Nothing = False Then
-                If (MapPoint_flg) = (UDF.MapPoint) Then
+                If (loadedMapPoint) = (UDF.MapPoint) Then
                 Else
                     ' This marks the map as saved before Quit, so quitting does not stop on a save
                     ' prompt for the open map.
@@ -272,7 +272,7 @@ Public Class RouteSettings
 
     Dim _addin As Object
     Dim _objApp As Excel._Application
-    Dim MapPoint_flg As Integer
+    Dim loadedMapPoint As Integer
 
     Public Sub New(ByRef addin As Object, ByRef objApp As Excel._Application)
         ' Any exception here shows a message and skips the rest of the loading. An example is a
@@ -415,7 +415,7 @@ Public Class RouteSettings
             cmbMapPoint.SelectedIndex = UDF.MapPoint
             ' This records the version as loaded, and GetData compares against it. It must stay
             ' the last MapPoint step in the constructor.
-            MapPoint_flg = UDF.MapPoint
+            loadedMapPoint = UDF.MapPoint
 
         Catch ex As Exception
             MsgBox(ex.Message)
