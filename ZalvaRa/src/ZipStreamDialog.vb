@@ -750,14 +750,6 @@ Public Class ZipStreamDialog
             firstIndexLocationColumn = first_index_for_rng.Column
 
             'Get last location
-            If UserSession.IndexList = UserSession.IndexType.Columns Then
-                firstIndexLocationRow = firstIndexLocationRow
-            End If
-
-            If UserSession.IndexList = UserSession.IndexType.Rows Then
-                firstIndexLocationColumn = firstIndexLocationColumn
-            End If
-
             'loop until we find the last location
             If UserSession.IndexList = UserSession.IndexType.Columns Then
                 For i = 1 To CInt(maxRow)
