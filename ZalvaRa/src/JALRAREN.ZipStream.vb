@@ -37,8 +37,8 @@ Partial Public Class Common
         Dim rtnString As String
         Dim rmDelim As Object
         Dim PCnt As Double
-        Dim lon As Double
-        Dim lat As Double
+        Dim clon As Double
+        Dim clat As Double
         Dim lon1 As Double
         Dim lat1 As Double
         Dim dLon As Double
@@ -106,35 +106,34 @@ Partial Public Class Common
                         dLat = (lat1 * Math.PI / 180)
                         dLon = (lon1 * Math.PI / 180)
                         ' Projects the point onto the Earth's equatorial plane with radius 6371
-                        ' km: lat = R·cos(lat)·cos(lon), lon = R·cos(lat)·sin(lon). From here on
-                        ' lat and lon hold these plane values, not degrees. Example: 0,0 gives lat
-                        ' 6371, lon 0; 0,90 gives lat about 0, lon 6371.
-                        lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                        lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                        ' km: clat = R·cos(lat)·cos(lon), clon = R·cos(lat)·sin(lon). Example: 0,0
+                        ' gives clat 6371, clon 0; 0,90 gives clat about 0, clon 6371.
+                        clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                        clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                         'tuning process for the incrimental radius change to spread the cities out,
                         'otherwise cities end up stacked on each other, creating a single city for multiples
-                        lat += 6371
+                        clat += 6371
                         ' Together with the line above, this moves both values from -6371..6371
-                        ' into 0..12742, so the point 0,0 ends at lat 12742, lon 6371.
-                        lon += 6371
+                        ' into 0..12742, so the point 0,0 ends at clat 12742, clon 6371.
+                        clon += 6371
 
                         'here is where the above explained radius increments happens, note this is only useful for clustered cities
                         For C As Integer = 0 To atCities.Count - 1
                             ' A stop counts as a repeat when its text or its geocoded degrees
                             ' equal an earlier stop's. Only the first match is used, and only the
-                            ' lat value is moved.
+                            ' clat value is moved.
                             If L2 = atCities(C).GetKey() Or (lat1 = atCities(C).Latitude And lon1 = atCities(C).Longitude) Then
                                 ' radiusVariation counts up over the whole list, not per stop. The
                                 ' first repeat found moves 0.00001 km (about 1 cm), the next
                                 ' 0.00002, and so on, so repeated stops end at distinct points.
-                                lat += radiusVariation * 0.00001
+                                clat += radiusVariation * 0.00001
                                 radiusVariation += 1
                                 Exit For
                             End If
                         Next
 
-                        atCities.Add(New City(L2, sa(0), sa(1), New Point2(lon, lat)))
+                        atCities.Add(New City(L2, sa(0), sa(1), New Point2(clon, clat)))
 
                     End If
                 Else
@@ -144,25 +143,25 @@ Partial Public Class Common
 
                     dLat = (lat1 * Math.PI / 180)
                     dLon = (lon1 * Math.PI / 180)
-                    lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                    lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                    clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                    clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                     'tuning process for the incrimental radius change to spread the cities out,
                     'otherwise cities end up stacked on each other, creating a single city for multiples
-                    lat += 6371
-                    lon += 6371
+                    clat += 6371
+                    clon += 6371
 
                     'here is where the above explained radius increments happens, note this is only useful for clustered cities
                     For C As Integer = 0 To atCities.Count - 1
                         ' Typed coordinates are matched on their text only, not on their degrees.
                         If L2 = atCities(C).GetKey() Then
-                            lat += radiusVariation * 0.00001
+                            clat += radiusVariation * 0.00001
                             radiusVariation += 1
                             Exit For
                         End If
                     Next
 
-                    atCities.Add(New City(L2, LatObj, Lng, New Point2(lon, lat)))
+                    atCities.Add(New City(L2, LatObj, Lng, New Point2(clon, clat)))
 
                 End If
             Next
@@ -236,8 +235,8 @@ Partial Public Class Common
         Dim rtnString As String
         Dim rmDelim As Object
         Dim PCnt As Double
-        Dim lon As Double
-        Dim lat As Double
+        Dim clon As Double
+        Dim clat As Double
         Dim lon1 As Double
         Dim lat1 As Double
         Dim dLon As Double
@@ -307,24 +306,24 @@ Partial Public Class Common
                         lon1 = sa(1)
                         dLat = (lat1 * Math.PI / 180)
                         dLon = (lon1 * Math.PI / 180)
-                        lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                        lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                        clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                        clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                         'tuning process for the incrimental radius change to spread the cities out,
                         'otherwise cities end up stacked on each other, creating a single city for multiples
-                        lat += 6371
-                        lon += 6371
+                        clat += 6371
+                        clon += 6371
 
                         'here is where the above explained radius increments happens, note this is only useful for clustered cities
                         For C As Integer = 0 To atCities.Count - 1
                             If L2 = atCities(C).GetKey() Or (lat1 = atCities(C).Latitude And lon1 = atCities(C).Longitude) Then
-                                lat += radiusVariation * 0.00001
+                                clat += radiusVariation * 0.00001
                                 radiusVariation += 1
                                 Exit For
                             End If
                         Next
 
-                        atCities.Add(New City(L2, CDbl(sa(0)), CDbl(sa(1)), New Point2(lon, lat)))
+                        atCities.Add(New City(L2, CDbl(sa(0)), CDbl(sa(1)), New Point2(clon, clat)))
                     End If
                 Else
 
@@ -333,18 +332,18 @@ Partial Public Class Common
 
                     dLat = (lat1 * Math.PI / 180)
                     dLon = (lon1 * Math.PI / 180)
-                    lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                    lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                    clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                    clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                     'tuning process for the incrimental radius change to spread the cities out,
                     'otherwise cities end up stacked on each other, creating a single city for multiples
-                    lat += 6371
-                    lon += 6371
+                    clat += 6371
+                    clon += 6371
 
                     'here is where the above explained radius increments happens, note this is only useful for clustered cities
                     For C As Integer = 0 To atCities.Count - 1
                         If L2 = atCities(C).GetKey() Then
-                            lat += radiusVariation * 0.00001
+                            clat += radiusVariation * 0.00001
                             radiusVariation += 1
                             Exit For
                         End If
@@ -354,7 +353,7 @@ Partial Public Class Common
                     ' pipe.
                     L2 = L2.Replace("|", ",")
 
-                    atCities.Add(New City(L2, CDbl(LatObj), CDbl(Lng), New Point2(lon, lat)))
+                    atCities.Add(New City(L2, CDbl(LatObj), CDbl(Lng), New Point2(clon, clat)))
                 End If
             Next
 
@@ -424,8 +423,8 @@ Partial Public Class Common
         Dim rtnString As String
         Dim rmDelim As Object
         Dim PCnt As Double
-        Dim lon As Double
-        Dim lat As Double
+        Dim clon As Double
+        Dim clat As Double
         Dim lon1 As Double
         Dim lat1 As Double
         Dim dLon As Double
@@ -485,24 +484,24 @@ Partial Public Class Common
                         lon1 = sa(1)
                         dLat = (lat1 * Math.PI / 180)
                         dLon = (lon1 * Math.PI / 180)
-                        lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                        lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                        clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                        clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                         'tuning process for the incrimental radius change to spread the cities out,
                         'otherwise cities end up stacked on each other, creating a single city for multiples
-                        lat += 6371
-                        lon += 6371
+                        clat += 6371
+                        clon += 6371
 
                         'here is where the above explained radius increments happens, note this is only useful for clustered cities
                         For C As Integer = 0 To atCities.Count - 1
                             If L2 = atCities(C).GetKey() Or (lat1 = atCities(C).Latitude And lon1 = atCities(C).Longitude) Then
-                                lat += radiusVariation * 0.00001
+                                clat += radiusVariation * 0.00001
                                 radiusVariation += 1
                                 Exit For
                             End If
                         Next
 
-                        atCities.Add(New City(L2, sa(0), sa(1), New Point2(lon, lat)))
+                        atCities.Add(New City(L2, sa(0), sa(1), New Point2(clon, clat)))
                     End If
                 Else
 
@@ -511,24 +510,24 @@ Partial Public Class Common
 
                     dLat = (lat1 * Math.PI / 180)
                     dLon = (lon1 * Math.PI / 180)
-                    lat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
-                    lon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
+                    clat = 6371 * Math.Cos(dLat) * Math.Cos(dLon)
+                    clon = 6371 * Math.Cos(dLat) * Math.Sin(dLon)
 
                     'tuning process for the incrimental radius change to spread the cities out,
                     'otherwise cities end up stacked on each other, creating a single city for multiples
-                    lat += 6371
-                    lon += 6371
+                    clat += 6371
+                    clon += 6371
 
                     'here is where the above explained radius increments happens, note this is only useful for clustered cities
                     For C As Integer = 0 To atCities.Count - 1
                         If L2 = atCities(C).GetKey() Then
-                            lat += radiusVariation * 0.00001
+                            clat += radiusVariation * 0.00001
                             radiusVariation += 1
                             Exit For
                         End If
                     Next
 
-                    atCities.Add(New City(L2, LatObj, Lng, New Point2(lon, lat)))
+                    atCities.Add(New City(L2, LatObj, Lng, New Point2(clon, clat)))
                 End If
             Next
 
