@@ -34,18 +34,14 @@ Public Class RouteSettings
             _FeedName = value
         End Set
     End Property
-    ''' <summary>
-    ''' This handles btnOK, not Button1. Button1, the speed Reset, is handled by Button1_Click_1.
-    ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         GetData()
     End Sub
 
     ''' <summary>
-    ''' This handles btnCancel, not Button2. Button2, the road-type Reset, is handled by
-    ''' Button2_Click_1. Nothing is written to UDF on this path.
+    ''' Nothing is written to UDF on this path.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ActiveForm.Close()
     End Sub
 
@@ -441,7 +437,7 @@ Public Class RouteSettings
         Label12.Text = cmbFuel.Text
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         On Error Resume Next
         ' These match the designer defaults. All stay within each box's minimum of 5.
         numInterstateHighway.Value = 65
@@ -451,7 +447,7 @@ Public Class RouteSettings
         numStreets.Value = 20
     End Sub
 
-    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         On Error Resume Next
         ' A 50 is the middle of the 0..100 scale and is stored as 0.5.
         SliderILA.Value = 50

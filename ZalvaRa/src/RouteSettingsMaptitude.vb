@@ -52,10 +52,7 @@ Public Class RouteSettingsMaptitude
 
 #Region "Class Methods"
 
-    ''' <summary>
-    ''' Handles btnOK despite its name. The Reset All button is handled by Button1_Click_1.
-    ''' </summary>
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) _
+    Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs) _
         Handles btnOK.Click
 
         Try
@@ -239,7 +236,7 @@ Public Class RouteSettingsMaptitude
     ''' <summary>
     ''' Handles btnCancel. Nothing is written to UDF on this path.
     ''' </summary>
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         Form.ActiveForm.Close()
     End Sub
 
@@ -398,7 +395,7 @@ Public Class RouteSettingsMaptitude
         Me.Label12.Text = Me.cmbFuel.Text
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         On Error Resume Next
 
@@ -411,7 +408,7 @@ Public Class RouteSettingsMaptitude
 
     End Sub
 
-    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         On Error Resume Next
         ' 50 is the designer default for these road-type bars.
         Me.SliderILA.Value = 50
@@ -669,7 +666,7 @@ Public Class RouteSettingsMaptitude
 
     End Sub
 
-    Private Sub chkFixedEndPoint_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkLoop.CheckedChanged
+    Private Sub chkLoop_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkLoop.CheckedChanged
 
     End Sub
 
