@@ -144,7 +144,7 @@ Partial Public Class AddinModule
             If Not UDF.IsRegistered Then
 
                 ' CShort throws OverflowException for values outside the Short range; the outer
-                ' Catch then swallows it and skips the rest of Startup.
+                ' Catch then reports it and skips the rest of Startup.
                 sDaysRemaining = CShort(Me.Licensing.GetTrialDays)
                 ' A negative count is clamped, so -3 days gives 0 and disables the Here, Maptitude
                 ' and Google services. Registered users skip this block and their availability is
@@ -231,7 +231,7 @@ Partial Public Class AddinModule
             UserSession.IsGoogleInDemo = Licensing.IsGoogleInDemo()
             SetCensus2020Features()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Add-in startup", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
