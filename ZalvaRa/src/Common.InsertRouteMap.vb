@@ -56,6 +56,7 @@ Partial Public Class Common
                 .Clear()
                 For Each objWpoints In WPoints
                     If TypeOf objWpoints Is Excel.Range Then
+                        objWpoints = RangeValues(objWpoints)
                         MSize = UBound(objWpoints)
                         iArr = 0
                         While iArr <= MSize
@@ -117,12 +118,6 @@ Partial Public Class Common
                             End If
                             iArr = iArr + 1
                         End While
-                        ' Verify enough addresses
-                        If iCnt < 3 Then
-                            AdrsVar = MsgBox("You must have at least two valid addresses.", _
-                                vbInformation, "Insert Route Map")
-                            GoTo EndMacro
-                        End If
                     Else
                         If Not ChkWpoint(objWpoints) Then objWpoints = ""
                         If Len(objWpoints) < 5 Then objWpoints = FormatZip(objWpoints)
@@ -167,6 +162,12 @@ Partial Public Class Common
                         iCnt += 1
                     End If
                 Next
+                ' Verify enough addresses
+                If iCnt < 3 Then
+                    AdrsVar = MsgBox("You must have at least two valid addresses.", _
+                        vbInformation, "Insert Route Map")
+                    GoTo EndMacro
+                End If
                 'Load Driver Profile
                 If UDF.MPSet = 1 Or UDF.objDrvProf Is Nothing Then
                     If UDF.objDrvProf Is Nothing Then UDF.objDrvProf = objMap.Activeroute.DriverProfile()
@@ -259,6 +260,7 @@ Partial Public Class Common
             objBMP = Clipboard.GetData(DataFormats.Bitmap)
             If objBMP Is Nothing Then objBMP = Clipboard.GetData(GetType(System.Drawing.Bitmap).FullName)
             objBMP.Save(strTempFile, System.Drawing.Imaging.ImageFormat.Bmp)
+            objBMP.Dispose()
 
             ' The route is cleared after copying so the cached MapPoint instance starts empty next
             ' time.
@@ -279,6 +281,7 @@ EndMacro:
             ' settings are reapplied every time.
             UDF.objDrvProf = Nothing
         Catch ex As Exception
+            UDF.objDrvProf = Nothing
             ' VB error 429 means the COM object could not be created, which is taken here to mean
             ' MapPoint is missing.
             If Err().Number = 429 Then
@@ -287,6 +290,17 @@ EndMacro:
                 MsgBox("Error: " & Err().Description)
             End If
         End Try
+        Return shpReturn
+    End Function
+
+    Private Shared Function RangeValues(ByVal rng As Excel.Range) As Object()
+        Dim vals(rng.Count - 1) As Object
+        Dim i As Integer = 0
+        For Each cell As Excel.Range In rng.Cells
+            vals(i) = CStr(cell.Value)
+            i += 1
+        Next
+        Return vals
     End Function
 
 #End Region
