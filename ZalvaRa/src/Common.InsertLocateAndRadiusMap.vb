@@ -121,6 +121,7 @@ Partial Public Class Common
             bitmap1 = Clipboard.GetData(DataFormats.Bitmap)
             If bitmap1 Is Nothing Then bitmap1 = Clipboard.GetData(GetType(System.Drawing.Bitmap).FullName)
             bitmap1.Save(Pinnedit, System.Drawing.Imaging.ImageFormat.Bmp)
+            bitmap1.Dispose()
 
             ' The pushpin is removed only after the image has been captured, so the picture still
             ' shows it.
@@ -204,6 +205,7 @@ Cleanup:
                 Dim bitmap1 As System.Drawing.Bitmap
                 bitmap1 = Clipboard.GetData(DataFormats.Bitmap)
                 bitmap1.Save(Pinnedit, System.Drawing.Imaging.ImageFormat.Bmp)
+                bitmap1.Dispose()
 
                 ' The map is new, so the first shape is the circle added above.
                 objMap.Shapes.Item(1).Delete()
