@@ -1,4 +1,5 @@
 Imports System.Drawing.Imaging
+Imports System.Globalization
 Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports System.Security.Cryptography
@@ -197,7 +198,7 @@ Partial Public Class Common
                 For Each U In WPoints
                     If TypeOf (U) Is Excel.Range Then
                         For Each V In U
-                            UserWayPoints.Add(V.value.ToString().Trim())
+                            If V.value IsNot Nothing Then UserWayPoints.Add(V.value.ToString().Trim())
                         Next
                     Else
                         UserWayPoints.Add(U.ToString.Trim())
@@ -239,7 +240,7 @@ Partial Public Class Common
 
                             ' When several rows match, only the first row's coordinates are used.
                             If zipDt.Columns.Count = 2 And zipDt.Rows.Count <> 0 Then
-                                ModifiedWayPoints.Add(New Tuple(Of String, String)(pt, zipDt.Rows(0)(0) & "," & zipDt.Rows(0)(1)))
+                                ModifiedWayPoints.Add(New Tuple(Of String, String)(pt, Convert.ToString(zipDt.Rows(0)(0), CultureInfo.InvariantCulture) & "," & Convert.ToString(zipDt.Rows(0)(1), CultureInfo.InvariantCulture)))
                             Else
                                 strErrorMessage = "Address " & indexOfUserEnteredValue & " is ambiguous or invalid"
                                 strErrorMessage &= " (" & pt & ")"
@@ -278,8 +279,8 @@ Partial Public Class Common
                 ' throws, and the function then returns Nothing.
                 Dim Latlng As String() = pt.Item2.Split(",")
 
-                Dim rLat = Latlng(0) * Math.PI / 180
-                Dim rLon = Latlng(1) * Math.PI / 180
+                Dim rLat = Double.Parse(Latlng(0), CultureInfo.InvariantCulture) * Math.PI / 180
+                Dim rLon = Double.Parse(Latlng(1), CultureInfo.InvariantCulture) * Math.PI / 180
 
                 ' Converts to Cartesian on a sphere of radius 6371 km and drops the third axis.
                 ' Adding 6371 moves both values from -6371..6371 into 0..12742. At lat 0, lon 0
@@ -302,7 +303,7 @@ Partial Public Class Common
                     End If
                 Next
 
-                cities.Add(New City(pt.Item1, CDbl(Latlng(0)), CDbl(Latlng(1)), New Point2(clon, clat)))
+                cities.Add(New City(pt.Item1, Double.Parse(Latlng(0), CultureInfo.InvariantCulture), Double.Parse(Latlng(1), CultureInfo.InvariantCulture), New Point2(clon, clat)))
 
             Next
 
