@@ -210,10 +210,10 @@ Partial Public Class Common
                                     arC.Add(New Location("Address" & for_pntcnt & " is ambiguous or invalid"))
                                 End If
                             End If
+                            ' This sits inside the blank test, so empty cells in a range do
+                            ' not add to the count.
+                            for_pntcnt = for_pntcnt + 1
                         End If
-                        ' This sits outside the blank test, so empty cells in a range still
-                        ' add to the count.
-                        for_pntcnt = for_pntcnt + 1
                     Next
                 End If
             Next
@@ -387,6 +387,8 @@ Public Class RegistryHelper
 
         End If
 
+        rk.Close()
+
     End Sub
 
     ''' <summary>
@@ -419,6 +421,8 @@ Public Class RegistryHelper
                 rk.SetValue("UseUndoAndRedoFeature", "False", RegistryValueKind.String)
 
             End If
+
+            rk.Close()
 
 
         Catch ex As Exception
@@ -480,6 +484,7 @@ Public Class RegistryHelper
                 rk = Registry.CurrentUser.CreateSubKey(JALRARENStreamerKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
             rk.SetValue(RegKey, RegValue)
+            rk.Close()
 
         Catch ex As Exception
             ret = False
@@ -503,6 +508,7 @@ Public Class RegistryHelper
                 rk = Registry.CurrentUser.CreateSubKey(JALRARENStreamerKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
             ret = CStr(rk.GetValue(RegKey, ""))
+            rk.Close()
 
         Catch ex As Exception
             ' "Error" is a literal return value, so callers cannot tell it apart from a stored
@@ -531,6 +537,7 @@ Public Class RegistryHelper
                 rk = Registry.CurrentUser.CreateSubKey(JALRARENStreamerKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
             ret = CStr(rk.GetValue(RegKey, "")) 'get stored value without decimal marks
+            rk.Close()
             'create expression with intl decimal marks
             If decimalMark = "," Then
                 ret = Replace(ret, ".", ",")
