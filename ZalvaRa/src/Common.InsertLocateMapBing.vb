@@ -181,6 +181,9 @@ Partial Public Class Common
 
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Insert Location Map Bing")
+        Finally
+            If tmpbmp IsNot Nothing Then tmpbmp.Dispose()
         End Try
     End Function
 
@@ -405,7 +408,10 @@ Partial Public Class Common
             System.Windows.Forms.Application.DoEvents()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Insert Location Map Bing")
             Exit Function
+        Finally
+            If tmpbmp IsNot Nothing Then tmpbmp.Dispose()
         End Try
 
     End Function
