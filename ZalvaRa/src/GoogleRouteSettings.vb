@@ -192,8 +192,9 @@ Public Class GoogleRouteSettings
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Dim myApiKey As New GoogleApiKey
-            myApiKey.ShowDialog()
+            Using myApiKey As New GoogleApiKey
+                myApiKey.ShowDialog()
+            End Using
 
             ' The key dialog may close without a key being set. The check button is only shown
             ' once a key exists and is never hidden again here.
@@ -233,8 +234,9 @@ Public Class GoogleRouteSettings
             If StringExtensions.IsNullOrEmpty(udf.GoogleApiKey) Then
                 MsgBox("Please first set your Google Api Please note when optimizing routes is turned on, you may incur additional charges from Google.", MsgBoxStyle.Exclamation, "Additional Google Charges")
             Else
-                Dim myGoogleServiceCheck As New GoogleServiceCheck
-                myGoogleServiceCheck.ShowDialog()
+                Using myGoogleServiceCheck As New GoogleServiceCheck
+                    myGoogleServiceCheck.ShowDialog()
+                End Using
             End If
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.GoogleServiceCheck: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
