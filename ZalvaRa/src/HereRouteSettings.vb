@@ -123,7 +123,7 @@ Public Class HereRouteSettings
             Me.chkRouteOptimize.Text = "Optimize Routes (3 or More Stops)"
         End If
 
-        If UDF.HereValidateWP = 1 Then
+        If UDF.HereValidateWP = 1 OrElse UDF.RouteOptimizeHere = 1 Then
             Me.chkValidateWayPoints.Checked = True
         Else
             Me.chkValidateWayPoints.Checked = False
