@@ -92,6 +92,12 @@ Public Class InsertJALRARENDistance
                 strOutFunction = "=JALRARENDistance(" & strQuote1 & txtZipCode1.Text & strQuote1 & "," & strQuote2 & txtZipCode2.Text & strQuote2 & "," & Chr(34) & "NM" & Chr(34) & ")"
             End If
 
+            If strOutFunction = "" Then
+                MsgBox("You must choose a distance unit in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
+                cmbDistanceIn.Focus()
+                Exit Sub
+            End If
+
             _objApp.ActiveCell.Value = strOutFunction
 
             Close()
