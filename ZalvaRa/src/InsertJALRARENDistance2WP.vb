@@ -161,8 +161,8 @@ Public Class InsertJALRARENDistance2WP
             If TestAddress(txtLatitude2.Text) Then lat2Quote = ""
             If TestAddress(txtLongitude2.Text) Then long2Quote = ""
 
-            ' If the combo text matches none of the three items, result stays empty and the active
-            ' cell gets an empty string.
+            ' If the combo text matches none of the three items, result stays empty and the user
+            ' is asked to choose a unit.
             If cmbDistanceIn.Text = "distance in miles" Then
                 ' Miles passes no unit argument. The other branches append "KM" or "NM", and the
                 ' doubled quotes become single quotes in the formula.
@@ -175,6 +175,12 @@ Public Class InsertJALRARENDistance2WP
                         result = "=" + "JALRARENDistance2WP(" & lat1Quote & txtLatitude1.Text & lat1Quote & "," & long1Quote & txtLongitude1.Text & long1Quote & "," & lat2Quote & txtLatitude2.Text & lat2Quote & "," & long2Quote & txtLongitude2.Text & long2Quote & ",""NM"")"
                     End If
                 End If
+            End If
+
+            If result = "" Then
+                MsgBox("You must select a unit of distance to continue.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Missing Required Data")
+                cmbDistanceIn.Focus()
+                Exit Sub
             End If
 
             ' A string beginning with "=" is taken by Excel as a formula, not as literal text.
