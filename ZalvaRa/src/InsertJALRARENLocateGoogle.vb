@@ -214,7 +214,7 @@ Public Class InsertJALRARENLocateGoogle
             'Hand off to Location Map Module (As Long as arg1 = 13)
 
             If arg1 = 13 Then
-                If TestAddress(arg2) Then
+                If Option1.Checked AndAlso TestAddress(arg2) Then
                     Dim rng As Excel.Range
                     rng = _objApp.Range(arg2)
                     ' One cell gives a location map of that cell's text. Several cells give a
