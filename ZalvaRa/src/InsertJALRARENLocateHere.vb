@@ -189,7 +189,7 @@ Public Class InsertJALRARENLocateHere
             ' A single cell is read for its text and mapped, and an empty cell inserts nothing. A
             ' multi-cell range becomes one routing map.
             If LocationType = 13 Then
-                If TestAddress(InsertAddress) = True Then
+                If Option1.Checked = True AndAlso TestAddress(InsertAddress) = True Then
                     Dim oRange As Excel.Range
                     oRange = _objApp.Range(InsertAddress)
                     If oRange.Count = 1 Then
