@@ -203,8 +203,8 @@ Public Class InsertJALRARENRouteHere
                                 End If
                         End Select
 
-                        Select Case TravelType
-                            Case 2
+                        Select Case cmbTravelType.Text
+                            Case "Transit"
                                 If vCount > 2 Then
                                     MsgBox("Please use 2 waypoints or less when in Transit mode.", vbExclamation, "WayPoint Maximum Reached")
                                     GoTo Leave
