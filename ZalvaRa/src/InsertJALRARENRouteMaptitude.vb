@@ -489,8 +489,9 @@ Public Class InsertJALRARENRouteMaptitude
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
-            Dim settingsForm As New RouteSettingsMaptitude()
-            settingsForm.ShowDialog()
+            Using settingsForm As New RouteSettingsMaptitude()
+                settingsForm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.RouteSettingsMaptitude: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
