@@ -426,7 +426,7 @@ Public Class InsertJALRARENZip4
 		End If
 
 		If RegistryHelper.GetValue("JALRARENZip4Text") = "" Then
-			RegistryHelper.SetValue("JALRARENZip4Text ", "1")
+			RegistryHelper.SetValue("JALRARENZip4Text", "1")
 			CheckBox2.Checked = True
 		Else
 			If RegistryHelper.GetValue("JALRARENZip4Text") = "1" Then
