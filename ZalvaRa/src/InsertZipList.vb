@@ -275,7 +275,7 @@ Public Class InsertZipList
 				If maxnum > 65000 Or cmbResultOut.Text = "Text Report" Then
                     ' Above 65000 rows, or for a text report, plain values are written cell by
                     ' cell instead of an array formula.
-                    For i As Long = 0 To maxnum - 1
+                    For i As Long = 0 To Math.Min(maxnum, dt.Rows.Count) - 1
                         ' The leading apostrophe makes Excel store the code as text. Leading zeros
                         ' such as 01234 then survive, and postal codes with letters stay as typed.
                         _objApp.ActiveSheet.Cells(mystartingrow + i, mystartingcolumn) = "'" & dt.Rows(i).Item(0).ToString 'ZIP code
