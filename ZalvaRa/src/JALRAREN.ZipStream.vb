@@ -57,6 +57,7 @@ Partial Public Class Common
                 L2 = Trim(wp)
                 If Not ChkWpoint(L2) Then L2 = ""
 
+                GoodLatLng = False
                 If L2 <> "" Then
                     'length check
                     If Len(L2) < 5 Then
@@ -65,7 +66,6 @@ Partial Public Class Common
                         L2 = FormatZip(L2)
                     End If
 
-                    GoodLatLng = False
                     ' A stop written as "lat|lon", with both parts numeric and within ±90 and
                     ' ±180, is used as is. Anything else, including out-of-range numbers, goes to
                     ' the geocoder as text.
@@ -264,13 +264,13 @@ Partial Public Class Common
                 End If
                 If Not ChkWpoint(L2) Then L2 = ""
 
+                GoodLatLng = False
                 If L2 <> "" Then
                     'length check
                     If Len(L2) < 5 Then
                         L2 = FormatZip(L2)
                     End If
 
-                    GoodLatLng = False
                     rmDelim = InStr(1, L2, "|")
                     If rmDelim > 0 Then
                         LatObj = Trim(Left(L2, rmDelim - 1))
