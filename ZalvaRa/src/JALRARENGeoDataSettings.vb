@@ -141,7 +141,7 @@ Public Class JALRARENGeoDataSettings
 
                                 Else
 
-                                    MsgBox(err, vbExclamation, "JALRARENGeoData API Key")
+                                    MsgBox("JALRARENGeoData key has been saved!", vbInformation, "JALRARENGeoData API Key")
 
                                 End If
 
