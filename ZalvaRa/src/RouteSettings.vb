@@ -583,6 +583,7 @@ Public Class RouteSettings
     End Sub
 
     Private Sub txtHighway_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHighway.LostFocus
+        On Error Resume Next
         If txtHighway.Text = "" Then txtHighway.Text = UDF.HighwayMPG
         If txtHighway.Text > 200 Then txtHighway.Text = 200
         txtHighway.Text = Math.Round(CDbl(txtHighway.Text), 0).ToString()
@@ -605,6 +606,7 @@ Public Class RouteSettings
     End Sub
 
     Private Sub txtTankCapacity_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTankCapacity.LostFocus
+        On Error Resume Next
         If txtTankCapacity.Text = "" Then txtTankCapacity.Text = UDF.TankCapacity
         ' Tank capacity is clamped to 1000 and then rounded to a whole number.
         If txtTankCapacity.Text > 1000 Then txtTankCapacity.Text = 1000
