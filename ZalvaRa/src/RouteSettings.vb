@@ -74,7 +74,7 @@ Public Class RouteSettings
                 MsgBox("You must enter a numeric City MPG in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtCity.Focus()
                 Exit Sub
-            ElseIf txtCity.Text < 0 Then
+            ElseIf txtCity.Text <= 0 Then
                 MsgBox("You must enter a numeric City MPG > 0 in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtCity.Focus()
                 Exit Sub
@@ -88,7 +88,7 @@ Public Class RouteSettings
                 MsgBox("You must enter a numeric Highway MPG in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtHighway.Focus()
                 Exit Sub
-            ElseIf txtHighway.Text < 0 Then
+            ElseIf txtHighway.Text <= 0 Then
                 MsgBox("You must enter a numeric Highway MPG > 0 in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtHighway.Focus()
                 Exit Sub
@@ -103,7 +103,7 @@ Public Class RouteSettings
                 MsgBox("You must enter a numeric tank capacity in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtTankCapacity.Focus()
                 Exit Sub
-            ElseIf txtTankCapacity.Text < 0 Then
+            ElseIf txtTankCapacity.Text <= 0 Then
                 MsgBox("You must enter a numeric tank capacity > 0 in order to continue.", MsgBoxStyle.Exclamation, "Missing Required Data")
                 txtTankCapacity.Focus()
                 Exit Sub

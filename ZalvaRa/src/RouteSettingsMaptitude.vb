@@ -67,7 +67,7 @@ Public Class RouteSettingsMaptitude
                 MsgBox("You must enter a numeric City MPG in order to continue.", vbExclamation, "Missing Required Data")
                 Me.txtCity.Focus()
                 Exit Sub
-            ElseIf CDbl(txtCity.Text) < 0 Then
+            ElseIf CDbl(txtCity.Text) <= 0 Then
                 MsgBox("You must enter a numeric City MPG > 0 in order to continue.", vbExclamation, "Missing Required Data")
                 Me.txtCity.Focus()
                 Exit Sub
@@ -79,21 +79,21 @@ Public Class RouteSettingsMaptitude
                 MsgBox("You must enter a numeric Highway MPG in order to continue.", vbExclamation, "Missing Required Data")
                 Me.txtHighway.Focus()
                 Exit Sub
-            ElseIf CDbl(txtHighway.Text) < 0 Then
+            ElseIf CDbl(txtHighway.Text) <= 0 Then
                 MsgBox("You must enter a numeric Highway MPG > 0 in order to continue.", vbExclamation, "Missing Required Data")
                 Me.txtHighway.Focus()
                 Exit Sub
             ElseIf txtTankCapacity.Text = "" Then
                 MsgBox("You must enter the tank capacity in order to continue.", vbExclamation, "Missing Required Data")
-                Me.txtHighway.Focus()
+                Me.txtTankCapacity.Focus()
                 Exit Sub
             ElseIf Not IsNumeric(txtTankCapacity.Text) Then
                 MsgBox("You must enter a numeric tank capacity in order to continue.", vbExclamation, "Missing Required Data")
-                Me.txtHighway.Focus()
+                Me.txtTankCapacity.Focus()
                 Exit Sub
-            ElseIf CDbl(txtTankCapacity.Text) < 0 Then
+            ElseIf CDbl(txtTankCapacity.Text) <= 0 Then
                 MsgBox("You must enter a numeric tank capacity > 0 in order to continue.", vbExclamation, "Missing Required Data")
-                Me.txtHighway.Focus()
+                Me.txtTankCapacity.Focus()
                 Exit Sub
             ElseIf txtFuel.Text = "" Then
                 MsgBox("You must enter the Fuel Cost in order to continue.", vbExclamation, "Missing Required Data")
@@ -153,6 +153,8 @@ Public Class RouteSettingsMaptitude
                 UDF.CityMPGMaptitude = CDbl(txtCity.Text)
 
                 UDF.HighwayMPGMaptitude = CDbl(txtHighway.Text)
+
+                UDF.TankCapacityMaptitude = CDbl(txtTankCapacity.Text)
 
                 ' Stored 1-based to match the load. With nothing selected, SelectedIndex is -1 and
                 ' this stores 0.
@@ -586,6 +588,8 @@ Public Class RouteSettingsMaptitude
 
     Private Sub txtHighway_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHighway.LostFocus
 
+        On Error Resume Next
+
         If txtHighway.Text = "" Then txtHighway.Text = UDF.HighwayMPG
         If CDbl(txtHighway.Text) > 200 Then txtHighway.Text = 200
         txtHighway.Text = System.Math.Round(CDbl(txtHighway.Text), 0).ToString
@@ -613,6 +617,8 @@ Public Class RouteSettingsMaptitude
     End Sub
 
     Private Sub txtTankCapacity_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTankCapacity.LostFocus
+
+        On Error Resume Next
 
         If txtTankCapacity.Text = "" Then txtTankCapacity.Text = UDF.TankCapacity
         ' Tank capacity is capped at 1000, not 200 like the other boxes.
