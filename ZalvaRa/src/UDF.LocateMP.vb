@@ -328,10 +328,10 @@ LocFound:
                 End If
             End If
             If Found = True Then
-                ' For DataType 4 to 7, benVal stays the object collection, which the
-                ' Item(1).Location lines below expect. For 1 to 3 and 8 and above, it is
+                ' For DataType 4 to 7 and above 10, benVal stays the object collection, which the
+                ' Item(1).Location lines below expect. For 1 to 3 and 8 to 10, it is
                 ' replaced by the Location itself.
-                If DataType = 1 Or DataType = 2 Or DataType = 3 Or DataType >= 8 Then
+                If DataType = 1 Or DataType = 2 Or DataType = 3 Or (DataType >= 8 And DataType <= 10) Then
                     benVal = benVal.Item(1).Location
                     Common.CalcPos(ActiveMap, benVal, benX, benY)
                 End If
