@@ -188,7 +188,7 @@ Partial Public Class UDF
                         'New Reverse Geocode Function used
                         x = Replace(x, ",", ".")
                         y = Replace(y, ",", ".")
-                        locationMaptitude = UserSession.Maptitude.GetLocationByCoordinatesRev(CDbl(x), CDbl(y), blnEncoded)
+                        locationMaptitude = UserSession.Maptitude.GetLocationByCoordinatesRev(Double.Parse(CStr(x), CultureInfo.InvariantCulture), Double.Parse(CStr(y), CultureInfo.InvariantCulture), blnEncoded)
                     Case 2
                         'Multiple cell address content
                         locationMaptitude = UserSession.Maptitude.GetLocationByAddress(_address, _city, _state, _zip, blnEncoded, Ambiguous)
@@ -382,11 +382,12 @@ Partial Public Class UDF
                 ' This runs only on branches that assigned the result instead of returning early.
                 System.Windows.Forms.Application.DoEvents()
             Catch ex As Exception
-                ' Any other exception is swallowed, and the function returns whatever was assigned
-                ' before the failure. Exceptions raised before the Try reach Excel as they are.
+                ' Any other exception's message is returned to the cell. Exceptions raised before
+                ' the Try reach Excel as they are.
                 If ex.Message.Contains("???") Then
                     Return "Maptitude is not running. Please Check."
                 End If
+                Return ex.Message
             End Try
         End If
     End Function
