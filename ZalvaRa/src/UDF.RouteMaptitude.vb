@@ -120,13 +120,8 @@ Partial Public Class UDF
                             ReDim Preserve LocsArr(0, UBound(LocsArr, 2) + 999)
                         End If
 
-                        ' The trimmed cell text is stored before ChkWpoint can blank it, so a
-                        ' rejected cell still takes a slot here.
-                        LocsArr(0, LocCount) = WPstr
-                        LocCount += 1
-
-                        ' Rejected waypoints are skipped as blanks, but reco is still incremented
-                        ' at nxtWPCell.
+                        ' Rejected waypoints are skipped as blanks, and reco is not incremented
+                        ' for them.
                         If Not ChkWpoint(WPstr) Then
                             WPstr = ""
                         End If
@@ -135,12 +130,19 @@ Partial Public Class UDF
                             GoTo nxtWPCell
                         End If
 
+                        ' The trimmed cell text is stored after ChkWpoint, so only an accepted
+                        ' cell takes a slot here.
+                        LocsArr(0, LocCount) = WPstr
+                        LocCount += 1
+
                         ' Short values are treated as ZIP codes only when MTVersion_Val is 0. The
-                        ' formatted value replaces WPCell, so the IsValidZip check and the
-                        ' postal-code lookup read it instead of the cell.
+                        ' formatted value, or otherwise the trimmed text, replaces WPCell, so the
+                        ' IsValidZip check and the postal-code lookup read it instead of the cell.
                         If Len(WPstr) <= 5 And MTVersion_Val = 0 Then
 
                             WPCell = FormatZip(WPstr)
+                        Else
+                            WPCell = WPstr
                         End If
 
                         ' See if this address is in lat/long format
@@ -202,16 +204,16 @@ Partial Public Class UDF
                                 allLocations.Add(New Location($"Address{CStr(reco)} is ambiguous or invalid"))
                             End If
                         End If
-nxtWPCell:
                         reco += 1
+nxtWPCell:
 
                     Next WPCell
                 Else
 
                     ' Single values are checked and ZIP-formatted before being stored, unlike
-                    ' range cells, which are stored first.
+                    ' range cells, which are stored before ZIP formatting.
                     If Not ChkWpoint(WP) Then
-                        WP = ""
+                        Continue For
                     End If
 
                     If Len(WP) <= 5 And MTVersion_Val = 0 Then
@@ -284,7 +286,7 @@ nxtWPCell:
 
             Next WP
 
-            ' reco counts every waypoint visited, including skipped blanks.
+            ' reco counts the accepted waypoints; skipped blanks are not counted.
             If reco < 2 Then
                 Return "You must have at least two valid addresses."
             End If
@@ -373,6 +375,9 @@ nxtWPCell:
 
             ' For a loop, the first waypoint's text is appended so the return leg has a label.
             If LoopMaptitude = 1 Then
+                If LocCount > UBound(LocsArr, 2) Then
+                    ReDim Preserve LocsArr(0, UBound(LocsArr, 2) + 999)
+                End If
                 LocsArr(0, LocCount) = LocsArr(0, 0)
                 LocCount += 1
             End If

@@ -89,20 +89,20 @@ Partial Public Class UDF
                         ' An empty cell's value is Nothing, and VB's Trim turns it into an
                         ' empty string.
                         wpt = Trim(cWpt.value)
-                        ' Points starts with 1000 slots and grows by 999 whenever it is full,
-                        ' so after index 999 the upper bound becomes 1998.
-                        If wpIter > UBound(Points, 2) Then ReDim Preserve Points(0, UBound(Points, 2) + 999)
-                        ' Points stores the trimmed cell text before ChkWpoint and FormatZip
-                        ' run. Every cell gets a slot, so stop labels can be looked up by
-                        ' position later.
-                        Points(0, wpIter) = wpt
-                        wpIter += 1
-
                         ' A rejected waypoint becomes an empty string. It is skipped for
-                        ' lookup but still keeps its slot in Points and its count in WayPoint.
+                        ' lookup and takes no slot in Points and no count in WayPoint.
                         If Not Common.ChkWpoint(wpt) Then wpt = ""
 
                         If Not wpt = "" Then
+                            ' Points starts with 1000 slots and grows by 999 whenever it is full,
+                            ' so after index 999 the upper bound becomes 1998.
+                            If wpIter > UBound(Points, 2) Then ReDim Preserve Points(0, UBound(Points, 2) + 999)
+                            ' Points stores the trimmed cell text before FormatZip runs. Only
+                            ' accepted cells get a slot, so stop labels can be looked up by
+                            ' position later.
+                            Points(0, wpIter) = wpt
+                            wpIter += 1
+
                             ' Values of five characters or fewer go through FormatZip only
                             ' when MTVersion_Val is 0.
                             If Len(wpt) <= 5 And MTVersion_Val = 0 Then
@@ -176,14 +176,12 @@ Partial Public Class UDF
                                     LocList.Add(New JALRAREN.Data.Entities.ZipStream.Maptitude.Location("Address" & WayPoint & " is ambiguous or invalid"))
                                 End If
                             End If
+                            WayPoint += 1
                         End If
-                        ' WayPoint advances for every cell visited, including blank or
-                        ' rejected ones, so it counts cells rather than located stops.
-                        WayPoint += 1
                     Next
                 Else 'Data passed without ranges
                     ' This handles a single value passed directly rather than a cell range.
-                    If Not Common.ChkWpoint(CStr(cRange)) Then cRange = ""
+                    If Not Common.ChkWpoint(CStr(cRange)) Then Continue For
 
                     If Len(cRange) <= 5 And MTVersion_Val = 0 Then
                         cRange = Common.FormatZip(CStr(cRange))
@@ -340,6 +338,7 @@ Partial Public Class UDF
             ' When looping, the first waypoint's text is appended to Points so the return stop
             ' has a label. LocList is not changed here.
             If LoopMaptitude = 1 Then
+                If wpIter > UBound(Points, 2) Then ReDim Preserve Points(0, UBound(Points, 2) + 999)
                 Points(0, wpIter) = Points(0, 0)
                 wpIter += 1
             End If
