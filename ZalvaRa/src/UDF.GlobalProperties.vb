@@ -553,7 +553,7 @@ Partial Public Class UDF
         Get
             If _FuelStartMaptitude = -1 Then
                 If RegistryHelper.GetValue("FuelStartMaptitude") = "" Then RegistryHelper.SetValue("FuelStartMaptitude", 1.0)
-                _FuelStartMaptitude = RegistryHelper.GetValue("FuelStartMaptitude")
+                _FuelStartMaptitude = RegistryHelper.GetValueIntl("FuelStartMaptitude")
             End If
             Return _FuelStartMaptitude
         End Get

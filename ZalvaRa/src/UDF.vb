@@ -610,10 +610,8 @@ Partial Public Class UDF
         'gets Fuel Start setting
         Get
             If _FuelStart = -1 Then
-                ' Unlike the other fuel and cost doubles, this one is read with GetValue, so CDbl
-                ' parses it in the current culture.
                 If RegistryHelper.GetValue("FuelStart") = "" Then RegistryHelper.SetValue("FuelStart", CStr(1.0))
-                _FuelStart = CDbl(RegistryHelper.GetValue("FuelStart"))
+                _FuelStart = CDbl(RegistryHelper.GetValueIntl("FuelStart"))
             End If
             Return _FuelStart
         End Get
