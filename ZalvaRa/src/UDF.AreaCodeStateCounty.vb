@@ -71,8 +71,8 @@ Partial Public Class UDF
 
                     ' This drops the trailing "|", so rows "A" and "B" give "A|B|" and then "A|B".
                     ' At least one row exists here, so the string is never empty.
-                    OZip.City = City.Trim.Substring(0, City.Length - 1)
-                    OZip.CityAliasName = CityAliasName.Trim.Substring(0, CityAliasName.Length - 1)
+                    OZip.City = City.Trim.Substring(0, City.Trim.Length - 1)
+                    OZip.CityAliasName = CityAliasName.Trim.Substring(0, CityAliasName.Trim.Length - 1)
                 Else
 
                     OZip.City = dt.Rows(0)(5).ToString
@@ -81,7 +81,7 @@ Partial Public Class UDF
                         CityAliasName &= dr.Item(6).ToString & "|"
                     Next
 
-                    OZip.CityAliasName = CityAliasName.Trim.Substring(0, CityAliasName.Length - 1)
+                    OZip.CityAliasName = CityAliasName.Trim.Substring(0, CityAliasName.Trim.Length - 1)
                 End If
 
                 ' Collection.Remove throws when the key is absent. The error is ignored so that
@@ -289,8 +289,8 @@ Partial Public Class UDF
             End If
         Catch ex As Exception
 
-            ' Every exception, whatever its cause, is reported as this message.
-            Return "Field Name Not Found"
+            ' The exception text itself becomes the cell value.
+            Return ex.Message
 
         Finally
 
