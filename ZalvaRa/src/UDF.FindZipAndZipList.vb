@@ -103,7 +103,7 @@ Partial Public Class UDF
                 JALRARENFindZip = "Zip Code for " + City + "," + State + " Not Found"
             End If
         Catch ex As Exception
-            JALRARENFindZip = "Field Name Not Found"
+            JALRARENFindZip = ex.Message()
         End Try
 
     End Function
