@@ -129,6 +129,7 @@ Partial Public Class UDF
                 Return "ZipCode Not Found"
             End If
         Catch ex As Exception
+            Throw
         End Try
         Return res
     End Function
