@@ -120,7 +120,7 @@ Partial Public Class UDF
 					' matches none of the three Premium tiers.
 					JALRARENValue = "N/A"
 				Catch ex As Exception
-					JALRARENValue = "Field Name Not Found"
+					JALRARENValue = ex.Message
 				Finally
 				End Try
 
@@ -199,7 +199,7 @@ Partial Public Class UDF
 
 				JALRARENValue = "N/A"
 			Catch ex As Exception
-				JALRARENValue = "Field Name Not Found"
+				JALRARENValue = ex.Message
 			Finally
 			End Try
 		End If
@@ -275,7 +275,7 @@ Partial Public Class UDF
 
 				JALRARENValue = "N/A"
 			Catch ex As Exception
-				JALRARENValue = "Field Name Not Found"
+				JALRARENValue = ex.Message
 			Finally
 			End Try
 		End If
@@ -350,7 +350,7 @@ Partial Public Class UDF
 
 				JALRARENValue = "N/A"
 			Catch ex As Exception
-				JALRARENValue = "Field Name Not Found"
+				JALRARENValue = ex.Message
 			Finally
 			End Try
 		End If
@@ -427,7 +427,7 @@ Partial Public Class UDF
 
 				JALRARENValue = "N/A"
 			Catch ex As Exception
-				JALRARENValue = "Field Name Not Found"
+				JALRARENValue = ex.Message
 			Finally
 			End Try
 		End If
@@ -504,7 +504,7 @@ Partial Public Class UDF
 
 				JALRARENValue = "N/A"
 			Catch ex As Exception
-				JALRARENValue = "Field Name Not Found"
+				JALRARENValue = ex.Message
 			Finally
 			End Try
 		End If

@@ -69,8 +69,8 @@ Partial Public Class UDF
                 Return "N/A"
             End If
 
-        Catch Exception As Exception
-            Return "Field Name Not Found"
+        Catch ex As Exception
+            Return ex.Message
         Finally
         End Try
     End Function
@@ -282,8 +282,8 @@ Partial Public Class UDF
             Else
                 Return "N/A"
             End If
-        Catch Exception As Exception
-            Return "Field Name Not Found"
+        Catch ex As Exception
+            Return ex.Message
         Finally
         End Try
     End Function
@@ -345,8 +345,8 @@ Partial Public Class UDF
             Else
                 Return "N/A"
             End If
-        Catch Exception As Exception
-            Return "Field Name Not Found"
+        Catch ex As Exception
+            Return ex.Message
         Finally
         End Try
     End Function
@@ -418,8 +418,8 @@ Partial Public Class UDF
             Else
                 Return "N/A"
             End If
-        Catch Exception As Exception
-            Return "Field Name Not Found"
+        Catch ex As Exception
+            Return ex.Message
         Finally
         End Try
     End Function
