@@ -73,7 +73,7 @@ Public Class ZipStreamDialog
 
         Try
             ' The Finally restores the cursor even when loading fails, and the failure itself is
-            ' swallowed.
+            ' reported to the user.
             Cursor = Cursors.WaitCursor
 
             ddlDataFeeds.Items.Clear()
@@ -114,6 +114,7 @@ Public Class ZipStreamDialog
             End If
 
         Catch ex As Exception
+            MessageBox.Show("The data feeds could not be loaded. " & ex.Message, "Data Feeds", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
         Finally
 
@@ -469,6 +470,10 @@ Public Class ZipStreamDialog
 
         'Return true if all validations pass
         If ValidateAddField() = False Then Exit Sub
+        If Me.lstbSelectedFields.Items.Count + Me.lstbAvailableFields.Items.Count > 100 Then
+            MessageBox.Show("A maximum of 100 fields can be selected.  Your selection would add too many fields.  Please remove the necessary fields from your selection and try again.", "Field Limit Reached", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
 
         'Add item to the list
         For i As Integer = 0 To lstbAvailableFields.Items.Count - 1
@@ -599,9 +604,10 @@ Public Class ZipStreamDialog
 
     Private Sub Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Settings.Click
 
-        Dim objSettings As New Settings
+        Using objSettings As New Settings
 
-        objSettings.ShowDialog()
+            objSettings.ShowDialog()
+        End Using
 
     End Sub
 
@@ -634,7 +640,7 @@ Public Class ZipStreamDialog
             excelVersion = Replace(excelVersion, ".", ",")
         End If
 
-        Cancelled = False
+        Cancelled = True
 
         Dim maxRow As Long
         Dim maxColumn As Long
@@ -807,7 +813,8 @@ Public Class ZipStreamDialog
 
             If UserSession.IndexList = UserSession.IndexType.Columns Then
 
-                firstDataFieldLocationRow = lastIndexLocationRow
+                firstDataFieldLocationRow = firstIndexLocationRow
+                lastDataFieldLocationRow = lastIndexLocationRow
 
                 ' The data block starts in the column right of the index and takes one column per
                 ' selected field. Example: index in column C (3) with 5 fields fills D through H,
@@ -832,9 +839,9 @@ Public Class ZipStreamDialog
                         GoTo Exit_Label
                     End If
 
-                    Dim row_count As Integer = firstIndexLocationColumn + 1
+                    Dim row_count As Integer = firstIndexLocationRow
                     For i = firstDataFieldLocationColumn To lastDataFieldLocationColumn
-                        For j = row_count To firstDataFieldLocationRow
+                        For j = row_count To lastDataFieldLocationRow
                             If .Cells(j, i).Value Is Nothing = False Then
                                 lastDataFieldLocationColumn = lastDataFieldLocationColumn + (j - firstDataFieldLocationColumn) + 1 'reset the last column
                                 firstDataFieldLocationColumn = j + 1 'reset the first column
@@ -857,7 +864,7 @@ Public Class ZipStreamDialog
 
                 lastDataFieldLocationRow = firstIndexLocationRow + lastDataFieldLocationRow
 
-                If lastDataFieldLocationRow > maxRow + 1 Then
+                If lastDataFieldLocationRow > maxRow Then
                     MessageBox.Show("There is no room to place the data below the index list.  Please move the index list and try again.", "Alert", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Me.Hide()
                     GoTo Exit_Label
@@ -870,7 +877,7 @@ Public Class ZipStreamDialog
                         GoTo Exit_Label
                     End If
 
-                    Dim column_count As Integer = firstIndexLocationRow + 1
+                    Dim column_count As Integer = firstIndexLocationColumn
                     For i = firstDataFieldLocationRow To lastDataFieldLocationRow
                         For j = column_count To lastDataFieldLocationColumn
                             If .Cells(i, j).Value Is Nothing = False Then
@@ -916,6 +923,7 @@ Public Class ZipStreamDialog
 
             ' Hide rather than Close, so that after ShowDialog returns the caller can still read
             ' Cancelled, SelectedDataFeed and the lists from this instance.
+            Cancelled = False
             Me.Hide()
 
         End With
