@@ -53,8 +53,9 @@ Public Class AppSettings
 
     Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click
         'ZalvaRa settings form
-        Dim frm As New Settings
-        frm.ShowDialog()
+        Using frm As New Settings
+            frm.ShowDialog()
+        End Using
 
     End Sub
 
@@ -63,8 +64,9 @@ Public Class AppSettings
     ''' Excel application on.
     ''' </summary>
     Private Sub cmdSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSettings.Click
-        Dim frm As New RouteSettings(_addin, _objApp)
-        frm.ShowDialog()
+        Using frm As New RouteSettings(_addin, _objApp)
+            frm.ShowDialog()
+        End Using
 
     End Sub
 
@@ -94,8 +96,9 @@ Public Class AppSettings
     ''' </summary>
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Try
-            Dim frm As New BingRouteSettings()
-            frm.ShowDialog()
+            Using frm As New BingRouteSettings()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.AppSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
@@ -103,14 +106,16 @@ Public Class AppSettings
     End Sub
 
     Private Sub btnDiagnostics_Click(sender As Object, e As EventArgs) Handles btnDiagnostics.Click
-        Dim frm As New Diagnostics()
-        frm.ShowDialog()
+        Using frm As New Diagnostics()
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub btnJALRARENGeoDataSettings_Click(sender As Object, e As EventArgs) Handles btnJALRARENGeoDataSettings.Click
         Try
-            Dim frm As New JALRARENGeoDataSettings()
-            frm.ShowDialog()
+            Using frm As New JALRARENGeoDataSettings()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.AppSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
@@ -119,8 +124,9 @@ Public Class AppSettings
 
     Private Sub cmdMaptitude_Click(sender As Object, e As EventArgs) Handles cmdMaptitude.Click
         Try
-            Dim frm As New RouteSettingsMaptitude()
-            frm.ShowDialog()
+            Using frm As New RouteSettingsMaptitude()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.AppSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
@@ -129,8 +135,9 @@ Public Class AppSettings
 
     Private Sub btnHereApiSettings_Click(sender As Object, e As EventArgs) Handles btnHereApiSettings.Click
         Try
-            Dim frm As New HereRouteSettings()
-            frm.ShowDialog()
+            Using frm As New HereRouteSettings()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.AppSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
@@ -139,8 +146,9 @@ Public Class AppSettings
 
     Private Sub btnGoogleApiSettings_Click(sender As Object, e As EventArgs) Handles btnGoogleApiSettings.Click
         Try
-            Dim frm As New GoogleRouteSettings()
-            frm.ShowDialog()
+            Using frm As New GoogleRouteSettings()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.AppSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally

@@ -232,8 +232,9 @@ Public Class BingRouteSettings
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Dim frmBK As New BingKey
-            frmBK.ShowDialog()
+            Using frmBK As New BingKey
+                frmBK.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.BingRouteSettings: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

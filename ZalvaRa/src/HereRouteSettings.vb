@@ -210,8 +210,9 @@ Public Class HereRouteSettings
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
-            Dim keyForm As New HereApiKey
-            keyForm.ShowDialog()
+            Using keyForm As New HereApiKey
+                keyForm.ShowDialog()
+            End Using
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("ZalvaRa.HereRouteSettings: " + ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -534,8 +534,9 @@ Public Class InsertJALRARENLocateGoogle
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Dim gSettings As New GoogleRouteSettings()
-            gSettings.ShowDialog()
+            Using gSettings As New GoogleRouteSettings()
+                gSettings.ShowDialog()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.InsertJALRARENLocateGoogle: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)

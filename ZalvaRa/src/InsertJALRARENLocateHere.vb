@@ -486,8 +486,9 @@ Public Class InsertJALRARENLocateHere
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Try
-            Dim Route As New HereRouteSettings
-            Route.ShowDialog()
+            Using Route As New HereRouteSettings
+                Route.ShowDialog()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.InsertJALRARENLocateHere: " & ex.Message, "Unable To Complete Request",

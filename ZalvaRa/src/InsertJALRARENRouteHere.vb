@@ -570,9 +570,10 @@ ErrHnd:
         Try
 
 
-            Dim frm As New HereRouteSettings
+            Using frm As New HereRouteSettings
 
-            frm.ShowDialog()
+                frm.ShowDialog()
+            End Using
 
         Catch ex As Exception
 

@@ -358,8 +358,9 @@ Public Class InsertJALRARENRouteMP
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
 
-            Dim settings As New RouteSettings(_addin, Nothing)
-            settings.ShowDialog()
+            Using settings As New RouteSettings(_addin, Nothing)
+                settings.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show("ZalvaRa.RouteSettings: " + ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

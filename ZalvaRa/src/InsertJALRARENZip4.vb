@@ -455,8 +455,9 @@ Public Class InsertJALRARENZip4
 	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 		Try
 			' Launch the datafeed settings form
-			Dim frm As New JALRARENGeoDataSettings
-			frm.ShowDialog()
+			Using frm As New JALRARENGeoDataSettings
+				frm.ShowDialog()
+			End Using
 
 		Catch ex As Exception
 			MessageBox.Show("ZalvaRa.InsertJALRARENZip4: " & ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
