@@ -35,6 +35,16 @@ Public Class DataTests
             Assert.Equal("Beverly Hills", Session.Sheet.Range("AA200").Text)
             Assert.Equal("ZipCode Not Found", Session.Sheet.Range("AA201").Text)
             Assert.Equal("Not Available in Demo", Session.Sheet.Range("AB201").Text)
+            ' A value already in the data area stops the request, and nothing is written over it;
+            ' a value above the list's rows doesn't.
+            Session.Enter("AT300", "90210")
+            Session.Enter("AU300", "kept")
+            RunMainDialog("AT300", "City")
+            Assert.Equal("kept", Session.Sheet.Range("AU300").Text)
+            Assert.Equal("", Session.Sheet.Range("AV300").Text)
+            Session.Enter("AT310", "90210")
+            RunMainDialog("AT310", "City")
+            Assert.Equal("Beverly Hills", Session.Sheet.Range("AU310").Text)
         End Using
     End Sub
 

@@ -167,23 +167,36 @@ Public Class MapTests
         Dim minutes = CDbl(Session.Enter("B233", "=JALRARENRouteMaptitude(0,2,A231:A233)"))
         Assert.Equal(minutes / 60, CDbl(Session.Enter("B234", "=JALRARENRouteMaptitude(0,3,A231:A233)")), 6)
         Assert.Equal(distance, CDbl(Session.Enter("B235", "=JALRARENRouteMaptitudeWrapper(0,0,A231:A233)")), 6)
+        ' A blank cell between the stops is skipped, and each stop keeps its own label.
+        Session.Enter("A241", "06830")
+        Session.Enter("A243", "06901")
+        Session.Enter("A244", "10001")
+        Session.Sheet.Range("E231:E233").FormulaArray = "=JALRARENRouteMaptitude(0,5,A231:A233)"
+        Session.Sheet.Range("E241:E243").FormulaArray = "=JALRARENRouteMaptitude(0,5,A241:A244)"
+        Session.Sheet.Range("F241:F243").FormulaArray = "=JALRARENRouteMaptitudeWrapper(0,5,A241:A244)"
+        Assert.Equal(Column("E231:E233"), Column("E241:E243"))
+        Assert.Equal(Column("E231:E233"), Column("F241:F243"))
     End Sub
 
     <Fact>
     Public Sub MaptitudeSettingsChangeTheRouteCost()
         Const Cost As String = "=JALRARENRouteMaptitude(0,8,""06830"",""06901"",""10001"")"
         Dim saved = UDF.CostFuelMaptitude
+        Dim savedTank = UDF.TankCapacityMaptitude
         Dim before = CDbl(Session.Enter("C231", Cost))
         Try
             Using settings As New RouteSettingsMaptitude()
                 settings.Show()
                 settings.optFuel.Checked = True
                 settings.txtFuel.Text = CStr(saved * 2)
+                settings.txtTankCapacity.Text = CStr(savedTank + 5)
                 settings.btnOK.PerformClick()
             End Using
             Assert.Equal(before * 2, CDbl(Session.Enter("C232", Cost)), 6)
+            Assert.Equal(savedTank + 5, UDF.TankCapacityMaptitude)
         Finally
             UDF.CostFuelMaptitude = saved
+            UDF.TankCapacityMaptitude = savedTank
         End Try
     End Sub
 
