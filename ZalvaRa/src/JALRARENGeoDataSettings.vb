@@ -137,13 +137,9 @@ Public Class JALRARENGeoDataSettings
 
                                     End If
 
-                                    MsgBox("JALRARENGeoData key has been saved!", vbInformation, "JALRARENGeoData API Key")
-
-                                Else
-
-                                    MsgBox("JALRARENGeoData key has been saved!", vbInformation, "JALRARENGeoData API Key")
-
                                 End If
+
+                                MsgBox("JALRARENGeoData key has been saved!", vbInformation, "JALRARENGeoData API Key")
 
                             Catch ex As Exception
 
