@@ -277,11 +277,7 @@ EndMacro:
             ' Marking the map saved keeps MapPoint from asking to save it.
             objMap.Saved = True
             objMap = Nothing
-            ' Clearing the cached profile makes the load condition true on the next call, so the
-            ' settings are reapplied every time.
-            UDF.objDrvProf = Nothing
         Catch ex As Exception
-            UDF.objDrvProf = Nothing
             ' VB error 429 means the COM object could not be created, which is taken here to mean
             ' MapPoint is missing.
             If Err().Number = 429 Then
@@ -289,6 +285,10 @@ EndMacro:
             Else
                 MsgBox("Error: " & Err().Description)
             End If
+        Finally
+            ' Clearing the cached profile makes the load condition true on the next call, so the
+            ' settings are reapplied every time, also after a failed call.
+            UDF.objDrvProf = Nothing
         End Try
         Return shpReturn
     End Function
