@@ -208,7 +208,7 @@ Increase_Row_End_Value:
                             ' Row 0 only occurs when headings are requested for an index in row 1.
                             ' It is skipped here because Cells needs a row of 1 or more.
                             If lTmpHeadingRow <> 0 Then
-                                If objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingRow, lTmpHeadingCol).Value <> Nothing Then
+                                If objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingRow, lTmpHeadingCol).Value Is Nothing = False Then
                                     ' When a non-empty cell turns up at column c, the block moves
                                     ' to start at c + 1 and keeps its width. For example, a block
                                     ' in D:F (4 to 6) with a value in E (5) becomes F:H (6 to 8).
@@ -244,7 +244,7 @@ Increase_Col_End_Value:
                     For lTmpHeadingRow = lDFLRowStart To lDFLRowEnd
                         For lTmpHeadingCol = lDFLColStart To lDFLColEnd
                             If lTmpHeadingCol <> 0 Then
-                                If objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingRow, lTmpHeadingCol).Value <> Nothing Then
+                                If objExcel.Workbooks(wbName).Worksheets(wsName).Cells(lTmpHeadingRow, lTmpHeadingCol).Value Is Nothing = False Then
                                     ' This is the same shift as for column lists, but downward.
                                     ' For example, rows 6 to 8 with a value in row 7 become rows 8
                                     ' to 10, and the block is rescanned from the top.

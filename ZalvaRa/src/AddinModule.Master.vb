@@ -255,7 +255,7 @@ Partial Public Class AddinModule
                                 End If
 
 
-                                If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value <> Nothing Then
+                                If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value Is Nothing = False Then
                                     blockLastCol = blockLastCol + (startFieldCol - blockFirstCol) + 1
                                     blockFirstCol = startFieldCol + 1
 
@@ -293,7 +293,7 @@ MyLoop1:
                                     Continue For
                                 End If
 
-                                If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value <> Nothing Then
+                                If CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(startFieldRow, startFieldCol).Value Is Nothing = False Then
                                     blockLastRow = blockLastRow + (startFieldRow - blockFirstRow) + 1
                                     blockFirstRow = startFieldRow + 1
 

@@ -35,6 +35,12 @@ Public Class DataTests
             Assert.Equal("Beverly Hills", Session.Sheet.Range("AA200").Text)
             Assert.Equal("ZipCode Not Found", Session.Sheet.Range("AA201").Text)
             Assert.Equal("Not Available in Demo", Session.Sheet.Range("AB201").Text)
+            ' A zero where a heading would go is data too: the block moves past it.
+            Session.Enter("AX301", "90210")
+            Session.Enter("AY300", "0")
+            RunMainDialog("AX301", "City")
+            Assert.Equal("0", Session.Sheet.Range("AY300").Text)
+            Assert.Equal("City", Session.Sheet.Range("AZ300").Text)
             ' A value already in the data area stops the request, and nothing is written over it;
             ' a value above the list's rows doesn't.
             Session.Enter("AT300", "90210")
@@ -61,6 +67,13 @@ Public Class DataTests
             Assert.Equal("Austin", Session.Sheet.Range("AF210").Text)
             Assert.Equal("Pacific Palisades", Session.Sheet.Range("AF211").Text)
             Assert.Equal("22986", Session.Sheet.Range("AH211").Text)
+            ' A zero beside the list is data too: the fields move past it.
+            Session.Enter("AE220", "78746")
+            Session.Enter("AF220", "0")
+            Session.Sheet.Range("AE220").Select()
+            WithDialogs(Sub() Assert.True(Session.Addin.ClickControl("rbtnRepeatLastQuery")), Sub(f) Return)
+            Assert.Equal("0", Session.Sheet.Range("AF220").Text)
+            Assert.Equal("Austin", Session.Sheet.Range("AG220").Text)
         End Using
     End Sub
 
