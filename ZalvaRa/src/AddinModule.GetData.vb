@@ -570,6 +570,7 @@ Merged_Cells_Cleared:
         Catch ex As Exception
             ' Any failure ends the whole step and shows the message with the method name in front.
             MessageBox.Show("ZalvaRa.GetData: " + ex.Message, "Unable To Complete Request", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            objExcel.ScreenUpdating = True
 
         End Try
 

@@ -626,13 +626,16 @@ HeadingCheckDone:
             MessageBox.Show(ex.Message, "Application Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             ' Returns the user to the sheet and start cell, and turns alerts and screen updating
-            ' back on so Excel is not left frozen after a failure.
+            ' back on so Excel is not left frozen after a failure. A failure before the start cell
+            ' was found leaves its row at 0, and no cell is selected then.
             CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Activate()
 
-            With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(firstFieldStartRow, firstFieldStartCol)
-                .Select()
+            If firstFieldStartRow > 0 Then
+                With CType(ExcelApp.Workbooks(ActiveW), Excel._Workbook).Worksheets(sheetName).Cells(firstFieldStartRow, firstFieldStartCol)
+                    .Select()
 
-            End With
+                End With
+            End If
             ExcelApp.DisplayAlerts = True
             ExcelApp.ScreenUpdating = True
         End Try
