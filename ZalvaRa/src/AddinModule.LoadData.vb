@@ -83,7 +83,7 @@ Partial Public Class AddinModule
 						selectColumns = selectColumns & attribarray(i) & ","
 					End If
 				Next
-				selectColumns = Left(selectColumns, Len(selectColumns) - 1)
+				If selectColumns <> "" Then selectColumns = Left(selectColumns, Len(selectColumns) - 1)
 
 				SelectedFeedTable = UserSession.ActiveDataFeed.FeedName
 				'If the SelectedFeedTable = JALRARENZipCode we need to recheck this.
