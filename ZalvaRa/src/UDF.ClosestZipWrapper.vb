@@ -105,14 +105,14 @@ Partial Public Class UDF
                             End If
                         Else
                             If IsNumeric(CurrentValue) Then
-                                ' A new nearest value pushes the old nearest down one slot. If the
-                                ' old nearest ties with SecondValue, nothing shifts.
+                                ' A new nearest value pushes the old nearest down one slot, even
+                                ' when it ties with SecondValue, which then moves to third.
                                 If CurrentValue < FirstValue Then
                                     If SecondValue Is Nothing Then
                                         SecondValue = FirstValue
                                         SecondAddress = FirstAddress
                                     Else
-                                        If FirstValue < SecondValue Then
+                                        If FirstValue <= SecondValue Then
                                             If ThirdValue Is Nothing Then
                                                 ThirdValue = SecondValue
                                                 ThirdAddress = SecondAddress
@@ -174,7 +174,7 @@ Partial Public Class UDF
                                     SecondValue = FirstValue
                                     SecondAddress = FirstAddress
                                 Else
-                                    If FirstValue < SecondValue Then
+                                    If FirstValue <= SecondValue Then
                                         If ThirdValue Is Nothing Then
                                             ThirdValue = SecondValue
                                             ThirdAddress = SecondAddress

@@ -210,9 +210,9 @@ Partial Public Class UDF
 
             Dim CacheKey As String = ""
             ' A cache key exists only for single-argument calls. It combines the target, the
-            ' output code and the range address.
+            ' output code and the range address, or a literal zip's own value.
             If UBound(Zips) = 0 Then
-                CacheKey = TargetZip + "|" + Output.ToString + "|" + Zips(0).Address
+                CacheKey = TargetZip + "|" + Output.ToString + "|" + If(TypeOf Zips(0) Is Excel.Range, Zips(0).Address, CStr(Zips(0)))
             End If
             ' Calls with several arguments are never cached, so in demo mode each one counts
             ' against the limit.
@@ -253,8 +253,8 @@ Partial Public Class UDF
                         JALRARENUnit = "NM"
                 End Select
                 ' The scan keeps the three smallest distances in order, compareObject <= CompObj2
-                ' <= CompObj3, each with its zip. Comparisons are strict, so on a tie the entry
-                ' seen first keeps the better place.
+                ' <= CompObj3, each with its zip. A new entry must beat a place strictly, so on a tie
+                ' the entry seen first keeps the better place.
                 For Each zipItem In Zips
                     If TypeOf zipItem Is Excel.Range Then
                         Dim ZipToCompare As String
@@ -277,7 +277,7 @@ Partial Public Class UDF
                                             CompObjCity2 = CompObjCity1
                                         Else
 
-                                            If compareObject < CompObj2 Then
+                                            If compareObject <= CompObj2 Then
                                                 If CompObj3 Is Nothing Then
                                                     CompObj3 = CompObj2
                                                     CompObjCity3 = CompObjCity2
@@ -348,7 +348,7 @@ Partial Public Class UDF
                                         CompObj2 = compareObject
                                         CompObjCity2 = CompObjCity1
                                     Else
-                                        If compareObject < CompObj2 Then
+                                        If compareObject <= CompObj2 Then
                                             If CompObj3 Is Nothing Then
                                                 CompObj3 = CompObj2
                                                 CompObjCity3 = CompObjCity2

@@ -139,6 +139,15 @@ Public Class ZipFunctionTests
         Assert.Equal("Target Zip Field Can Not Be Blank", Session.Enter("C144", "=JALRARENClosestZip(A144,0,B141:B143)"))
         ' The coordinates it looked up leave the ZIP lookups whole.
         Assert.Equal("Los Angeles", Session.Enter("C145", "=JALRARENZipCode(B143,""City"")"))
+        ' Two equal distances, then a nearer one: the tie moves down to second and third.
+        Session.Enter("B146", "78746")
+        Session.Enter("B147", "78746")
+        Session.Enter("B148", "90012")
+        Assert.Equal("78746", Session.Enter("C146", "=JALRARENClosestZip(A141,8,B146:B148)"))
+        Assert.Equal("78746", Session.Enter("C147", "=JALRARENClosestZip(A141,8,""78746"",""78746"",""90012"")"))
+        Assert.Equal("78746", Session.Enter("C148", "=JALRARENClosestZipWrapper(A141,8,B146:B148)"))
+        Assert.Equal("78746", Session.Enter("C149", "=JALRARENClosestZipWrapper(A141,8,""78746"",""78746"",""90012"")"))
+        Assert.Equal("78746", Session.Enter("C150", "=JALRARENClosestZip(A141,0,""78746"")"))
     End Sub
 
     <Fact>
