@@ -307,10 +307,11 @@ Partial Public Class Common
                 ZipcodeCoordinates = feedManager.ExecuteSql(Query.ToString())
             End If
 
-            ' Only zip codes strictly inside a box of d degrees around the center get a distance
-            ' computed. d is Mileage/30, or Mileage/50 below latitude 49, and never under 0.25.
-            ' For example, 100 miles at latitude 40 gives d = 2, so latitudes 38 to 42 and
-            ' longitudes LocY±2.
+            ' Only zip codes strictly inside a box around the center get a distance computed. d is
+            ' Mileage/30, or Mileage/50 below latitude 49, and never under 0.25 degrees of
+            ' latitude; a degree of longitude is shorter by the cosine of the latitude, so the
+            ' longitude half-width is d divided by it. For example, 100 miles at latitude 40 gives
+            ' d = 2, so latitudes 38 to 42 and longitudes LocY±2.61.
             Dim d As Double = Mileage / 30
             ' LocX is text when it came from the lookup query, and late binding converts it for
             ' these comparisons.
@@ -319,8 +320,8 @@ Partial Public Class Common
             If d < 0.25 Then d = 0.25
             Dim minLat As Double = LocX - d
             Dim maxLat As Double = LocX + d
-            Dim minLng As Double = LocY - d
-            Dim maxLng As Double = LocY + d
+            Dim minLng As Double = LocY - d / Math.Cos(LocX * Math.PI / 180)
+            Dim maxLng As Double = LocY + d / Math.Cos(LocX * Math.PI / 180)
 
             Dim zipsInBox = ZipcodeCoordinates.ToList(Of ZipLatLong)().Where(
                 Function(z) minLat < z.Latitude AndAlso z.Latitude < maxLat AndAlso

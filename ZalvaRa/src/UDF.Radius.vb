@@ -393,9 +393,10 @@ Square:
 
             Dim dTolerance As Double
 
-            ' Tolerance is a half-width in degrees, applied to both latitude and longitude.
-            ' Example: 100 miles at latitude 40 gives 100/50 = 2 degrees each side, and 5 miles
-            ' gives 0.1, which is raised to the 0.25 floor.
+            ' Tolerance is a half-width in degrees of latitude. A degree of longitude is shorter by
+            ' the cosine of the latitude, so the longitude half-width is the tolerance divided by
+            ' it. Example: 100 miles at latitude 40 gives 100/50 = 2 degrees of latitude and 2.61
+            ' of longitude each side, and 5 miles gives 0.1, which is raised to the 0.25 floor.
             dTolerance = Miles / 30
             ' lat1 may still be text from the lookup, so this comparison converts it implicitly.
             If lat1 < 49 Then dTolerance = Miles / 50
@@ -407,8 +408,8 @@ Square:
             Dim zipToFindMinLat As Double = lat1 - dTolerance
             Dim zipToFindMaxLat As Double = lat1 + dTolerance
 
-            Dim zipToFindMinLng As Double = long1 - dTolerance
-            Dim zipToFindMaxLng As Double = long1 + dTolerance
+            Dim zipToFindMinLng As Double = long1 - dTolerance / Math.Cos(lat1 * Math.PI / 180)
+            Dim zipToFindMaxLng As Double = long1 + dTolerance / Math.Cos(lat1 * Math.PI / 180)
 
             ' Only codes inside this latitude/longitude box get an exact distance, so the box must
             ' be at least as wide as the radius for a code to be found.

@@ -104,6 +104,8 @@ Public Class ZipFunctionTests
         Assert.Equal("Demo Limited to 50 mile Radius. No Limit in Registered Version.", Session.Enter("B137", "=JALRARENRadius(A131,51)"))
         Assert.Equal("Demo Limited to 80 KM Radius. No Limit in Registered Version.", Session.Enter("B138", "=JALRARENRadius(A131,81,""KM"")"))
         Assert.Equal("ZipCode Not Found", Session.Enter("B139", "=JALRARENRadius(""99999"",10,"""",1)"))
+        ' At latitude 47.6 a degree of longitude is 46.6 miles: Seattle, 48.9 miles due west, is inside 50.
+        Assert.Equal("|98101,48.9292|", Session.Enter("B140", "=JALRARENRadius(""47.6114|-121.28"",50,"""",1)"))
     End Sub
 
     <Fact>
