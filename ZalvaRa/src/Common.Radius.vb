@@ -106,12 +106,14 @@ Partial Public Class Common
             i = 0
 
             ' Array.Clear sets every cell to Nothing. So a change of DB_Type makes the check below
-            ' reload ZipArray from the new source.
+            ' reload ZipArray from the new source. The cached table shares UDF.DB_Last and is
+            ' dropped too.
             If ZipArray(0, 0) IsNot Nothing Then
                 If DB_Type <> UDF.DB_Last Then
                     Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
                 End If
             End If
+            If DB_Type <> UDF.DB_Last Then ZipcodeCoordinates = Nothing
             UDF.DB_Last = DB_Type
             ' On a first load, distances are computed while ZipArray is filled. Otherwise the
             ' cached rows are scanned.
@@ -281,7 +283,9 @@ Partial Public Class Common
             Dim rowNum As Long = 0
             Dim i As Long = 0
 
+            ' ZipArray shares UDF.DB_Last, so it is emptied on a change of DB_Type too.
             If DB_Type <> UDF.DB_Last Then ZipcodeCoordinates = Nothing
+            If DB_Type <> UDF.DB_Last Then Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
             UDF.DB_Last = DB_Type
 
             If ZipcodeCoordinates Is Nothing Then

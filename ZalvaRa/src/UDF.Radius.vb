@@ -136,6 +136,8 @@ Square:
                 ' check below reloads it.
                 If (DB_Type <> DB_Last) Then Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length) 'Clear the array if changing database type
             End If
+            ' The cached table shares DB_Last, so it is dropped as well.
+            If (DB_Type <> DB_Last) Then ZipcodeCoordinates = Nothing
             DB_Last = DB_Type
             ' An empty first entry means the cache has not been filled; in that case distances are
             ' computed in the same pass that fills it.
@@ -364,8 +366,9 @@ Square:
             iCnt = 0
             jCnt = 0
             ' The cached table belongs to the previous table choice, so it is dropped and reloaded
-            ' below.
+            ' below. ZipArray shares DB_Last and is emptied as well.
             If (DB_Type <> DB_Last) Then ZipcodeCoordinates = Nothing 'Clear the cached table if changing database type
+            If (DB_Type <> DB_Last) Then Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
             DB_Last = DB_Type
 
 

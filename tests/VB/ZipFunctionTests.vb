@@ -119,6 +119,10 @@ Public Class ZipFunctionTests
                                       dialog.cmbTable.SelectedIndex = 0
                                   End Sub)
         Assert.Equal(New Object() {"M5V 3L9", 0.0}, Values("B161:C161"))
+        ' The old function's search for another table choice drops the table cached for Canada alone.
+        Session.Enter("A162", "=JALRARENRadius(""43.6426|-79.3871"",10,"""",1,2)")
+        Session.Enter("A163", "=JALRARENRadiusOld(""90210"",10,"""",1,0)")
+        Assert.Equal("|90210,0|90272,7.4584|90012,9.8165|", Session.Enter("A164", "=JALRARENRadius(""90210"",10,"""",1,0)"))
     End Sub
 
     <Fact>
