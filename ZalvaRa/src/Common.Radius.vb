@@ -406,7 +406,7 @@ Partial Public Class Common
         Msgpos = InStr(1, Direction, "was", CompareMethod.Binary)
         Milepos = InStr(1, Direction, "miles", CompareMethod.Binary)
 
-        If Msgpos = "" Or Milepos = "" Then : GoTo L0 : End If
+        If Msgpos = 0 Or Milepos = 0 Then : GoTo L0 : End If
 
         Dim msg1 As Object
         Dim msg2 As Object

@@ -228,7 +228,7 @@ RunAgain:
                 Else
 
                     If Common.ChkWpoint(EachPt) = False Then
-                        EachPt = ""
+                        Continue For
                     End If
 
                     If Len(EachPt) < 5 And MPVersion_Val = 0 Then

@@ -56,6 +56,10 @@ Public Class MapTests
         Assert.Equal(distance / UDF.InterstateHighway * 60, CDbl(Session.Enter("B202", "=JALRARENRouteMP(0,2,A201:A203)")), 1)
         Session.Sheet.Range("C201:C203").FormulaArray = "=JALRARENRouteMP(0,8,A201:A203)"
         Assert.Equal(New Object() {"Beverly Hills, CA 90210", "Austin, TX 78746", "Greenwich, CT 06830"}, Column("C201:C203"))
+        ' A blank value between the stops is skipped.
+        Assert.Equal(Miles(34.0901, -118.4065, 30.2957, -97.8156), CDbl(Session.Enter("B204", "=JALRARENRouteMP(0,0,""90210"","""",""78746"")")), 3)
+        ' Kilometre directions give a refuel line's miles in km.
+        Assert.Equal("Refuel (last refuel was 160.93 km ago)", Common.DirM2KM("Refuel (last refuel was 100 miles ago)"))
     End Sub
 
     <Fact>
