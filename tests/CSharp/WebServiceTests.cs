@@ -60,6 +60,10 @@ namespace ZalvaRa.CSharp.Tests
             Assert.Equal(339.589, route.ResourceSets[0].Resources[0].TravelDistance, 3);
             Assert.Equal(24450, route.ResourceSets[0].Resources[0].TravelDuration);
             Assert.Equal(2, bing.BingMapsRequestCount());
+
+            // More than 18 pins go in a POST body; the map is there when the call returns.
+            var pins = Enumerable.Repeat("34.0901,-118.4065;66;1", 19);
+            Assert.Equal(350, bing.GetLocationGraphic(ImagerySetType.Road, "", 12, "350,350", false, pins).MapImage.Width);
         }
 
         [Fact]

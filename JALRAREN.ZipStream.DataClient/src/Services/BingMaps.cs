@@ -754,13 +754,14 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 request.Method = "GET";
 
                 // The bitmap is decoded from the response stream, which is closed when the using
-                // block ends.
+                // block ends, so a copy that does not need the stream is returned.
                 HttpWebResponse httpResponse = (HttpWebResponse)request.GetResponse();
                 Response response = new Response();
 
                 using (StreamReader streamReader = new StreamReader(httpResponse.GetResponseStream()))
+                using (Bitmap image = new Bitmap(streamReader.BaseStream))
                 {
-                    response.MapImage = new Bitmap(streamReader.BaseStream);
+                    response.MapImage = new Bitmap(image);
                 }
 
                 return response;
@@ -861,17 +862,13 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         outputStream.Write(bytes, 0, bytes.Length);
                     }
 
-                    // The response is not awaited. The method returns at once, and MapImage stays
-                    // null until this callback runs; exceptions raised inside the callback do not
-                    // reach the caller.
-                    request.BeginGetResponse((IAsyncResult asyncResult) =>
+                    // The response is awaited, so MapImage is set before the method returns. The
+                    // bitmap returned is a copy that does not need the closed response stream.
+                    using (HttpWebResponse httpResponse = (HttpWebResponse)request.GetResponse())
+                    using (Bitmap image = new Bitmap(httpResponse.GetResponseStream()))
                     {
-                        using (HttpWebResponse httpResponse = (HttpWebResponse)request.EndGetResponse(asyncResult))
-                        {
-                            response.MapImage = new Bitmap(httpResponse.GetResponseStream());
-                        }
+                        response.MapImage = new Bitmap(image);
                     }
-                    , null);
                    
                 }
                 else
@@ -905,8 +902,9 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     
 
                     using (StreamReader streamReader = new StreamReader(httpResponse.GetResponseStream()))
+                    using (Bitmap image = new Bitmap(streamReader.BaseStream))
                     {
-                        response.MapImage = new Bitmap(streamReader.BaseStream);
+                        response.MapImage = new Bitmap(image);
                     }
                 }
 

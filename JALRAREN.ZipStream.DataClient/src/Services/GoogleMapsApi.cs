@@ -1229,7 +1229,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         {
                             success = true;
                             errorMessage = string.Empty;
-                            response = new Bitmap(streamReader.BaseStream);
+                            // A copy, which does not need the stream closed at the end of
+                            // this block
+                            using (Bitmap image = new Bitmap(streamReader.BaseStream))
+                                response = new Bitmap(image);
                             break;
                         }
                     }

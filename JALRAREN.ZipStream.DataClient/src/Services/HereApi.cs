@@ -1140,8 +1140,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             success = true;
                             errorMessage = string.Empty;
 
-                            // Return the map image
-                            body = new Bitmap(sr.BaseStream);
+                            // Return a copy of the map image, which does not need the stream
+                            // closed at the end of this block
+                            using (Bitmap image = new Bitmap(sr.BaseStream))
+                                body = new Bitmap(image);
 
                             // Exit Loop
                             break;
