@@ -113,6 +113,10 @@ namespace ZalvaRa.CSharp.Tests
             Assert.Equal(13553, route.TravelDuration);
             Assert.Equal(new[] { 42.3576, 41.0262, 40.7506 }, HereApi.DecodePolyline(route.Polyline).Select(c => c.Latitude).Distinct());
             Assert.Equal(2, here.HereDataRequestCount());
+
+            // A place that can't be geocoded ends the route with the geocoder's error.
+            Assert.Null(here.RouteHere(out error, out cached, origin: "Nowhere Land", destination: "Chicago, IL", geocode: true, overrideCache: true));
+            Assert.Equal("Invalid Address or Point", error);
         }
 
         [Fact]

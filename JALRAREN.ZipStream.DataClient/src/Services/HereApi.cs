@@ -423,6 +423,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 {
                     // Geocode Address via HERE API
                     var originQuery = GeoCodeHere(out geoCodeError, out returnedFromCache2, origin);
+                    if (originQuery == null)
+                    {
+                        error = geoCodeError;
+                        return null;
+                    }
                     origin = string.Format("{0},{1}", originQuery.Latitude, originQuery.Longitude);
                 }
                 }
@@ -627,6 +632,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         else
                         {
                             var wpResult = GeoCodeHere(out geoCodeError, out returnedFromCache2, wp);
+                            if (wpResult == null)
+                            {
+                                error = geoCodeError;
+                                return null;
+                            }
                             newwayPoints.Add(string.Format("{0},{1}", wpResult.Latitude, wpResult.Longitude));
                         }
                     }
@@ -809,6 +819,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     bool returnedFromCache2 = false;
 
                     var originQuery = GeoCodeHere(out geoCodeError, out returnedFromCache2, query);
+                    if (originQuery == null)
+                    {
+                        error = geoCodeError;
+                        return null;
+                    }
                     query = string.Format("{0},{1}", originQuery.Latitude, originQuery.Longitude);
                 }
             }
@@ -914,6 +929,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         else
                         {
                             var wpResult = GeoCodeHere(out geoCodeError, out returnedFromCache2, wp);
+                            if (wpResult == null)
+                            {
+                                error = geoCodeError;
+                                return null;
+                            }
                             newwayPoints.Add(string.Format("{0},{1}", wpResult.Latitude, wpResult.Longitude));
                         }
                     }
