@@ -247,6 +247,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     {
                         return true;
                     }
+                    model = JsonConvert.DeserializeObject<ApiKeyValidationResponse>(json);
                 }
 
                 error = model.ErrorMessage;
