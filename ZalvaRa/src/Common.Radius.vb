@@ -284,8 +284,10 @@ Partial Public Class Common
             Dim i As Long = 0
 
             ' ZipArray shares UDF.DB_Last, so it is emptied on a change of DB_Type too.
-            If DB_Type <> UDF.DB_Last Then ZipcodeCoordinates = Nothing
-            If DB_Type <> UDF.DB_Last Then Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
+            If DB_Type <> UDF.DB_Last Then
+                ZipcodeCoordinates = Nothing
+                Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
+            End If
             UDF.DB_Last = DB_Type
 
             If ZipcodeCoordinates Is Nothing Then

@@ -367,8 +367,10 @@ Square:
             jCnt = 0
             ' The cached table belongs to the previous table choice, so it is dropped and reloaded
             ' below. ZipArray shares DB_Last and is emptied as well.
-            If (DB_Type <> DB_Last) Then ZipcodeCoordinates = Nothing 'Clear the cached table if changing database type
-            If (DB_Type <> DB_Last) Then Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
+            If (DB_Type <> DB_Last) Then 'Clear the cached table if changing database type
+                ZipcodeCoordinates = Nothing
+                Array.Clear(ZipArray, ZipArray.GetLowerBound(0), ZipArray.Length)
+            End If
             DB_Last = DB_Type
 
 
