@@ -50,10 +50,10 @@ Partial Public Class UDF
         End Select
         Dim ClosestZip As Object = Nothing
         Dim ClosestZipString As String = ""
-        ' Only a single-argument call gets a cache key: the target, the output code and
-        ' Zips(0).Address joined by "|". Zips(0) must expose Address here.
+        ' Only a single-argument call gets a cache key: the target, the output code and the
+        ' range address, or a literal zip's own value, joined by "|".
         If UBound(Zips) = 0 Then
-            ClosestZipString = TargetZip + "|" + Output.ToString + "|" + Zips(0).Address
+            ClosestZipString = TargetZip + "|" + Output.ToString + "|" + If(TypeOf Zips(0) Is Excel.Range, Zips(0).Address, CStr(Zips(0)))
         End If
         ' Multi-argument calls skip the cache lookup, so every one of them counts toward the demo
         ' limit.

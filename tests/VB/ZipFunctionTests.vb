@@ -154,6 +154,7 @@ Public Class ZipFunctionTests
         Assert.Equal("78746", Session.Enter("C148", "=JALRARENClosestZipWrapper(A141,8,B146:B148)"))
         Assert.Equal("78746", Session.Enter("C149", "=JALRARENClosestZipWrapper(A141,8,""78746"",""78746"",""90012"")"))
         Assert.Equal("78746", Session.Enter("C150", "=JALRARENClosestZip(A141,0,""78746"")"))
+        Assert.Equal("78746", Session.Enter("C151", "=JALRARENClosestZipWrapper(A141,0,""78746"")"))
     End Sub
 
     <Fact>
