@@ -1091,7 +1091,7 @@ Partial Public Class AddinModule
         Me.cellRepeatLastQuery.Enabled = False
         Me.cellRepeatLastQuery.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cellRepeatLastQuery.Temporary = True
-        Me.cellRepeatLastQuery.UpdateCounter = xlEdgeRight
+        Me.cellRepeatLastQuery.UpdateCounter = 10
         '
         'cmbtnZipCode
         '
@@ -1099,7 +1099,7 @@ Partial Public Class AddinModule
         Me.cmbtnZipCode.ControlTag = "f843527a-d71c-471e-83e6-88de5b090cb2"
         Me.cmbtnZipCode.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnZipCode.Temporary = True
-        Me.cmbtnZipCode.UpdateCounter = xlEdgeRight
+        Me.cmbtnZipCode.UpdateCounter = 10
         '
         'cmbtnFindZip
         '
@@ -1155,7 +1155,7 @@ Partial Public Class AddinModule
         Me.cmbtnClosestZip.ControlTag = "e055e926-0e7b-4225-b76a-33efaf975376"
         Me.cmbtnClosestZip.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnClosestZip.Temporary = True
-        Me.cmbtnClosestZip.UpdateCounter = xlEdgeRight
+        Me.cmbtnClosestZip.UpdateCounter = 10
         '
         'cmbtnZipList
         '
