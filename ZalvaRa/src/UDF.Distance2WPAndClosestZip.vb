@@ -42,6 +42,13 @@ Partial Public Class UDF
                 End If
             End If
 
+            If Common.DecimalSeparator = "," Then   'if the local system is set up to use a comma then parse it this way, instead of a decimal
+                Lat1 = Replace(Lat1, ".", ",")
+                Lon1 = Replace(Lon1, ".", ",")
+                Lat2 = Replace(Lat2, ".", ",")
+                Lon2 = Replace(Lon2, ".", ",")
+            End If
+
             ' Lat1In may hold a whole point as "lat|lon". In that case Lon1In is ignored. For
             ' example, "40.7 | -74.0" gives Lat1 40.7 and Lon1 -74.
             Dim Point1 As String = Lat1
@@ -123,13 +130,6 @@ Partial Public Class UDF
             If Lat1 = Lat2 And Lon1 = Lon2 Then
                 JALRARENDistance2WP = 0
                 Return JALRARENDistance2WP
-            End If
-
-            If Common.DecimalSeparator = "," Then   'if the local system is set up to use a comma then parse it this way, instead of a decimal
-                Lat1 = Replace(Lat1, ".", ",")
-                Lon1 = Replace(Lon1, ".", ",")
-                Lat2 = Replace(Lat2, ".", ",")
-                Lon2 = Replace(Lon2, ".", ",")
             End If
 
             ' Spherical law of cosines: the cosine of the central angle between the two points.

@@ -327,7 +327,7 @@ Partial Public Class UDF
                         If HereValidateWP = 1 AndAlso CheckLocateHere(12, wp, "", "", "", "", 1) <> "High" Then wp = ""
                         If wp <> "" Then wp = CheckLocateHere(3, wp, "", "", "", "", 1)
                         If Not wp.Contains("|") Then Return "Address" & (i + 1) & " is ambiguous or invalid in HERE (" & points(i).Item1 & ")"
-                        wp = Replace(wp, "|", ",")
+                        wp = String.Join(",", wp.Split("|"c).Select(Function(v) CDbl(v).ToString(CultureInfo.InvariantCulture)))
                     End If
                     names.Add(points(i).Item1)
                     wps.Add(wp)
@@ -380,7 +380,7 @@ Partial Public Class UDF
                 If points(i).Item2 = points(i).Item1 And (optimized Or GoogleValidateWP = 1) Then
                     Dim wp As String = CheckLocateGoogle(3, points(i).Item1, "", "", "", "", 1)
                     If Not wp.Contains("|") Then Return "Address" & (i + 1) & " is ambiguous or invalid in Google (" & points(i).Item1 & ")"
-                    points(i) = Tuple.Create(points(i).Item1, Replace(wp, "|", ","))
+                    points(i) = Tuple.Create(points(i).Item1, String.Join(",", wp.Split("|"c).Select(Function(v) CDbl(v).ToString(CultureInfo.InvariantCulture))))
                 End If
             Next
             Dim names As List(Of String) = points.Select(Function(p) p.Item1).ToList()

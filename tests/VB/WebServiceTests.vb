@@ -132,6 +132,15 @@ Public Class WebServiceTests
         Dim miles = CDbl(Session.Enter("B1", String.Format(formula, 0)))
         Assert.Equal(2744.6, miles, 1)
         Assert.Equal(miles / 50 * 60, CDbl(Session.Enter("B1", String.Format(formula, 2))), 2)
+
+        ' Under a culture that writes 39,7392 an address located on the way still goes out as "lat,lon".
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(2464.1, CDbl(Session.Enter("B1", String.Format(formula, 0).Replace("A1:A3", "A1,""Denver, CO"",A3"))), 1)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     ''' <summary>The origin and destination went to HERE as via points too, adding empty steps.</summary>

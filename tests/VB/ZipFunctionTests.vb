@@ -171,5 +171,13 @@ Public Class ZipFunctionTests
         Assert.Equal(1979.2303, Math.Round(CDbl(Cell("A151")), 4))
 
         Assert.Equal("You must enter a latitude for WayPoint 1", Session.Enter("A152", "=JALRARENDistance2WP(A153,-118.4065,30.2957,-97.8156)"))
+        ' Under a culture that writes 34,0901, text typed with a dot is read the same.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(1979.2303, Math.Round(CDbl(Session.Enter("A154", "=JALRARENDistance2WP(""34.0901"",""-118.4065"",""30.2957"",""-97.8156"",""KM"")")), 4))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 End Class
