@@ -379,9 +379,12 @@ Partial Public Class Common
 
             fileMapPath = sTempFolder & "ZalvaRaRoute.bmp"
 
-            ' There is no check for Nothing here. A missing image makes the Save call throw, which
-            ' ends in the catch-all message.
+            ' A place HERE can't find gives no image, and its error is shown.
             mStaticMap = UserSession.HereApi.LocationMap(errorMessage, fromCache, location, CStr(UDF.HereMapStyle), UriSize, "JALRARENZipCodePremium", "car", "fast", geocode, False, False)
+            If mStaticMap Is Nothing Then
+                MsgBox("Error: " & errorMessage)
+                Exit Function
+            End If
 
             'Save Bitmap for cross-check
             mStaticMap.Save(fileMapPath, ImageFormat.Bmp)

@@ -159,7 +159,7 @@ Partial Public Class UDF
             Dim reverse As Boolean = LocatePoint(WPoint, City, State, Zip, lat, lon)
             Dim g = If(reverse, UserSession.GoogleMapsApi.GeoCodeGoogleReverse(err, cache, lat, lon),
                        UserSession.GoogleMapsApi.GeoCodeGoogleSingle(err, cache, LocateQuery(WPoint, City, State, Zip, Country)))
-            ' A failed request comes back as an empty answer with no error text.
+            ' A failed request comes back as Nothing with its error, a place not found as ZERO_RESULTS.
             If g Is Nothing OrElse g.Latitude Is Nothing Then
                 Return If(err = "" Or err = "ZERO_RESULTS", "Invalid Location", err)
             End If

@@ -1,7 +1,9 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
+using System.Threading;
 using JALRAREN.Data.Entities.ZipStream.BingMaps.Enums;
 using JALRAREN.ZipStream.DataClient.Services;
 using WebServices;
@@ -94,6 +96,46 @@ namespace ZalvaRa.CSharp.Tests
             // Beverly Hills - Chicago - New York, great-circle miles at 50 mph.
             Assert.Equal(2460.517, route.TravelDistance, 3);
             Assert.Equal("177157", route.TravelDuration);
+
+            // Under a culture that writes 34,0901 the points are read the same.
+            var culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                route = google.GeoRouteGoogleWayPoints(out error, out cached, new[] { "34.0901,-118.4065", "Chicago, IL", "40.7506,-73.9971" }, overrideCache: true);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+            Assert.Equal(2460.517, route.TravelDistance, 3);
+
+            // A zip missing from the local table goes to Google as text.
+            Assert.Null(google.GeoRouteGoogleWayPoints(out error, out cached, new[] { "99999", "Chicago, IL" }, overrideCache: true));
+            Assert.StartsWith("HTTP 404 Not Found", error);
+
+            // A refused key is told apart from a place not found.
+            Assert.Null(new GoogleMapsApi("bad-key", "127.0.0.1").GeoCodeGoogle(out error, out cached, "200 N Spring St", "Los Angeles", "CA", overrideCache: true));
+            Assert.Equal("REQUEST_DENIED", error);
+        }
+
+        [Fact]
+        public void GoogleMapsAreDrawnAtTheAskedSize()
+        {
+            var google = new GoogleMapsApi(Key, "127.0.0.1");
+            var wayPoints = new[] { "34.0901,-118.4065", "Chicago, IL" };
+
+            Assert.Equal(350, google.RoutingMap(out string error, out bool cached, wayPoints, mapSize: "350x350", overrideCache: true).Width);
+            Assert.Equal("", error);
+            google.RoutingMap(out error, out cached, wayPoints, mapSize: "350x350");
+            Assert.True(cached);
+
+            // A route Google can't find ends the map with its status.
+            Assert.Null(google.RoutingMap(out error, out cached, new[] { "Nowhere Land", "Chicago, IL" }));
+            Assert.Equal("NOT_FOUND", error);
+
+            // A suite number ('#') stays in the place asked for.
+            Assert.Equal(350, google.LocationMap(out error, out cached, "9336 Civic Center Dr #2, Beverly Hills", mapSize: "350x350", overrideCache: true).Width);
         }
 
         [Fact]
@@ -117,6 +159,21 @@ namespace ZalvaRa.CSharp.Tests
             // A place that can't be geocoded ends the route with the geocoder's error.
             Assert.Null(here.RouteHere(out error, out cached, origin: "Nowhere Land", destination: "Chicago, IL", geocode: true, overrideCache: true));
             Assert.Equal("Invalid Address or Point", error);
+            Assert.Null(here.RouteHere(out error, out cached, origin: "99999", destination: "Chicago, IL", geocode: true, overrideCache: true));
+            Assert.Equal("Invalid Address or Point", error);
+
+            // Under a culture that writes 25,7663 a geocoded place still joins as "lat,lng".
+            var culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                Assert.NotNull(here.RouteHere(out error, out cached, origin: "3500 Pan American Dr, Miami, FL", destination: "Chicago, IL", geocode: true, overrideCache: true));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+            Assert.Equal("", error);
         }
 
         [Fact]

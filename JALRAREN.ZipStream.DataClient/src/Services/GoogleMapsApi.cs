@@ -3,6 +3,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
     using System;
     using System.Collections.Generic;
     using System.Data;
+    using System.Globalization;
     using System.Drawing;
     using System.IO;
     using System.Linq;
@@ -342,7 +343,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 geoCode = JsonConvert.DeserializeObject<Geocode>(response);
                 if (geoCode.Results.Count == 0)
                 {
-                    error = errorMessage;
+                    error = geoCode.Status;
                     return null;
                 }
 
@@ -379,6 +380,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                 _googleDataRequestCount++;
                 Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(googlePath.ToString(), geoCodeResponse);
+            }
+            else
+            {
+                error = errorMessage;
+                return null;
             }
 
             return geoCodeResponse;
@@ -472,6 +478,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 _googleDataRequestCount++;
                 Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(googlePath.ToString(), geoCodeResponse);
             }
+            else
+            {
+                error = errorMessage;
+                return null;
+            }
 
             return geoCodeResponse;
         }
@@ -520,7 +531,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 geoCode = JsonConvert.DeserializeObject<Geocode>(response);
                 if (geoCode.Results.Count == 0)
                 {
-                    error = errorMessage;
+                    error = geoCode.Status;
                     return null;
                 }
 
@@ -557,6 +568,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                 _googleDataRequestCount++;
                 Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(googlePath.ToString(), geoCodeResponse);
+            }
+            else
+            {
+                error = errorMessage;
+                return null;
             }
 
             return geoCodeResponse;
@@ -707,7 +723,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             {
                 string[] parts = wayPoint.Split(',');
 
-                first.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0]), Longitude = Convert.ToDouble(parts[1]) };
+                first.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0], CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(parts[1], CultureInfo.InvariantCulture) };
             }
             else
             {
@@ -717,7 +733,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                         wayPoint = wayPoint.Prepend("0");
                     DataTable dtResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, wayPoint));
 
-                    first.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString()), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString()) };
+                    if (dtResult.Rows.Count == 0)
+                        first.Address = wayPoint;
+                    else
+                        first.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString(), CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString(), CultureInfo.InvariantCulture) };
 
                 }
                 else
@@ -736,7 +755,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             {
                 string[] parts = lastWayPoint.Split(',');
 
-                last.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0]), Longitude = Convert.ToDouble(parts[1]) };
+                last.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0], CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(parts[1], CultureInfo.InvariantCulture) };
             }
             else
             {
@@ -745,7 +764,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                     if (lastWayPoint.Length == 4)
                         lastWayPoint = lastWayPoint.Prepend("0");
                     DataTable dtResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, lastWayPoint));
-                    last.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString()), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString()) };
+                    if (dtResult.Rows.Count == 0)
+                        last.Address = lastWayPoint;
+                    else
+                        last.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString(), CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString(), CultureInfo.InvariantCulture) };
 
                 }
                 else
@@ -770,7 +792,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 {
                     string[] parts = item.Split(',');
 
-                    routePoints.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0]), Longitude = Convert.ToDouble(parts[1]) };
+                    routePoints.LatLng = new LatLng { Latitude = Convert.ToDouble(parts[0], CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(parts[1], CultureInfo.InvariantCulture) };
                 }
                 else
                 {
@@ -780,7 +802,10 @@ namespace JALRAREN.ZipStream.DataClient.Services
                             item = item.Prepend("0");
                         DataTable dtResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, item));
 
-                        routePoints.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString()), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString()) };
+                        if (dtResult.Rows.Count == 0)
+                            routePoints.Address = item;
+                        else
+                            routePoints.LatLng = new LatLng { Latitude = Convert.ToDouble(dtResult.Rows[0][0].ToString(), CultureInfo.InvariantCulture), Longitude = Convert.ToDouble(dtResult.Rows[0][1].ToString(), CultureInfo.InvariantCulture) };
                     }
                     else
                     {
@@ -895,7 +920,7 @@ namespace JALRAREN.ZipStream.DataClient.Services
             returnedFromCache = false;
 
             StringBuilder googlePath = new StringBuilder(ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap", "ZALVARA_GOOGLE_URL"));
-            googlePath.Append("?center=").Append(query);
+            googlePath.Append("?center=").Append(Uri.EscapeDataString(query));
             googlePath.Append("&size=").Append(mapSize);
             googlePath.Append("&maptype=").Append(mapType);
             googlePath.Append("&key=").Append(_googleApiKey);
@@ -973,7 +998,18 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                 string url = BuildDirectionsUrl(origin, destination, chunk, optimizeWaypoints, _googleApiKey);
                 // Call the API
-                JObject json = JObject.Parse(SendRequest(url, out success, out errorMessage));
+                string directions = SendRequest(url, out success, out errorMessage);
+                if (!success)
+                {
+                    error = errorMessage;
+                    return null;
+                }
+                JObject json = JObject.Parse(directions);
+                if (!json["routes"].HasValues)
+                {
+                    error = (string)json["error_message"] ?? (string)json["status"];
+                    return null;
+                }
                 rawJsonRequests.Add(json);
 
                 string encodedPath = json["routes"][0]["overview_polyline"]["points"].ToString();
@@ -988,7 +1024,18 @@ namespace JALRAREN.ZipStream.DataClient.Services
             string encodedPathCombined = string.Join("|", polylineEncodedPaths);
             try
             {
-                string staticMapUrl = BuildStaticMapUrl(origin, destination, wayPoints, polylineEncodedPaths, _googleApiKey);
+                string staticMapUrl = BuildStaticMapUrl(origin, destination, wayPoints, polylineEncodedPaths, _googleApiKey, mapType, mapSize);
+
+                if (!overrideCache)
+                {
+                    Object getFromCache = Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.GetItem(staticMapUrl);
+
+                    if (getFromCache != null)
+                    {
+                        returnedFromCache = true;
+                        return (Bitmap)getFromCache;
+                    }
+                }
 
                 Bitmap mapResponse = SendMapRequest(staticMapUrl, out success, out errorMessage);
 
@@ -1335,14 +1382,14 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
         }
 
-        private static string BuildStaticMapUrl(string origin, string destination, string[] waypoints, List<string> encodedPathSegments, string googleApiKey)
+        private static string BuildStaticMapUrl(string origin, string destination, string[] waypoints, List<string> encodedPathSegments, string googleApiKey, string mapType, string mapSize)
         {
             string encodedOrigin = Uri.EscapeDataString(origin);
             string encodedDestination = Uri.EscapeDataString(destination);
             string[] encodedWaypoints = Array.ConvertAll(waypoints, Uri.EscapeDataString);
 
-            // Start building the URL with the map's markers for origin and destination
-            string mapUrl = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap?size=600x400&key=", "ZALVARA_GOOGLE_URL") + googleApiKey;
+            // Start building the URL with the map's size, type and markers for origin and destination
+            string mapUrl = ServiceBase.ServiceUrl("https://maps.googleapis.com/maps/api/staticmap?size=", "ZALVARA_GOOGLE_URL") + mapSize + "&maptype=" + mapType + "&key=" + googleApiKey;
             mapUrl += "&markers=color:green|label:S|" + encodedOrigin;
 
             // Add waypoints as markers

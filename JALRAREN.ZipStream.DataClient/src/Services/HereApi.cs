@@ -187,8 +187,8 @@ namespace JALRAREN.ZipStream.DataClient.Services
                 }
 
                 response.BestMatch = hereResponse.Items[0].Address.Label;
-                response.Latitude = hereResponse.Items[0].Position.Lat.ToString();
-                response.Longitude = hereResponse.Items[0].Position.Lng.ToString();
+                response.Latitude = hereResponse.Items[0].Position.Lat.ToString(CultureInfo.InvariantCulture);
+                response.Longitude = hereResponse.Items[0].Position.Lng.ToString(CultureInfo.InvariantCulture);
                 response.Street = string.Format("{0} {1}", hereResponse.Items[0].Address.HouseNumber, hereResponse.Items[0].Address.Street);
                 response.City = hereResponse.Items[0].Address.City;
                 response.State = hereResponse.Items[0].Address.State;
@@ -408,6 +408,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                     // Get Lat Lity from local DB if possible
                     var query = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, origin));
+                    if (query.Rows.Count == 0)
+                    {
+                        error = "Invalid Address or Point";
+                        return null;
+                    }
                     origin = string.Format("{0},{1}", query.Rows[0][0].ToString(), query.Rows[0][1].ToString());
                 }
                 else if (r.IsMatch(origin))
@@ -619,6 +624,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                             // Get Lat Lity from local DB if possible
                             var query = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, wp));
+                            if (query.Rows.Count == 0)
+                            {
+                                error = "Invalid Address or Point";
+                                return null;
+                            }
                             newwayPoints.Add(string.Format("{0},{1}", query.Rows[0][0].ToString(), query.Rows[0][1].ToString()));
                         }
                         else if (r.IsMatch(wp))
@@ -811,6 +821,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                     // Get Lat Lity from local DB if possible
                     var queryResult = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, query));
+                    if (queryResult.Rows.Count == 0)
+                    {
+                        error = "Invalid Address or Point";
+                        return null;
+                    }
                     query = string.Format("{0},{1}", queryResult.Rows[0][0].ToString(), queryResult.Rows[0][1].ToString());
                 }
                 else
@@ -916,6 +931,11 @@ namespace JALRAREN.ZipStream.DataClient.Services
 
                             // Get Lat Lity from local DB if possible
                             var query = feedManager.ExecuteSql(string.Format("SELECT Latitude, Longitude FROM {0} WHERE ZipCode = '{1}'", localDatabase, wp));
+                            if (query.Rows.Count == 0)
+                            {
+                                error = "Invalid Address or Point";
+                                return null;
+                            }
                             newwayPoints.Add(string.Format("{0},{1}", query.Rows[0][0].ToString(), query.Rows[0][1].ToString()));
                         }
                         else if (r.IsMatch(wp))
