@@ -326,8 +326,9 @@ Partial Public Class Common
             If d < 0.25 Then d = 0.25
             Dim minLat As Double = LocX - d
             Dim maxLat As Double = LocX + d
-            Dim minLng As Double = LocY - d / Math.Cos(LocX * Math.PI / 180)
-            Dim maxLng As Double = LocY + d / Math.Cos(LocX * Math.PI / 180)
+            Dim dLng As Double = d / Math.Cos(deg2rad(LocX))
+            Dim minLng As Double = LocY - dLng
+            Dim maxLng As Double = LocY + dLng
 
             Dim zipsInBox = ZipcodeCoordinates.ToList(Of ZipLatLong)().Where(
                 Function(z) minLat < z.Latitude AndAlso z.Latitude < maxLat AndAlso

@@ -413,8 +413,9 @@ Square:
             Dim zipToFindMinLat As Double = lat1 - dTolerance
             Dim zipToFindMaxLat As Double = lat1 + dTolerance
 
-            Dim zipToFindMinLng As Double = long1 - dTolerance / Math.Cos(lat1 * Math.PI / 180)
-            Dim zipToFindMaxLng As Double = long1 + dTolerance / Math.Cos(lat1 * Math.PI / 180)
+            Dim lngTolerance As Double = dTolerance / Math.Cos(Common.deg2rad(lat1))
+            Dim zipToFindMinLng As Double = long1 - lngTolerance
+            Dim zipToFindMaxLng As Double = long1 + lngTolerance
 
             ' Only codes inside this latitude/longitude box get an exact distance, so the box must
             ' be at least as wide as the radius for a code to be found.
