@@ -160,7 +160,7 @@ Partial Public Class UDF
             Dim g = If(reverse, UserSession.GoogleMapsApi.GeoCodeGoogleReverse(err, cache, lat, lon),
                        UserSession.GoogleMapsApi.GeoCodeGoogleSingle(err, cache, LocateQuery(WPoint, City, State, Zip, Country)))
             ' A failed request comes back as Nothing with its error, a place not found as ZERO_RESULTS.
-            If g Is Nothing OrElse g.Latitude Is Nothing Then
+            If g Is Nothing Then
                 Return If(err = "" Or err = "ZERO_RESULTS", "Invalid Location", err)
             End If
             Return LocateField(DataType, {g.BestMatch, g.Latitude, g.Longitude, "", g.Street, g.City, g.State, If(g.Zip, "").TrimEnd("-"c),
@@ -200,6 +200,14 @@ Partial Public Class UDF
     Private Shared Function ShortZip(value As String) As String
         If value <> "" And Len(value) < 5 Then Return Common.FormatZip(value)
         Return value
+    End Function
+
+    ''' <summary>
+    ''' A located "lat|lon", written as the user's culture writes it, as the "lat,lon" the route
+    ''' services take, each part with a dot.
+    ''' </summary>
+    Private Shared Function ServicePoint(located As String) As String
+        Return String.Join(",", located.Split("|"c).Select(Function(v) CDbl(v).ToString(CultureInfo.InvariantCulture)))
     End Function
 
     Private Shared Function LocateAccepted(Confidence As String, Ambiguous As Integer) As Boolean
@@ -327,7 +335,7 @@ Partial Public Class UDF
                         If HereValidateWP = 1 AndAlso CheckLocateHere(12, wp, "", "", "", "", 1) <> "High" Then wp = ""
                         If wp <> "" Then wp = CheckLocateHere(3, wp, "", "", "", "", 1)
                         If Not wp.Contains("|") Then Return "Address" & (i + 1) & " is ambiguous or invalid in HERE (" & points(i).Item1 & ")"
-                        wp = String.Join(",", wp.Split("|"c).Select(Function(v) CDbl(v).ToString(CultureInfo.InvariantCulture)))
+                        wp = ServicePoint(wp)
                     End If
                     names.Add(points(i).Item1)
                     wps.Add(wp)
@@ -380,7 +388,7 @@ Partial Public Class UDF
                 If points(i).Item2 = points(i).Item1 And (optimized Or GoogleValidateWP = 1) Then
                     Dim wp As String = CheckLocateGoogle(3, points(i).Item1, "", "", "", "", 1)
                     If Not wp.Contains("|") Then Return "Address" & (i + 1) & " is ambiguous or invalid in Google (" & points(i).Item1 & ")"
-                    points(i) = Tuple.Create(points(i).Item1, String.Join(",", wp.Split("|"c).Select(Function(v) CDbl(v).ToString(CultureInfo.InvariantCulture))))
+                    points(i) = Tuple.Create(points(i).Item1, ServicePoint(wp))
                 End If
             Next
             Dim names As List(Of String) = points.Select(Function(p) p.Item1).ToList()
